@@ -1,0 +1,57 @@
+Partial Class MainFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents PanelT As Panel
+    Friend WithEvents txtPass As TextBox
+    Friend WithEvents btnConnect As Button
+    Friend WithEvents chkHatırla As CheckBox
+    Friend WithEvents txtTC As ComboBox
+    Friend WithEvents lblIsim As Label
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Panel2 As Panel
+    Friend WithEvents TarafListPanel As Panel
+    Friend WithEvents Label3 As Label
+    Friend WithEvents TabDetay As TabControl
+    Friend WithEvents Genel As TabPage
+    Friend WithEvents txtRaporTarihi As MaskedTextBox
+    Friend WithEvents txtEkSüreTarihi As MaskedTextBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents Label11 As Label
+    Friend WithEvents Label10 As Label
+    Friend WithEvents txtSonuç As ComboBox
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Label8 As Label
+    Friend WithEvents txtMahkemeNo As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents txtMahkeme As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents txtSoruşturmaNo As TextBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents txtSuç As TextBox
+    Friend WithEvents txtNotlar As TextBox
+    Friend WithEvents Evraklar As TabPage
+    Friend WithEvents EvrakTree As TreeView
+    Friend WithEvents ProcessList As ListView
+    Friend WithEvents Process As ColumnHeader
+    Friend WithEvents Parameters As ColumnHeader
+    Friend WithEvents btnTümGüncelle As Button
+    Friend WithEvents PanelAdresSeç As Panel
+    Friend WithEvents AdresList As ListView
+    Friend WithEvents ColumnHeader1 As ColumnHeader
+    Friend WithEvents ColumnHeader2 As ColumnHeader
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Talep As TabPage
+    Friend WithEvents TalepList As DataGridView
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents btnEvrakGüncelle As Button
+    Friend WithEvents Panel5 As Panel
+    Friend WithEvents btnTalepGüncelle As Button
+    Friend WithEvents btnGüncelle As Button
+    Friend WithEvents EvrakMenu As ContextMenuStrip
+    Friend WithEvents EvrakSave As ToolStripMenuItem
+    Friend WithEvents EvrakSaveShow As ToolStripMenuItem
+    Friend WithEvents TabMain As TabControl
+    Friend WithEvents cmbDurum As ComboBox
+End Class

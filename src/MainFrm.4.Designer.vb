@@ -1,0 +1,54 @@
+Partial Class MainFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label20 As Label
+    Friend WithEvents txtSavcı As ComboBox
+    Friend WithEvents BtnRaporMetni As Button
+    Friend WithEvents Mn_TarafInput As ToolStripMenuItem
+    Friend WithEvents PanelInput As Panel
+    Friend WithEvents txtYeniTel As MaskedTextBox
+    Friend WithEvents txtDTarihi As MaskedTextBox
+    Friend WithEvents Label25 As Label
+    Friend WithEvents txtYeniAdres As TextBox
+    Friend WithEvents Label26 As Label
+    Friend WithEvents txtDYeri As TextBox
+    Friend WithEvents Label23 As Label
+    Friend WithEvents Label24 As Label
+    Friend WithEvents txtBaba As TextBox
+    Friend WithEvents Label21 As Label
+    Friend WithEvents txtAna As TextBox
+    Friend WithEvents Label22 As Label
+    Friend WithEvents btnInputCancel As Button
+    Friend WithEvents btnInputSave As Button
+    Friend WithEvents Label27 As Label
+    Friend WithEvents EklenenTelList As ListView
+    Friend WithEvents ColumnHeader8 As ColumnHeader
+    Friend WithEvents BtnTelAdresEkle As Button
+    Friend WithEvents BtnTelSil As Button
+    Friend WithEvents EklenenAdresList As ListView
+    Friend WithEvents ColumnHeader11 As ColumnHeader
+    Friend WithEvents BtnAdresSil As Button
+    Friend WithEvents BtnPortal As Button
+    Friend WithEvents PanelChromeYedek As Panel
+    Friend WithEvents PanelLisansYöntem As Panel
+    Friend WithEvents Label28 As Label
+    Friend WithEvents BtnOnline As Button
+    Friend WithEvents BtnAnahtar As Button
+    Friend WithEvents TxtLisansAnahtar As MaskedTextBox
+    Friend WithEvents BtnAnahtarCancel As Button
+    Friend WithEvents VSplit As Splitter
+    Friend WithEvents HSplit As Splitter
+    Friend WithEvents KodMenu As ContextMenuStrip
+    Friend WithEvents Mn_KodCopy As ToolStripMenuItem
+    Friend WithEvents ImageList1 As ImageList
+    Friend WithEvents Label1 As Label
+    Friend WithEvents txtGönderenSavcı As TextBox
+    Friend WithEvents DList As ListBox
+    Friend WithEvents BilgiMenu As ContextMenuStrip
+    Friend WithEvents Mn_BilgiBaba As ToolStripMenuItem
+    Friend WithEvents Mn_BilgiAna As ToolStripMenuItem
+    Friend WithEvents Mn_BilgiTarih As ToolStripMenuItem
+    Friend WithEvents Mn_BilgiYer As ToolStripMenuItem
+    Friend WithEvents Mn_BilgiAdres As ToolStripMenuItem
+    Friend WithEvents Mn_BilgiSeperator2 As ToolStripSeparator
+End Class

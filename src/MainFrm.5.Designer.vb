@@ -1,0 +1,54 @@
+Partial Class MainFrm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripMenuItem6 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem7 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As ToolStripMenuItem
+    Friend WithEvents ChromeYönetimEklentisiGerekliToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents StatusLabel3 As ToolStripStatusLabel
+    Friend WithEvents StatusLabel4 As ToolStripStatusLabel
+    Friend WithEvents ToolStripProgressBar1 As ToolStripProgressBar
+    Friend WithEvents PanelTarihSaat As Panel
+    Friend WithEvents Label34 As Label
+    Friend WithEvents BtnTarihSaatOK As Button
+    Friend WithEvents TxtSegbisSaat As MaskedTextBox
+    Friend WithEvents Label33 As Label
+    Friend WithEvents TxtSegbisTarih As MaskedTextBox
+    Friend WithEvents Label32 As Label
+    Friend WithEvents BtnTarihSaatCANCEL As Button
+    Friend WithEvents ToolStripMenuItem9 As ToolStripSeparator
+    Friend WithEvents DosyaMenu As ContextMenuStrip
+    Friend WithEvents Mn_DosyaBilgi As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents Mn_DosyaDosya As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaRapor As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaOlumsuz As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaTeklif As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents Mn_DosyaEksüre As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaÇekil As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaMasraf As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaTaraf As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaCezaevi As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaDavet As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaIstinabe As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaSegbis As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaTalimat As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaTebligat As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaVasi As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As ToolStripSeparator
+    Friend WithEvents Mn_DosyaOpen As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaClear As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As ToolStripSeparator
+    Friend WithEvents Mn_DosyaTarafGüncelle As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaRefresh As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem10 As ToolStripSeparator
+    Friend WithEvents Mn_DosyaTutanakTeslim As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaBelge As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaTutanak As ToolStripMenuItem
+    Friend WithEvents Mn_DosyaRemove As ToolStripMenuItem
+    Friend WithEvents TxtURL As TextBox
+    Friend WithEvents Mn_TamEdimli As ToolStripMenuItem
+    Friend WithEvents Mn_KısmiEdimli As ToolStripMenuItem
+    Friend WithEvents Mn_TamEdimsiz As ToolStripMenuItem
+End Class

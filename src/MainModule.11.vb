@@ -1,0 +1,44 @@
+Imports Microsoft.VisualBasic.FileIO
+Imports Spire.Pdf
+Imports Spire.Pdf.Widget
+Imports OpenQA.Selenium
+Imports OpenQA.Selenium.Chrome
+Imports System.Threading
+Imports System.Data.SQLite
+
+Partial Module MainModule
+
+
+#Region "thrProcess"
+    ''' <summary>
+    ''' Parameters match a ThreadException handler, so such a handler can be wrapped in this
+    ''' delegate.
+    ''' </summary>
+    Private Delegate Sub SafeApplicationThreadException(ByVal sender As Object, ByVal e As System.Threading.ThreadExceptionEventArgs)
+
+#End Region
+
+#Region "Api declarations, constants and structures"
+
+    Structure WINDOWPLACEMENT
+        Public Length As Long
+        Public flags As Long
+        Public showCmd As Long
+        Public ptMinPosition As POINTAPI
+        Public ptMaxPosition As POINTAPI
+        Public rcNormalPosition As RECT
+    End Structure
+
+    ''' <summary>
+    ''' Keep the field order Left, Top, Right, Bottom: the structure is laid out sequentially, so
+    ''' reordering changes which field receives each coordinate.
+    ''' </summary>
+    Structure WRECT
+        Public Left As Integer
+        Public Top As Integer
+        Public Right As Integer
+        Public Bottom As Integer
+    End Structure
+
+#End Region
+End Module
