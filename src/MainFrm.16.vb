@@ -397,6 +397,16 @@ uzlaştırmacıların puanları ile oluşan ortalama komisyon puanına göre oto
         End If
     End Sub
 
+    ''' <summary>
+    ''' Once a second while a portal step runs: shows in StatusLabel2's tooltip how long it has been
+    ''' running since the start time kept in its AccessibleDescription.
+    ''' </summary>
+    Private Sub TimerCounter_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not IsDate(StatusLabel2.AccessibleDescription) Then Exit Sub
+        Dim gecen As TimeSpan = Now - CDate(StatusLabel2.AccessibleDescription)
+        StatusLabel2.ToolTipText = StatusLabel2.Text & " (" & Int(gecen.TotalMinutes).ToString.PadLeft(2, "0") & ":" & gecen.Seconds.ToString.PadLeft(2, "0") & ")"
+    End Sub
+
     Private Shared Function encode(ByVal str As String) As String
         If InStr(1, str, "Ç") > 0 Or InStr(1, str, "ç") > 0 Or InStr(1, str, "Ğ") > 0 Or InStr(1, str, "ğ") > 0 Or InStr(1, str, "İ") > 0 _
             Or InStr(1, str, "ı") > 0 Or InStr(1, str, "Ö") > 0 Or InStr(1, str, "ö") > 0 Or InStr(1, str, "Ş") > 0 Or InStr(1, str, "ş") > 0 Or InStr(1, str, "Ü") > 0 Or InStr(1, str, "ü") > 0 Then

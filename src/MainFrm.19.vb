@@ -120,7 +120,7 @@ Partial Public Class MainFrm
                                         If bCancel Or bCancelLoad Then
                                             Exit Function
                                         End If
-                                        miscInternetUsername = get_rdElreto(i, "adminusername")
+                                        miscInternetUsername = rdElreto(i, "adminusername")
                                     Next
                                 End If
                             End If
@@ -135,7 +135,7 @@ Partial Public Class MainFrm
                                         If bCancel Or bCancelLoad Then
                                             Exit Function
                                         End If
-                                        miscInternetPassword = get_rdElreto(i, "adminpassword")
+                                        miscInternetPassword = rdElreto(i, "adminpassword")
                                     Next
                                 End If
                             End If
@@ -281,7 +281,7 @@ RETRY:
                         If bCancel Or bCancelLoad Then
                             Exit Function
                         End If
-                        miscInternetUsername = get_rdElreto(i, "adminusername")
+                        miscInternetUsername = rdElreto(i, "adminusername")
                     Next
                 End If
             End If
@@ -296,7 +296,7 @@ RETRY:
                         If bCancel Or bCancelLoad Then
                             Exit Function
                         End If
-                        miscInternetPassword = get_rdElreto(i, "adminpassword")
+                        miscInternetPassword = rdElreto(i, "adminpassword")
                     Next
                 End If
             End If

@@ -85,7 +85,7 @@ Partial Public Class MainFrm
             Next
             ' The date is rebuilt as dd.MM.yyyy HH:mm:ss with zero padding, for example day 5
             ' becomes "05".
-            z = IIf(Day(CDate(x)) < 10, "0", "") & Day(CDate(x)).ToString
+            z = IIf(DateAndTime.Day(CDate(x)) < 10, "0", "") & DateAndTime.Day(CDate(x)).ToString
             az = IIf(Month(CDate(x)) < 10, "0", "") & Month(CDate(x)).ToString
             bz = Year(CDate(x)).ToString
             durum = IIf(Hour(CDate(x)) < 10, "0", "") & Hour(CDate(x)).ToString
@@ -188,7 +188,7 @@ Partial Public Class MainFrm
             For n As Integer = 1 To 10
                 puanTarihi = ReplaceStr(puanTarihi, "  ", " ", 1, -1, CompareMethod.Text).Trim
             Next
-            z = IIf(Day(CDate(puanTarihi)) < 10, "0", "") & Day(CDate(puanTarihi)).ToString
+            z = IIf(DateAndTime.Day(CDate(puanTarihi)) < 10, "0", "") & DateAndTime.Day(CDate(puanTarihi)).ToString
             az = IIf(Month(CDate(puanTarihi)) < 10, "0", "") & Month(CDate(puanTarihi)).ToString
             bz = Year(CDate(puanTarihi)).ToString
             durum = IIf(Hour(CDate(puanTarihi)) < 10, "0", "") & Hour(CDate(puanTarihi)).ToString
@@ -213,7 +213,7 @@ Partial Public Class MainFrm
         For n As Integer = 1 To 10
             gTarih = ReplaceStr(gTarih, "  ", " ", 1, -1, CompareMethod.Text).Trim
         Next
-        z = IIf(Day(CDate(gTarih)) < 10, "0", "") & Day(CDate(gTarih)).ToString
+        z = IIf(DateAndTime.Day(CDate(gTarih)) < 10, "0", "") & DateAndTime.Day(CDate(gTarih)).ToString
         az = IIf(Month(CDate(gTarih)) < 10, "0", "") & Month(CDate(gTarih)).ToString
         bz = Year(CDate(gTarih)).ToString
         durum = IIf(Hour(CDate(gTarih)) < 10, "0", "") & Hour(CDate(gTarih)).ToString

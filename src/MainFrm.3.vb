@@ -55,9 +55,6 @@ Partial Public Class MainFrm
 		AddHandler Application.ApplicationExit, AddressOf OnApplicationExit
 	End Sub
 
-	<DllImport("gdi32", EntryPoint:="GetPixel", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
-	Private Shared Function GetPixel(ByVal hdc As Long, ByVal x As Long, ByVal y As Long) As Long
-	End Function
 	Public Shared Function GetPixelColor(ByVal hdc As Long, ByVal X As Integer, ByVal Y As Integer) As Color
 		Return ColorTranslator.FromOle(CInt(GetPixel(hdc, X, Y)))
 	End Function

@@ -5,7 +5,6 @@ Imports Elreto.MainModule
 Partial Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    Private Property DosyaList As DosyaList
 
     Private Sub GüncelleTarafAdres(gTC As String, gDosyaID As String, gGuncelKisiKurumNo As String, Optional gListing As Boolean = True)
         On Error Resume Next

@@ -7,7 +7,6 @@ Imports System.Web.HttpUtility
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    Private Property DosyaList As DosyaList
 
     Private Sub GüncelleTarafCezaevi(gTC As String, gDosyaID As String, gGuncelKisiKurumNo As String, Optional gListing As Boolean = True)
         ' Errors do not stop the method, so each database write clears Err first and checks

@@ -5,7 +5,6 @@ Imports OpenQA.Selenium.Chrome
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents btnTümİptal As Button
 
     Private Sub Lbl_MouseLeave(sender As Object, e As EventArgs)
         On Error Resume Next

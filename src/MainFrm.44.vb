@@ -1,6 +1,5 @@
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
-    Private Property DosyaList As DosyaList
 
     Private Sub BtnTümGüncelle_Click(sender As Object, e As EventArgs) Handles btnTümGüncelle.Click
         On Error Resume Next

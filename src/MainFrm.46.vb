@@ -477,7 +477,7 @@ Partial Public Class MainFrm
                                     }
                             ' The editor is started without waiting for it, so the cursor is
                             ' restored while the document is still opening.
-                            Process.Start(psi)
+                            System.Diagnostics.Process.Start(psi)
                         ElseIf IsLibreInstalled() And (defaultDoc = "" Or defaultDoc = "LIBRE") Then
                             Dim psi As New ProcessStartInfo With {
                                     .WorkingDirectory = AppPath,
@@ -485,7 +485,7 @@ Partial Public Class MainFrm
                                     .FileName = To83(LibreExe),
                                     .Arguments = " -o " & Chr(34) & docxPath & Chr(34)
                                     }
-                            Process.Start(psi)
+                            System.Diagnostics.Process.Start(psi)
                         End If
                     Else
                         ' The message appears whenever the rewrite failed. The file is removed

@@ -168,7 +168,7 @@ Devam:              On Error Resume Next
                                 If m_rdRows(i).Trim = "" Then Continue For
                                 If bCancel = True Or bCancelLoad Then Exit Sub
 
-                                buZaman = get_rdElreto(i, "buzaman")
+                                buZaman = rdElreto(i, "buzaman")
                             Next
                         End If
                     End If

@@ -12,7 +12,6 @@ Imports System.Management
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents btnTümİptal As Button
 
 
     Private Sub TimerProcess_Tick(sender As Object, e As EventArgs)

@@ -1,7 +1,6 @@
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents btnTümİptal As Button
 
     Private Sub EvrakSaveShow_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EvrakSaveShow.Click
         ' Any runtime error skips to the next statement, so a failed lookup or file search never

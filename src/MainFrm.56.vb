@@ -207,7 +207,7 @@ Partial Public Class MainFrm
     Private Sub DosyaList_RowMouseUp(ByVal e As MouseEventArgs, ByVal lRow As Long) Handles DosyaList.RowMouseUp
         On Error Resume Next
         ' ListObject.Rows is indexed from zero, so lRow is one-based here, while
-        ' DosyaList.Item(lRow) below takes it unchanged. "/" in the case number becomes "-" so it
+        ' DosyaList.Row(lRow) below takes it unchanged. "/" in the case number becomes "-" so it
         ' can be a folder name. Menu items read the folder path back from AccessibleDescription.
         DosyaMenu.AccessibleDescription = MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(lRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text)
 
@@ -239,7 +239,7 @@ Partial Public Class MainFrm
             ' Clearing is offered if either document subfolder exists.
             Mn_DosyaClear.Enabled = My.Computer.FileSystem.DirectoryExists(DosyaMenu.AccessibleDescription & "\Dosyadaki Tüm Evraklar") Or My.Computer.FileSystem.DirectoryExists(DosyaMenu.AccessibleDescription & "\Son Eklenen 20 Evrak")
             DosyaList.ContextMenuStrip = DosyaMenu
-            DosyaList.ContextMenuStrip.Show(DosyaList.Item(lRow), e.X, e.Y)
+            DosyaList.ContextMenuStrip.Show(DosyaList.Row(lRow), e.X, e.Y)
         End If
 
     End Sub

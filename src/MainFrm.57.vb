@@ -6,7 +6,6 @@ Imports Spire.Pdf
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    Private Property DosyaList As DosyaList
 
 #Region " Context"
 

@@ -293,7 +293,7 @@ Partial Public Class MainFrm
                     oProcessStartInfo.FileName = To83(WordExe)
                     ' The path is quoted so names with spaces arrive as one argument.
                     oProcessStartInfo.Arguments = " /n " & Chr(34) & PathDOCX & Chr(34)
-                    Process.Start(oProcessStartInfo)
+                    System.Diagnostics.Process.Start(oProcessStartInfo)
                     GoTo ExitSub
                 End If
                 If (IsLibreInstalled() And (lWorLibre = "" Or lWorLibre = "LIBRE")) Then
@@ -302,7 +302,7 @@ Partial Public Class MainFrm
                     oProcessStartInfo.UseShellExecute = True
                     oProcessStartInfo.FileName = To83(LibreExe)
                     oProcessStartInfo.Arguments = " -o " & Chr(34) & PathDOCX & Chr(34)
-                    Process.Start(oProcessStartInfo)
+                    System.Diagnostics.Process.Start(oProcessStartInfo)
                     GoTo ExitSub
                 End If
             Else

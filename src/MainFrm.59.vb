@@ -22,7 +22,7 @@ Partial Public Class MainFrm
         Dim adresSec As String = "", telefonsec As String = ""
         Dim cursorS As Cursor
         cursorS = Cursor
-        Cursor = Cursors.WaitCursor
+        Cursor = System.Windows.Forms.Cursors.WaitCursor
 
         cDosya = DosyaList.ListObject.Rows(lRowDosya - 1).Cells
         cTaraf = TarafList.ListObject.Rows(lRowTaraf - 1).Cells

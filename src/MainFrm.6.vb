@@ -67,9 +67,9 @@ Partial Public Class MainFrm
                 f = MsgBox("Veri sunucusunda, uygulamanın yeni bir güncel sürümü tespit edildi." & vbCrLf & "Mevcut Sürüm: " & sMyEXEVersion & vbCrLf & "Yeni Sürüm: " & sTemp & vbCrLf & vbCrLf & "Güncelleme yapılsın mı?", vbInformation + vbYesNo, "Elreto Uzlaştırmacı Uygulaması")
                 If f <> MsgBoxResult.Yes Then GoTo extaIt
                 'guncelleme yapılacak
-                If Not My.Computer.FileSystem.DirectoryExists(AppPath() & "\Update") Then My.Computer.FileSystem.CreateDirectory(AppPath() & "\Update")
-                If My.Computer.FileSystem.FileExists(AppPath() & "\Update\Elreto.exe") Then My.Computer.FileSystem.DeleteFile(AppPath() & "\Update\Elreto.exe")
-                If My.Computer.FileSystem.FileExists(AppPath() & "\Update\Elreto_Old.exe") Then My.Computer.FileSystem.DeleteFile(AppPath() & "\Update\Elreto_Old.exe")
+                If Not My.Computer.FileSystem.DirectoryExists(AppPath & "\Update") Then My.Computer.FileSystem.CreateDirectory(AppPath & "\Update")
+                If My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto.exe") Then My.Computer.FileSystem.DeleteFile(AppPath & "\Update\Elreto.exe")
+                If My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto_Old.exe") Then My.Computer.FileSystem.DeleteFile(AppPath & "\Update\Elreto_Old.exe")
                 BackgroundImage = Nothing
                 Me.Show()
                 Me.StatusLabel4.Image = PicLoading.Image
@@ -78,10 +78,10 @@ Partial Public Class MainFrm
                 Me.Refresh()
                 Activate()
 
-                b = DownloadFileFromWeb("http://updates.example/Files/Elreto.exe", AppPath() & "\Update\Elreto.exe")
+                b = DownloadFileFromWeb("http://updates.example/Files/Elreto.exe", AppPath & "\Update\Elreto.exe")
 
                 Me.StatusLabel4.Image = Nothing : StatusLabel4.Width = 65 : StatusLabel4.Text = "" : Me.Refresh()
-                If Not File.Exists(AppPath() & "\Update\Elreto.exe") Then GoTo extaIt
+                If Not File.Exists(AppPath & "\Update\Elreto.exe") Then GoTo extaIt
 
                 If InStr(1, Me.Text, " - Güncel sürüm kontrolü", CompareMethod.Text) > 0 Then
                     Me.Text = Mid(Me.Text, 1, InStr(1, Me.Text, " - Güncel sürüm kontrolü", CompareMethod.Text) - 1).Trim
@@ -90,39 +90,39 @@ Partial Public Class MainFrm
                 Dim timerA = CDate(Now)
                 Do
                     Application.DoEvents()
-                Loop Until bCancel = True Or My.Computer.FileSystem.FileExists(AppPath() & "\Update\Elreto.exe") = True Or Math.Abs(DateDiff(DateInterval.Second, timerA, Now)) >= 45
-                If My.Computer.FileSystem.FileExists(AppPath() & "\Update\Elreto.exe") = True Then
+                Loop Until bCancel = True Or My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto.exe") = True Or Math.Abs(DateDiff(DateInterval.Second, timerA, Now)) >= 45
+                If My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto.exe") = True Then
                     Do
                         Application.DoEvents()
-                    Loop Until bCancel = True Or FileInUse(AppPath() & "\Update\Elreto.exe") = False
+                    Loop Until bCancel = True Or FileInUse(AppPath & "\Update\Elreto.exe") = False
                 End If
                 If bCancel = True Then GoTo extaIt
-                If Not My.Computer.FileSystem.FileExists(AppPath() & "\Update\Elreto.exe") Then GoTo extaIt
+                If Not My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto.exe") Then GoTo extaIt
 
-                Dim myEXEVersion = FileVersionInfo.GetVersionInfo(AppPath() & "\Update\Elreto.exe").FileVersion
+                Dim myEXEVersion = FileVersionInfo.GetVersionInfo(AppPath & "\Update\Elreto.exe").FileVersion
                 myEXEVersion = Split(myEXEVersion, ".")(0).Trim.PadLeft(4, "0") &
             Split(myEXEVersion, ".")(1).Trim.PadLeft(4, "0") & Split(myEXEVersion, ".")(2).Trim.PadLeft(4, "0") & Split(myEXEVersion, ".")(3).Trim.PadLeft(4, "0")
                 If Val(myEXEVersion) <> Val(sSunucu) Then GoTo extaIt
 
 
-                If Not My.Computer.FileSystem.DirectoryExists(AppPath() & "\Update") Then My.Computer.FileSystem.CreateDirectory(AppPath() & "\Update")
-                ChDir(AppPath() & "\Update")
-                My.Computer.FileSystem.CurrentDirectory = AppPath() & "\Update"
+                If Not My.Computer.FileSystem.DirectoryExists(AppPath & "\Update") Then My.Computer.FileSystem.CreateDirectory(AppPath & "\Update")
+                ChDir(AppPath & "\Update")
+                My.Computer.FileSystem.CurrentDirectory = AppPath & "\Update"
 
-                If My.Computer.FileSystem.FileExists(AppPath() & "\Update\autoupdate.bat") Then My.Computer.FileSystem.DeleteFile(AppPath() & "\Update\autoupdate.bat")
-                Dim sw As New System.IO.StreamWriter(AppPath() & "\Update\autoupdate.bat", False, System.Text.Encoding.Default)
+                If My.Computer.FileSystem.FileExists(AppPath & "\Update\autoupdate.bat") Then My.Computer.FileSystem.DeleteFile(AppPath & "\Update\autoupdate.bat")
+                Dim sw As New System.IO.StreamWriter(AppPath & "\Update\autoupdate.bat", False, System.Text.Encoding.Default)
                 sw.WriteLine("@echo off")
                 sw.WriteLine("timeout /t 3")
-                sw.WriteLine("attrib -r -s -h " & Chr(34) & To83(AppPath()) & "\Elreto.exe" & Chr(34))
-                sw.WriteLine("attrib -r -s -h " & Chr(34) & To83(AppPath()) & "\Elreto_Old.exe" & Chr(34))
-                sw.WriteLine("del " & Chr(34) & To83(AppPath()) & "\Update\Elreto_Old.exe" & Chr(34))
-                sw.WriteLine("move /Y " & Chr(34) & To83(AppPath()) & "\Elreto.exe" & Chr(34) & " " & Chr(34) & To83(AppPath()) & "\Update\Elreto_Old.exe" & Chr(34))
+                sw.WriteLine("attrib -r -s -h " & Chr(34) & To83(AppPath) & "\Elreto.exe" & Chr(34))
+                sw.WriteLine("attrib -r -s -h " & Chr(34) & To83(AppPath) & "\Elreto_Old.exe" & Chr(34))
+                sw.WriteLine("del " & Chr(34) & To83(AppPath) & "\Update\Elreto_Old.exe" & Chr(34))
+                sw.WriteLine("move /Y " & Chr(34) & To83(AppPath) & "\Elreto.exe" & Chr(34) & " " & Chr(34) & To83(AppPath) & "\Update\Elreto_Old.exe" & Chr(34))
                 sw.WriteLine("timeout /t 1")
-                sw.WriteLine("move /Y " & Chr(34) & To83(AppPath()) & "\Update\Elreto.exe" & Chr(34) & " " & Chr(34) & To83(AppPath()) & "\Elreto.exe" & Chr(34))
+                sw.WriteLine("move /Y " & Chr(34) & To83(AppPath) & "\Update\Elreto.exe" & Chr(34) & " " & Chr(34) & To83(AppPath) & "\Elreto.exe" & Chr(34))
                 sw.WriteLine("timeout /t 1")
-                sw.WriteLine("cd " & Chr(34) & Strings.Left(To83(AppPath()), 2) & Chr(34))
-                sw.WriteLine("cd " & Chr(34) & To83(AppPath()) & Chr(34))
-                sw.WriteLine("start " & To83(AppPath()) & "\Elreto.exe")
+                sw.WriteLine("cd " & Chr(34) & Strings.Left(To83(AppPath), 2) & Chr(34))
+                sw.WriteLine("cd " & Chr(34) & To83(AppPath) & Chr(34))
+                sw.WriteLine("start " & To83(AppPath) & "\Elreto.exe")
                 sw.WriteLine("timeout /t 1")
                 sw.WriteLine("exit")
                 sw.Close()
@@ -136,10 +136,10 @@ Partial Public Class MainFrm
                     .CommandText = "insert into olay (kod,zaman,olay,version,computername,username,ip,iopen) values (@kod,@zaman,'CLOSE',@version,@computername,@username,@ip,convert(datetime,'01.01.2000',104))"}
                 cmdOlay.Parameters.AddWithValue("@kod", Kodum & "")
                 cmdOlay.Parameters.AddWithValue("@zaman", buZaman & "")
-                cmdOlay.Parameters.AddWithValue("@version", MyVer & " > " & FileVersionInfo.GetVersionInfo(AppPath() & "\Update\Elreto.exe").FileVersion)
-                cmdOlay.Parameters.AddWithValue("@computername", MyComputerName() & "")
-                cmdOlay.Parameters.AddWithValue("@username", MyUserName() & "")
-                cmdOlay.Parameters.AddWithValue("@ip", MyIP() & "")
+                cmdOlay.Parameters.AddWithValue("@version", MyVer & " > " & FileVersionInfo.GetVersionInfo(AppPath & "\Update\Elreto.exe").FileVersion)
+                cmdOlay.Parameters.AddWithValue("@computername", MyComputerName & "")
+                cmdOlay.Parameters.AddWithValue("@username", MyUserName & "")
+                cmdOlay.Parameters.AddWithValue("@ip", MyIP & "")
                 cmdOlay.ExecuteNonQuery()
                 If Err.Number <> 0 Then
                     Dim who = ""
@@ -149,9 +149,9 @@ Partial Public Class MainFrm
                         .CommandText = "update olay set zaman=@zaman, version=@version, computername=@computername, username=@username, ip=@ip, iopen=convert(datetime,'01.01.2000',104) where kod=@kod and olay='CLOSE'"}
                     cmdOlay.Parameters.AddWithValue("@zaman", buZaman & "")
                     cmdOlay.Parameters.AddWithValue("@version", MyVer & "")
-                    cmdOlay.Parameters.AddWithValue("@computername", MyComputerName() & "")
-                    cmdOlay.Parameters.AddWithValue("@username", MyUserName() & "")
-                    cmdOlay.Parameters.AddWithValue("@ip", MyIP() & "")
+                    cmdOlay.Parameters.AddWithValue("@computername", MyComputerName & "")
+                    cmdOlay.Parameters.AddWithValue("@username", MyUserName & "")
+                    cmdOlay.Parameters.AddWithValue("@ip", MyIP & "")
                     cmdOlay.Parameters.AddWithValue("@kod", Kodum & "")
                     cmdOlay.ExecuteNonQuery()
                 End If
@@ -160,9 +160,9 @@ Partial Public Class MainFrm
                 cmdOpen.ExecuteNonQuery()
 
                 Dim upPro As New ProcessStartInfo With {
-                    .WorkingDirectory = AppPath(),
+                    .WorkingDirectory = AppPath,
                     .UseShellExecute = False,
-                    .FileName = AppPath() & "\Update\autoupdate.bat",
+                    .FileName = AppPath & "\Update\autoupdate.bat",
                     .CreateNoWindow = True,
                     .WindowStyle = ProcessWindowStyle.Hidden
                 }

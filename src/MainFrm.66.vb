@@ -321,5 +321,4 @@ Partial Public Class MainFrm
 
     End Sub
 
-    Public ReadOnly Property MyDocumentsPath As String
 End Class

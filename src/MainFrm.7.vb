@@ -319,7 +319,7 @@ Partial Public Class MainFrm
                 Clipboard.Clear()
                 Clipboard.SetText("http://chromedriver.storage.googleapis.com/index.html?path=" & chLastLink & "/")
                 Dim f_Start As New ProcessStartInfo With {.WorkingDirectory = AppPath, .UseShellExecute = True, .FileName = "http://chromedriver.storage.googleapis.com/index.html?path=" & chLastLink & "/"}
-                Process.Start(f_Start)
+                System.Diagnostics.Process.Start(f_Start)
             End If
         End If
         StartTimers(StartTimer)

@@ -280,16 +280,5 @@ enddetay:
     End Sub
 #End Region
 
-#Region "GlobalDeclarations"
-    Private Declare Function apiGetSystemMetrics Lib "user32" _
-    Alias "GetSystemMetrics" _
-    (ByVal nIndex As Integer) As Integer
-
-    Private Declare Function MoveWindow Lib "user32.dll" (ByVal hwnd As Long, ByVal x As Long, ByVal y As Long, ByVal nWidth As Long, ByVal nHeight As Long, ByVal bRepaint As Long) As Long
-
-    Private Declare Function GetWindow Lib "user32.dll" (ByVal hwnd As Long, ByVal wCmd As Long) As Long
-    Private Declare Function GetParent Lib "user32.dll" (ByVal hwnd As Integer) As Integer
-
-#End Region
 
 End Class

@@ -278,7 +278,7 @@ Partial Public Class MainFrm
                 ' Shell execute opens the report with the program associated with its file type.
                 cmd.UseShellExecute = True
                 cmd.FileName = BtnRaporMetni.Tag.ToString
-                Process.Start(cmd)
+                System.Diagnostics.Process.Start(cmd)
             End If
         End If
 

@@ -381,7 +381,7 @@ Partial Public Class MainFrm
 
 				' A second wait goes through the same cancel checks. A cancel or a closed Chrome
 				' right after the action still yields "CANCEL".
-				a = Sub() DoEvents
+				a = Sub() Application.DoEvents
 
 				Using taskOpen As Threading.Tasks.Task = Threading.Tasks.Task.Run(a)
 					Do

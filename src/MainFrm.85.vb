@@ -12,7 +12,6 @@ Partial Public Class MainFrm
     Inherits Form
 
 
-    Friend WithEvents btnTümİptal As Button
 
     Private Function Chrome_Download_GetEvrakID(Url As String) As String
         Dim tThread As Thread = Nothing
@@ -95,6 +94,23 @@ Partial Public Class MainFrm
         StartTimers(TimerState)
         Exit Function
     End Function
+    ''' <summary>
+    ''' Closes a warning the portal may open by itself over a document: a browser alert, or the
+    ''' close button of a visible dialog.
+    ''' </summary>
+    Private Sub CheckUyariPopUp()
+        Try
+            driver.SwitchTo().Alert().Accept()
+        Catch
+        End Try
+        Try
+            For Each btn As IWebElement In driver.FindElements(By.CssSelector(".modal.in .close, .modal.show .close, .ui-dialog-titlebar-close"))
+                If btn.Displayed Then btn.Click()
+            Next
+        Catch
+        End Try
+    End Sub
+
     Private Function Chrome_Download(cURL As String, cEvrakId As String, cPath As String, cShow As Boolean) As String
         Dim TimerState As Object = StopTimers()
         Dim mName As Object = System.Reflection.MethodBase.GetCurrentMethod().Name

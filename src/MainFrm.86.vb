@@ -13,16 +13,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class MainFrm
     Inherits System.Windows.Forms.Form
 
-    <DllImport("user32", CharSet:=CharSet.Ansi, SetLastError:=True, ExactSpelling:=True, EntryPoint:="DestroyIcon")>
-    Private Shared Function DestroyIcon(ByVal hIcon As Long) As Long
-    End Function
-    Private Declare Auto Function SHGetFileInfo Lib "shell32.dll" Alias "SHGetFileInfo" _
-        (ByVal pszPath As String, _
-         ByVal dwFileAttributes As Integer, _
-         ByRef psfi As SHFILEINFO, _
-         ByVal cbFileInfo As Integer, _
-         ByVal uFlags As Integer) _
-         As IntPtr
 
     Private Sub SaveFileTypes(sendfiletypes As String)
         On Error Resume Next

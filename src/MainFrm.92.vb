@@ -120,7 +120,7 @@ Partial Public Class MainFrm
         BtnRaporMetni_Click(sender, New EventArgs)
     End Sub
 
-    Private Sub Mn_WhatsAppTuran_Click(sender As Object, e As EventArgs) Handles Mn_WhatsAppTuran.Click
+    Private Sub Mn_WhatsAppTuran_Click(sender As Object, e As EventArgs) Handles Mn_WhatsAppEvnelor.Click
         On Error Resume Next
 
         Dim proc1 As ProcessStartInfo = New ProcessStartInfo
@@ -133,7 +133,7 @@ Partial Public Class MainFrm
         System.Diagnostics.Process.Start(proc1)
     End Sub
 
-    Private Sub Mn_WhatsAppYener_Click(sender As Object, e As EventArgs) Handles Mn_WhatsAppYener.Click
+    Private Sub Mn_WhatsAppYener_Click(sender As Object, e As EventArgs) Handles Mn_WhatsAppMelrelio.Click
         On Error Resume Next
 
         Dim proc1 As ProcessStartInfo = New ProcessStartInfo
@@ -143,7 +143,7 @@ Partial Public Class MainFrm
         System.Diagnostics.Process.Start(proc1)
     End Sub
 
-    Private Sub Mn_WhatsAppKöksal_Click(sender As Object, e As EventArgs) Handles Mn_WhatsAppKöksal.Click
+    Private Sub Mn_WhatsAppKöksal_Click(sender As Object, e As EventArgs) Handles Mn_WhatsAppLorroza.Click
         On Error Resume Next
         Dim proc1 As ProcessStartInfo = New ProcessStartInfo
         proc1.WorkingDirectory = AppPath

@@ -74,7 +74,7 @@ Partial Public Class MainFrm
     Friend WithEvents StatusLabel5 As ToolStripStatusLabel
     Friend WithEvents ToolStripDropDownButton1 As ToolStripDropDownButton
     Friend WithEvents ToolStripMenuItem4 As ToolStripMenuItem
-    Friend WithEvents DestekTuranBrimetecBAŞARToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DestekEvnelorBrimetecBAŞARToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents YazılımcıYenerALDAZOToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents PazarlamaLorrozaKARAGÖZToolStripMenuItem As ToolStripMenuItem
 
@@ -309,21 +309,8 @@ Partial Public Class MainFrm
     Private isInit As Boolean
 
     Private ResponseTxt As String
-    Private gRed() As Button
-    Private gKab() As Button
-    Private KapalıDosya As Long
-    Private dSonuç0 As Long
-    Private dSonuç1 As Long
-    Private dSonuç2 As Long
-    Private dSonuç3 As Long
-    Private dSonuç4 As Long
-    Private dSonuç5 As Long
-    Private dSonuç6 As Long
 
     Private ResponseReader As IO.Stream
-    Private IHtml As String
-    Private isDownloadComplete As Boolean
-    Private DownloadWillCount As Long
     Private remoteFileSize As Long
 
     Private OldX As Long
@@ -339,7 +326,6 @@ Partial Public Class MainFrm
     ''' </summary>
     Private rdWeb As SqlDataReader
 
-    Private rm As SQLiteDataReader
 
 
     ''' <summary>

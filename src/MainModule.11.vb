@@ -40,5 +40,34 @@ Partial Module MainModule
         Public Bottom As Integer
     End Structure
 
+    Structure POINTAPI
+        Public X As Integer
+        Public Y As Integer
+    End Structure
+
+    Structure RECT
+        Public Left As Integer
+        Public Top As Integer
+        Public Right As Integer
+        Public Bottom As Integer
+    End Structure
+
+    ''' <summary>
+    ''' Shell32's SHFILEINFO, filled by SHGetFileInfo; the string fields are fixed-size buffers.
+    ''' </summary>
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet:=System.Runtime.InteropServices.CharSet.Auto)>
+    Structure SHFILEINFO
+        Public hIcon As IntPtr
+        Public iIcon As Integer
+        Public dwAttributes As Integer
+        <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=260)>
+        Public szDisplayName As String
+        <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=80)>
+        Public szTypeName As String
+    End Structure
+
+    Public Const FILE_ATTRIBUTE_NORMAL As Integer = &H80
+    Public Const WM_SETREDRAW As Integer = &HB
+
 #End Region
 End Module

@@ -174,18 +174,6 @@ Partial Module MainModule
         Return nRnd
     End Function
 
-    Private Const EM_SETCUEBANNER = &H1501
-
-    ''' <summary>
-    ''' EM_SETCUEBANNER expects a Unicode string, so lParam is always marshalled as LPWStr.
-    ''' </summary>
-    <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=System.Runtime.InteropServices.CharSet.Auto)>
-    Private Function SendMessage(ByVal hWnd As IntPtr, ByVal msg As Integer, ByVal wParam As Integer, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal lParam As String) As Integer
-    End Function
-
-    Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As IntPtr, ByVal hWnd2 As IntPtr, ByVal lpsz1 As String, ByVal lpsz2 As String) As IntPtr
-
-    Public Declare Auto Function SendMessage Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal msg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
 
     ''' <summary>
     ''' A ComboBox takes the hint through its inner Edit child; a DropDownList has none, so nothing

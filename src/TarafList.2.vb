@@ -4,13 +4,6 @@ Partial Public Class TarafList
 
 #Region "Click Row Data and Initialize Measure Panel"
     ''' <summary>
-    ''' Widest text of each of the three columns, taken across all rows. W1 holds the name, parents
-    ''' and phones; W2 the role, birth place and date, and the first part of each address; W3 the ID
-    ''' number and the second part of each address.
-    ''' </summary>
-    Private W2 As Long
-    Private W3 As Long
-    ''' <summary>
     ''' Stacks the row panels top to bottom, sizes each row's height to its content and gives all
     ''' rows one shared width. With On Error Resume Next, a statement that throws is skipped and the
     ''' loop carries on.

@@ -16,6 +16,11 @@ Partial Public Class TarafList
     Private m_Row As Panel = Nothing
     Private SelectedColor As Color = ColorTranslator.FromOle(15781808)
     Private NoLoad As Boolean = False
+    ''' <summary>
+    ''' Widest text of each of the three columns, taken across all rows. W1 holds the name, parents
+    ''' and phones; W2 the role, birth place and date, and the first part of each address; W3 the ID
+    ''' number and the second part of each address.
+    ''' </summary>
     Private W1 As Long = 0, W2 As Long = 0, W3 As Long = 0
     Public Event SelectionChange As SelectionChangeEventHandler
     Public Event HoverChange As HoverChangeEventHandler
