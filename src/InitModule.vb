@@ -64,7 +64,7 @@ Partial Module InitModule
     Public telefon_content As String
     Public formudf1 As String
 
-    Public KVKKmetni As String
+    Public KVKKmetni As String = ResourceSet.GetString("KVKKmetni")
 
     ''' <summary>
     ''' Dim makes these fields private to the module. WithEvents lets Handles clauses bind to the

@@ -150,9 +150,8 @@ Partial Public Class MainFrm
                 proc.Kill()
             Next
         End If
-        ' End follows Application.Exit so the process stops even if other loops or handlers are
-        ' still running.
-        Application.Exit()
+        ' End stops the process even if other loops or handlers are still running. (Application.Exit
+        ' here would raise this handler again, and Mono, unlike .NET, does not stop the recursion.)
         End
     End Sub
 

@@ -126,6 +126,8 @@ Partial Public Class MainFrm
     End Sub
     Private Sub MainFrm_Shown(sender As System.Object, e As EventArgs) Handles MyBase.Shown
         On Error Resume Next
+        ' Mono raises Shown before the first Activated, which .NET raises first: the start-up runs here then.
+        MainFrm_Activated(sender, e)
         If File.Exists(AppPath & "\nonew") = False Then
             KVKKFrm.Tag = "MyChanges" 'Kişisel Verileri Koruma Kanunu istediği için - Metin değişirse kullanıcıya tekrar sorulması lazım
             KVKKFrm.ShowDialog()
