@@ -1,0 +1,21 @@
+''' <summary>
+''' Closes the message boxes that an action shows (they are modal), and returns how many it saw
+''' by their captions.
+''' </summary>
+Public Module MessageBoxes
+
+    Public Function Answer(action As Action) As List(Of String)
+        Dim shown As New List(Of String)
+        Using timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If f.GetType.Name.Contains("MessageBox") Then shown.Add(f.Text) : f.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            action()
+        End Using
+        Return shown
+    End Function
+
+End Module
