@@ -630,6 +630,8 @@ ByVal e As System.EventArgs)
                 Row = m_Rows
             Case Keys.Home
                 Row = 1
+            Case Else
+                Exit Sub
         End Select
 
         SelectedRow = Row

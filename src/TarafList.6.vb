@@ -393,6 +393,10 @@ Temizle:
 
                 newRow = 1
 
+            Case Else
+
+                Exit Sub
+
         End Select
 
         With ListObject

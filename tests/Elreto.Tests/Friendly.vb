@@ -12,4 +12,9 @@ Public Module Friendly
                               Nothing, If(TypeOf target Is Type, Nothing, target), args)
     End Function
 
+    ''' <summary>A field or property of the program's own classes that its form keeps privately.</summary>
+    Public Function GetPrivate(target As Object, name As String) As Object
+        Return target.GetType.InvokeMember(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.GetField Or BindingFlags.GetProperty, Nothing, target, Nothing)
+    End Function
+
 End Module

@@ -1,0 +1,238 @@
+Imports System.Data.SQLite
+Imports System.IO
+
+''' <summary>
+''' The main window, started in this process as Sub Main starts it (Show, then its start-up), on a
+''' try database: user 12345678950 within the trial, three cases (an open one with documents and a
+''' request, an overdue one, a cancelled closed one), their parties and a ptt number.
+''' </summary>
+Public Class CaseWindow
+    Implements IDisposable
+
+    Public ReadOnly Frm As MainFrm
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "elreto-cases-" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly Shown As List(Of String)
+    Private ReadOnly Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+
+    Public Shared Function CaseData() As String()
+        Dim now As String = Date.Now.ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        Dim days = Function(n As Integer) Date.Now.AddDays(-n).ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        Dim documents As String = JSonParse("{""tumEvraklar"":{""Gelen Evraklar"":[{""evrakId"":""5001"",""tur"":""Uzlastirma Bürosuna Gönderme Karari"",""evrakTarihi"":""01.12.2026""},{""evrakId"":""5002"",""tur"":""Uzlaştırmacı Görevlendirme-Teslim Tutanağı"",""evrakTarihi"":""05.12.2026""}]},""son20Evrak"":[]}")
+        Dim dosya As String = "insert into Dosya (tcme,dosyaId,esasNo,birimAdi,dosyaDurumu,uzlastirmaciDosyaDurumu,gorevlendirmeTarihi,gorevlendirmeSuresi,sorusturmaNo,suç,savcı,evrakQueryId,evrakResponse) values ('12345678950',"
+        Dim taraf As String = "insert into Taraf (tcme,dosyaId,guncelKisiKurumNo,tcNo,adi,soyadi,kisiKurumAdi,tarafSifati,bilgi,adres,telefon) values ('12345678950',"
+        Return {
+            "insert into kod (kod,ilkzaman,zaman) values ('384951','" & now & "','" & now & "')",
+            "insert into TC (tcme,isim,sicil,son,showalert) values ('12345678950','AYŞE YILMAZ','U-1234',1,0)",
+            dosya & "'100001','2026/501 UZL','Ankara Uzlaştırma Bürosu','AÇIK','Görevlendirildi','" & days(10) & "','30','2026/1234','Hırsızlık','AHMET KAYA','100001','" & documents.Replace("'", "<apos>") & "')",
+            dosya & "'100002','2026/502 UZL','Ankara Uzlaştırma Bürosu','AÇIK','Görevlendirildi','" & days(40) & "','30','2026/2222','Tehdit','AHMET KAYA','100002','')",
+            dosya & "'100003','2026/503 UZL','Ankara Uzlaştırma Bürosu','KAPALI','İptal Edildi','" & days(50) & "','30','2026/3333','Hakaret','AHMET KAYA','100003','')",
+            taraf & "'100001','9001','11111111111','MEHMET','DEMİR','MEHMET DEMİR','Şüpheli','Baba adı: HASAN Ana adı: ELİF','Kadıköy/İstanbul<#>Moda Cad. No:5','05551112233')",
+            taraf & "'100001','9002','22222222222','ZEYNEP','ÇELİK','ZEYNEP ÇELİK','Mağdur','Bilgi yok','Çankaya/Ankara<#>Atatürk Cad. No:1','05554445566')",
+            taraf & "'100002','9003','33333333333','ALİ','ŞAHİN','ALİ ŞAHİN','Şüpheli','Bilgi yok','Kadıköy/İstanbul<#>Moda Cad. No:5','05551112233')",
+            taraf & "'100003','9005','55555555555','CAN','ÖZ','CAN ÖZ','Şüpheli','Bilgi yok','Kadıköy/İstanbul<#>Moda Cad. No:5','05551112233')",
+            "insert into Talep (tcme,dosyaId,ggEvrakId,talepevrak) values ('12345678950','100001','7001','talepTuru=1<^>talepTarihi=08.12.2026<^>ggEvrakId=7001')",
+            "insert into ptt (eid,takipno) values ('5002','1234567890123')"}
+    End Function
+
+    Public Sub New()
+        Directory.CreateDirectory(Folder)
+        File.WriteAllBytes(Path.Combine(Folder, "Elreto.db"), AppRun.SeedWith(CaseData()))
+        File.WriteAllText(Path.Combine(Folder, "kvkk"), "YES")
+        File.WriteAllText(Path.Combine(Folder, "nonew"), "")
+        AppPath = Folder
+        ' The program's dates are dd.MM.yyyy; the README starts it under tr-TR.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
+        Frm = Global.Elreto.My.MyProject.Forms.MainFrm
+        Shown = MessageBoxes.Answer(Sub()
+                                        Frm.Show()
+                                        Dim until As Date = Now.AddMinutes(2)
+                                        Do While Cases.Rows < 3 And Now < until
+                                            Application.DoEvents()
+                                        Loop
+                                    End Sub)
+    End Sub
+
+    Public ReadOnly Property Cases As DosyaList
+        Get
+            Return GetPrivate(Frm, "DosyaList")
+        End Get
+    End Property
+
+    Public ReadOnly Property Parties As TarafList
+        Get
+            Return GetPrivate(Frm, "TarafList")
+        End Get
+    End Property
+
+    ''' <summary>A value from the program's own open database.</summary>
+    Public Function Db(sql As String) As String
+        Using cmd As New SQLiteCommand(sql, Connection)
+            Return Convert.ToString(cmd.ExecuteScalar())
+        End Using
+    End Function
+
+    ''' <summary>Selects a case in the list as a click does.</summary>
+    Public Sub SelectCase(dosyaId As String)
+        For i As Integer = 0 To Cases.ListObject.Rows.Count - 1
+            If Cases.ListObject.Rows(i).Cells("dosyaId").Value.ToString = dosyaId Then Cases.SelectedRow = i + 1
+        Next
+        Application.DoEvents()
+    End Sub
+
+    Public Sub SelectParty(guncelKisiKurumNo As String)
+        For i As Integer = 0 To Parties.ListObject.Rows.Count - 1
+            If Parties.ListObject.Rows(i).Cells("guncelKisiKurumNo").Value.ToString = guncelKisiKurumNo Then Parties.SelectedRow = i + 1
+        Next
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Leaving a Genel field: the form's LostFocus handlers call CheckChanges.</summary>
+    Public Sub LeaveGenel()
+        CallPrivate(Frm, "CheckChanges", CLng(Cases.SelectedRow))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' MainFrm's FormClosing ends the process: the window stays open, hidden.
+        Frm.Hide()
+        Threading.Thread.CurrentThread.CurrentCulture = Culture
+    End Sub
+End Class
+
+Public Class CaseTests
+    Implements IClassFixture(Of CaseWindow)
+
+    Private ReadOnly W As CaseWindow
+
+    Public Sub New(window As CaseWindow)
+        W = window
+    End Sub
+
+    <Fact>
+    Public Sub CaseList_ShowsTheUsersCases_AndReloadsFromTheDatabase()
+        Assert.Empty(W.Shown)
+        Assert.Equal(3L, W.Cases.Rows)
+        W.Db("insert into Dosya (tcme,dosyaId,esasNo,dosyaDurumu) values ('12345678950','100009','2026/509 UZL','AÇIK')")
+        W.Frm.Mn_DosyaRefresh.PerformClick()
+        Assert.Equal(4L, W.Cases.Rows)
+        W.Db("delete from Dosya where dosyaId='100009'")
+        W.Frm.Mn_DosyaRefresh.PerformClick()
+        Assert.Equal(3L, W.Cases.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub SelectingACase_FillsGenelAndItsParties_AndLeavingAFieldSavesOnlyWhatChanged()
+        W.SelectCase("100002")
+        Assert.Equal("Tehdit", W.Frm.txtSuç.Text)
+        Assert.Equal("ALİ ŞAHİN", W.Parties.ListObject.Rows(0).Cells("kisiKurumAdi").Value)
+        ' A value the window does not show: an update of every field would overwrite it.
+        W.Db("update Dosya set suç='Tehdit ve hakaret' where dosyaId='100002'")
+        W.Frm.txtMahkeme.Text = "Ankara 5. Asliye Ceza"
+        W.LeaveGenel()
+        Assert.Equal("Ankara 5. Asliye Ceza", W.Db("select mahkeme from Dosya where dosyaId='100002'"))
+        Assert.Equal("Tehdit ve hakaret", W.Db("select suç from Dosya where dosyaId='100002'"))
+    End Sub
+
+    <Fact>
+    Public Sub ANewProsecutor_GoesIntoSavcılarAndTheList()
+        W.SelectCase("100001")
+        W.Frm.txtSavcı.Text = "MEHMET ÖZ"
+        W.LeaveGenel()
+        Assert.Equal("MEHMET ÖZ", W.Db("select savcı from Dosya where dosyaId='100001'"))
+        Assert.Equal("1", W.Db("select count(*) from Savcılar where tcme='12345678950' and savcı='MEHMET ÖZ'"))
+        Assert.Contains("MEHMET ÖZ", W.Frm.txtSavcı.Items.Cast(Of Object).Select(Function(o) o.ToString))
+    End Sub
+
+    <Fact>
+    Public Sub AClosedCase_StaysReadOnly_AndAnOpenOneIsEditable()
+        W.SelectCase("100003")
+        Assert.True(W.Frm.txtMahkeme.ReadOnly)
+        Assert.False(W.Frm.txtSavcı.Enabled)
+        W.SelectCase("100001")
+        Assert.False(W.Frm.txtMahkeme.ReadOnly)
+        Assert.True(W.Frm.txtSavcı.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub RemovingACancelledCase_DeletesItsRows_AndTheItemIsOffForOtherCases()
+        W.Db("insert into Dosya (tcme,dosyaId,esasNo,dosyaDurumu,uzlastirmaciDosyaDurumu) values ('12345678950','100004','2026/504 UZL','KAPALI','İptal Edildi')")
+        W.Db("insert into Taraf (tcme,dosyaId,guncelKisiKurumNo,soyadi) values ('12345678950','100004','9009','KAYA')")
+        W.Frm.Mn_DosyaRefresh.PerformClick()
+        W.SelectCase("100002")
+        CallPrivate(W.Frm, "DosyaList_RowMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0), CLng(W.Cases.SelectedRow))
+        W.Frm.DosyaMenu.Close()
+        Assert.False(W.Frm.Mn_DosyaRemove.Enabled)
+
+        W.SelectCase("100004")
+        CallPrivate(W.Frm, "DosyaList_RowMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0), CLng(W.Cases.SelectedRow))
+        W.Frm.DosyaMenu.Close()
+        Assert.True(W.Frm.Mn_DosyaRemove.Enabled)
+        W.Frm.Mn_DosyaRemove.PerformClick()
+        Assert.Equal("0", W.Db("select (select count(*) from Dosya where dosyaId='100004') + (select count(*) from Taraf where dosyaId='100004')"))
+        Assert.Equal("1", W.Db("select count(*) from Dosya where dosyaId='100002'"))
+        Assert.Equal(3L, W.Cases.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub PartyInput_SavesParentsAndBirth_AndAddsAPhone()
+        W.SelectCase("100001")
+        W.SelectParty("9002")
+        W.Frm.Mn_TarafInput.PerformClick()
+        Assert.True(W.Frm.PanelInput.Visible)
+        W.Frm.txtBaba.Text = "HASAN"
+        W.Frm.txtAna.Text = "AYSE"
+        W.Frm.txtDYeri.Text = "ANKARA"
+        W.Frm.txtDTarihi.Text = "01011990"
+        W.Frm.txtYeniTel.Text = "5321234567"
+        W.Frm.BtnTelAdresEkle.PerformClick()
+        W.Frm.btnInputSave.PerformClick()
+        Assert.Equal("HASAN|AYSE|ANKARA|01.01.1990", W.Db("select baba||'|'||ana||'|'||doğumyeri||'|'||doğumtarihi from Taraf where dosyaId='100001' and guncelKisiKurumNo='9002'"))
+        Assert.Contains("532 123 4567", W.Db("select telefonyeni from Taraf where dosyaId='100001' and guncelKisiKurumNo='9002'"))
+    End Sub
+
+    <Fact>
+    Public Sub InfoPane_SetsTheSelectedTextAsTheFather()
+        W.SelectCase("100001")
+        W.SelectParty("9001")
+        Dim at As Integer = W.Frm.TxtBilgi.Text.IndexOf("HASAN")
+        Assert.True(at >= 0)
+        W.Frm.TxtBilgi.Select(at, 5)
+        W.Frm.Mn_BilgiBaba.PerformClick()
+        Assert.Equal("HASAN", W.Db("select baba from Taraf where dosyaId='100001' and guncelKisiKurumNo='9001'"))
+    End Sub
+
+    <Fact>
+    Public Sub Evraklar_BuildsTheTreeFromTheStoredDocuments_AndShowsTheirPttNumber()
+        W.SelectCase("100001")
+        W.Frm.TabDetay.SelectedTab = W.Frm.TabDetay.TabPages("Evraklar")
+        CallPrivate(W.Frm, "AddEvrakData", "12345678950", "100001")
+        Dim group As TreeNode = W.Frm.EvrakTree.Nodes("Dosyadaki Tüm Evraklar")
+        Assert.NotNull(group)
+        Dim docs As TreeNodeCollection = group.Nodes(0).Nodes
+        Assert.Equal("Gelen Evraklar", group.Nodes(0).Text)
+        Assert.Equal({"Uzlastirma Bürosuna Gönderme Karari", "Uzlaştırmacı Görevlendirme-Teslim Tutanağı"}, docs.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
+        W.Frm.EvrakTree.SelectedNode = docs(1)
+        Application.DoEvents()
+        Assert.Contains(W.Frm.PanelEvrakDetay.Controls.OfType(Of TextBox).Where(Function(t) t.Visible), Function(t) t.Text = "1234567890123")
+    End Sub
+
+    <Fact>
+    Public Sub Talep_ShowsTheRequestsWithTheirCodesTranslated()
+        W.SelectCase("100001")
+        CallPrivate(W.Frm, "AddTalepData", "12345678950", "100001")
+        Assert.Equal(1, W.Frm.TalepList.Rows.Count - If(W.Frm.TalepList.AllowUserToAddRows, 1, 0))
+        Assert.Equal("Ek Süre Talep Dilekçesi", W.Frm.TalepList.Rows(0).Cells("talepTuru").Value)
+    End Sub
+
+    <Fact>
+    Public Sub KeysOtherThanTheArrows_KeepTheSelectedCaseAndParty()
+        W.SelectCase("100002")
+        Dim row As Long = W.Cases.SelectedRow
+        CallPrivate(W.Cases, "DosyaList_PreviewKeyDown", W.Cases, New PreviewKeyDownEventArgs(Keys.Escape))
+        CallPrivate(W.Parties, "TarafList_PreviewKeyDown", W.Parties, New PreviewKeyDownEventArgs(Keys.F5))
+        Assert.Equal(row, W.Cases.SelectedRow)
+        Assert.Equal(1L, W.Parties.SelectedRow)
+        CallPrivate(W.Cases, "DosyaList_PreviewKeyDown", W.Cases, New PreviewKeyDownEventArgs(Keys.Home))
+        Assert.Equal(1L, W.Cases.SelectedRow)
+    End Sub
+
+End Class
