@@ -27,7 +27,7 @@ Partial Public Class MainFrm
 
         ' Columns are built only when the grid has none, so later calls keep the layout and
         ' refresh only the rows.
-        If ReddiyatList.Columns.GetColumnCount(DataGridViewElementStates.None) <= 0 Then
+        If ReddiyatList.Columns.Count <= 0 Then
 
             ReddiyatList.Rows.Clear()
             ReddiyatList.Columns.Clear()
@@ -197,7 +197,7 @@ Partial Public Class MainFrm
 
         ' The previous call left its totals row last, and removing it lets the earlier data rows
         ' be reused in place below.
-        ReddiyatList.Rows.RemoveAt(ReddiyatList.Rows.GetLastRow(DataGridViewElementStates.None))
+        ReddiyatList.Rows.RemoveAt(ReddiyatList.Rows.Count - 1)
 
         Dim Masraf As Single = 0
         Dim Ucret As Single = 0
@@ -252,7 +252,7 @@ Partial Public Class MainFrm
                 ' row is added only when the grid has fewer rows than records read so far.
                 If ReddiyatList.Rows.Count < MailNumber Then
                     ReddiyatList.Rows.Add(1)
-                    row = ReddiyatList.Rows(ReddiyatList.Rows.GetLastRow(DataGridViewElementStates.None))
+                    row = ReddiyatList.Rows(ReddiyatList.Rows.Count - 1)
                 Else
                     row = ReddiyatList.Rows(MailNumber - 1)
                 End If
@@ -308,7 +308,7 @@ Partial Public Class MainFrm
         ' the loop below removes row 4, leaving 4 rows.
         If ReddiyatList.Rows.Count <= MailNumber Then
             ReddiyatList.Rows.Add(1)
-            row = ReddiyatList.Rows(ReddiyatList.Rows.GetLastRow(DataGridViewElementStates.None))
+            row = ReddiyatList.Rows(ReddiyatList.Rows.Count - 1)
         Else
             ' This row held data from the previous fill, so its cells are blanked before the
             ' totals are written.

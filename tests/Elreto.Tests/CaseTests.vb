@@ -235,4 +235,15 @@ Public Class CaseTests
         Assert.Equal(1L, W.Cases.SelectedRow)
     End Sub
 
+    <Fact>
+    Public Sub Reddiyatlarım_ListsThePaymentsWithTheirTotal()
+        W.Db("insert into Reddiyat (tcme,dosyaNo,birimAdi,masraf,ucret,toplamMiktar,yatirilanMiktar,gelirVergisi,damgaVergisi,ggEvrakId) values ('12345678950','2026/401 UZL','Ankara','100','1500','1600','1400','150','50','8001'), ('12345678950','2026/402 UZL','Ankara','20','300','320','280','30','10','8002')")
+        CallPrivate(W.Frm, "AddReddiyatData", "12345678950")
+        Dim grid As DataGridView = W.Frm.ReddiyatList
+        Assert.Equal(3, grid.Rows.Count)
+        Assert.Equal("2026/402 UZL", grid.Rows(0).Cells("Reddiyat_dosyaNo").Value)
+        Assert.Equal("TOPLAM :", grid.Rows(2).Cells("Reddiyat_birimAdi").Value)
+        Assert.Equal(1800.0F.ToString("N"), grid.Rows(2).Cells("Reddiyat_ucret").Value)
+    End Sub
+
 End Class
