@@ -492,11 +492,11 @@ Public Class DosyaList
                         For Each Part As String In varVal1D
                             ' In ModeDemo each name on a multi-line value is drawn as one letter
                             ' padded with dashes to the field's length.
-                            varIDDemo = varIDDemo & IIf(varIDDemo <> "", vbCrLf, "") & IIf(ModeDemo, (Strings.Left(Split(Part, ",")(0), 1).PadRight(Len(Split(Part, ",")(0)), "-"c) & " " & Strings.Left(Split(Part, ",")(0), 1).PadRight(Len(Split(Part, ",")(1)), "-"c)),
+                            varIDDemo = varIDDemo & IIf(varIDDemo <> "", vbCrLf, "") & IIf(ModeDemo, (Strings.Left(Split(Part, ",")(0), 1).PadRight(Len(Split(Part, ",")(0)), "-"c) & " " & Strings.Left(Split(Part, ",")(1), 1).PadRight(Len(Split(Part, ",")(1)), "-"c)),
                                Split(Part, ",")(0) & " " & Split(Part, ",")(1)) & " (" & Split(Part, ",")(2) & ")"
                         Next
                     Else
-                        varIDDemo = varIDDemo & IIf(varIDDemo <> "", vbCrLf, "") & Split(varVal, ",")(0) & " " & Split(varVal, ",")(1) & " (" & Split(varVal, ",")(2) & ")"
+                        varIDDemo = varIDDemo & IIf(varIDDemo <> "", vbCrLf, "") & IIf(ModeDemo, Strings.Left(Split(varVal, ",")(0), 1).PadRight(Len(Split(varVal, ",")(0)), "-"c) & " " & Strings.Left(Split(varVal, ",")(1), 1).PadRight(Len(Split(varVal, ",")(1)), "-"c), Split(varVal, ",")(0) & " " & Split(varVal, ",")(1)) & " (" & Split(varVal, ",")(2) & ")"
                     End If
                     varVal = varIDDemo
                     TextRenderer.DrawText(e.Graphics, varVal, gFont, New Rectangle(914, 9, 232, ListRow(Row).Height - 6), Color.Black, sFormat)

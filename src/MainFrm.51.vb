@@ -54,11 +54,11 @@ Partial Public Class MainFrm
                     ' In ModeDemo each name keeps its length but is shown as one letter padded
                     ' with dashes, e.g. "Ali" becomes "A--". A line with fewer than three fields
                     ' fails here and is skipped, but i still increases.
-                    nBilgi &= IIf(nBilgi <> "", Chr(13) & Chr(10), "") & i & " - " & IIf(ModeDemo, Strings.Left(Split(Str, ",")(0), 1).PadRight(Len(Split(Str, ",")(0)), "-") & " " & Strings.Left(Split(Str, ",")(0), 1).PadRight(Len(Split(Str, ",")(1)), "-"), Split(Str, ",")(0) & " " & Split(Str, ",")(1)) & " (" & Split(Str, ",")(2) & ")"
+                    nBilgi &= IIf(nBilgi <> "", Chr(13) & Chr(10), "") & i & " - " & IIf(ModeDemo, Strings.Left(Split(Str, ",")(0), 1).PadRight(Len(Split(Str, ",")(0)), "-") & " " & Strings.Left(Split(Str, ",")(1), 1).PadRight(Len(Split(Str, ",")(1)), "-"), Split(Str, ",")(0) & " " & Split(Str, ",")(1)) & " (" & Split(Str, ",")(2) & ")"
                     i += 1
                 Next
             Else
-                nBilgi &= IIf(nBilgi <> "", Chr(13) & Chr(10), "") & 1 & " - " & Split(Bilgi, ",")(0) & " " & Split(Bilgi, ",")(1) & " (" & Split(Bilgi, ",")(2) & ")"
+                nBilgi &= IIf(nBilgi <> "", Chr(13) & Chr(10), "") & 1 & " - " & IIf(ModeDemo, Strings.Left(Split(Bilgi, ",")(0), 1).PadRight(Len(Split(Bilgi, ",")(0)), "-") & " " & Strings.Left(Split(Bilgi, ",")(1), 1).PadRight(Len(Split(Bilgi, ",")(1)), "-"), Split(Bilgi, ",")(0) & " " & Split(Bilgi, ",")(1)) & " (" & Split(Bilgi, ",")(2) & ")"
             End If
             Me.DosyaList.RowToolTip(lRow) = nBilgi
         End If

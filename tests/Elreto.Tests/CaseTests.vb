@@ -246,4 +246,28 @@ Public Class CaseTests
         Assert.Equal(1800.0F.ToString("N"), grid.Rows(2).Cells("Reddiyat_ucret").Value)
     End Sub
 
+    <Fact>
+    Public Sub HoverTooltip_ListsTheParties_MaskedInDemoMode()
+        W.Db("update Dosya set taraflar='MEHMET,DEMİR,Şüpheli,false' || char(13) || char(10) || 'ZEYNEP,ÇELİK,Mağdur,false' where dosyaId='100001'")
+        W.Db("update Dosya set taraflar='ALİ,ŞAHİN,Şüpheli,false' where dosyaId='100002'")
+        W.Frm.Mn_DosyaRefresh.PerformClick()
+        Dim tooltip = Function(dosyaId As String) As String
+                          For i As Integer = 1 To CInt(W.Cases.Rows)
+                              If W.Cases.ListObject.Rows(i - 1).Cells("dosyaId").Value.ToString = dosyaId Then
+                                  CallPrivate(W.Frm, "DosyaList_RowMouseEnter", CLng(i))
+                                  Return W.Cases.RowToolTip(i)
+                              End If
+                          Next
+                          Return Nothing
+                      End Function
+        Assert.Equal("1 - MEHMET DEMİR (Şüpheli)" & vbCrLf & "2 - ZEYNEP ÇELİK (Mağdur)", tooltip("100001"))
+        ModeDemo = True
+        Try
+            Assert.Equal("1 - M----- D---- (Şüpheli)" & vbCrLf & "2 - Z----- Ç---- (Mağdur)", tooltip("100001"))
+            Assert.Equal("1 - A-- Ş---- (Şüpheli)", tooltip("100002"))
+        Finally
+            ModeDemo = False
+        End Try
+    End Sub
+
 End Class
