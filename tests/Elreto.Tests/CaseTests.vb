@@ -270,4 +270,21 @@ Public Class CaseTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RemovingDownloadedDocuments_DeletesBothFolders_OnlyWhenConfirmed()
+        W.SelectCase("100001")
+        Dim folder As String = W.Frm.MyDocumentsPath & "\2026-501 UZL"
+        IO.Directory.CreateDirectory(folder & "\Dosyadaki Tüm Evraklar")
+        IO.Directory.CreateDirectory(folder & "\Son Eklenen 20 Evrak")
+        CallPrivate(W.Frm, "DosyaList_RowMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0), CLng(W.Cases.SelectedRow))
+        W.Frm.DosyaMenu.Close()
+        Assert.True(W.Frm.Mn_DosyaClear.Enabled)
+        Assert.Single(MessageBoxes.Answer(Sub() W.Frm.Mn_DosyaClear.PerformClick(), DialogResult.No))
+        Assert.True(IO.Directory.Exists(folder & "\Son Eklenen 20 Evrak"))
+        Assert.Single(MessageBoxes.Answer(Sub() W.Frm.Mn_DosyaClear.PerformClick(), DialogResult.Yes))
+        Assert.False(IO.Directory.Exists(folder & "\Dosyadaki Tüm Evraklar"))
+        Assert.False(IO.Directory.Exists(folder & "\Son Eklenen 20 Evrak"))
+        Assert.True(IO.Directory.Exists(folder))
+    End Sub
+
 End Class
