@@ -287,4 +287,21 @@ Public Class CaseTests
         Assert.True(IO.Directory.Exists(folder))
     End Sub
 
+    <Fact>
+    Public Sub ALawyerLinkedToAParty_IsSavedAndRemoved()
+        W.SelectCase("100001")
+        W.SelectParty("9001")
+        W.Frm.Mn_TarafVekilSeç.PerformClick()
+        Assert.True(W.Frm.Panel7.Visible)
+        W.Frm.txtEkAd.Text = "Av. Deniz Ak"
+        W.Frm.txtEkTC.Text = "66666666666"
+        W.Frm.Button7.PerformClick()
+        Assert.StartsWith("AV. DENİZ AK<#>66666666666<#>", W.Db("select vekil from Taraf where dosyaId='100001' and guncelKisiKurumNo='9001'"))
+        W.SelectParty("9001")
+        W.Frm.Mn_TarafVekilSeç.PerformClick()
+        W.Frm.Button3.PerformClick()
+        Assert.Equal("", W.Db("select vekil from Taraf where dosyaId='100001' and guncelKisiKurumNo='9001'"))
+        Assert.False(W.Frm.Panel7.Visible)
+    End Sub
+
 End Class
