@@ -370,6 +370,12 @@ Partial Public Class MainFrm
         ' A NODATA or CANCEL reply, or a cancelled load, stops before the tab is switched.
         If ResponseTxt.ToString.Trim = "NODATA" Or ResponseTxt.ToString.Trim = "CANCEL" Then Exit Sub
         If bCancelLoad Then Exit Sub
+        ' The incoming cases that CheckGelen left on the button are listed under it, each with its
+        ' Ret and Kabul buttons, right-aligned with it as CheckGelen places it.
+        GelenlerPanel()
+        PanelGelen.Left = BtnGelen.Right - PanelGelen.Width
+        PanelGelen.BringToFront()
+        PanelGelen.Visible = True
         ' The browser tab is selected before navigating so the page loads where the user can see
         ' it.
         TabMain.SelectedTab = TabMain.TabPages("PanelChrome")

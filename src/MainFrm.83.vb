@@ -266,8 +266,8 @@ Partial Public Class MainFrm
         Using tsk As Task = Task.Run(Sub()
                                          Thread.BeginCriticalRegion()
                                          ' Loads the address in TxtURL, which the first phase has
-                                         ' not updated from the driver.
-                                         Answer = driver.LoadHTML(TxtURL.Text).Body.InnerHtml()
+                                         ' not updated from the driver. LoadHTML gives the text.
+                                         Answer = driver.LoadHTML(TxtURL.Text)
                                          Thread.EndCriticalRegion()
                                      End Sub)
             If CurCtrl Is Nothing = False Then CurCtrl.Focus()

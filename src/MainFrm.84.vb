@@ -16,8 +16,9 @@ Partial Public Class MainFrm
 	''' Runs one browser command given as a "~"-separated string of six fields: locator kind,
 	''' locator key, property, type, method and value. For example, "Id ~ user ~ Text ~ GET ~ ~"
 	''' reads the Text of the element whose id is "user". With fewer than six fields, the Split
-	''' indexing throws before any timers are stopped. The function returns the value read, "CANCEL"
-	''' when a wait is abandoned, "JSESSIONID" when the cookie appears, or Nothing.
+	''' indexing throws before any timers are stopped. The function returns the value read, "" when
+	''' an action is done, "CANCEL" when a wait is abandoned, "JSESSIONID" when the cookie appears, or
+	''' Nothing.
 	''' </summary>
 	Private Function Chrome_Element(ByVal cURL As String, Optional ByVal cCheckCookies As Boolean = False) As Object
 
@@ -226,7 +227,7 @@ Partial Public Class MainFrm
 					' Cancel wins over completion. If a flag is set or Chrome is gone when the
 					' loop ends, any result the task produced is dropped and "CANCEL" is returned.
 					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t.ThreadState = 0 Then
+						If t IsNot Nothing AndAlso t.ThreadState = 0 Then
 							t.Abort()
 						End If
 						Chrome_Cancel()
@@ -362,7 +363,7 @@ Partial Public Class MainFrm
 						End If
 					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
 					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t.ThreadState = 0 Then
+						If t IsNot Nothing AndAlso t.ThreadState = 0 Then
 							t.Abort()
 						End If
 						Chrome_Cancel()
@@ -388,7 +389,7 @@ Partial Public Class MainFrm
 						Application.DoEvents()
 					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
 					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t.ThreadState = 0 Then
+						If t IsNot Nothing AndAlso t.ThreadState = 0 Then
 							t.Abort()
 						End If
 						Chrome_Cancel()
@@ -405,8 +406,9 @@ Partial Public Class MainFrm
 							 IIf(cFuncName <> "", ")", ""), "")
 				End If
 
-				' The ACTION branch never assigns r, so a completed action returns Nothing.
-				Return r
+				' A completed action restarts the timers and returns "", which callers take as done.
+				StartTimers(cStartTimers)
+				Return ""
 
 			' Any other type only restarts the timers and falls through to return Nothing.
 			Case Else

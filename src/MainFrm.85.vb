@@ -90,6 +90,8 @@ Partial Public Class MainFrm
             mName = ""
             WriteLog(Err, mName & IIf(mName <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod().Name & IIf(mName <> "", ")", ""), "")
         End If
+        ' The portal saves a document as evrak_<evrakId>, the id that Url asks for.
+        sEvrakUUid = System.Web.HttpUtility.ParseQueryString(New Uri(Url).Query)("evrakId")
         Chrome_Download_GetEvrakID = sEvrakUUid
         StartTimers(TimerState)
         Exit Function
@@ -166,9 +168,12 @@ Partial Public Class MainFrm
                                                                        End Try
                                                                        Return elem
                                                                    End Function)
-                                           ' Later driver lookups run inside this iframe until the
-                                           ' driver is switched back.
+                                           ' The document is asked for inside the viewer's iframe, so
+                                           ' the portal page stays and Chrome saves the file in
+                                           ' DownloadPath; then lookups go back to the page.
                                            driver.SwitchTo().Frame(ele)
+                                           driver.ExecuteScript("window.location.href = arguments[0];", cURL)
+                                           driver.SwitchTo().DefaultContent()
 
                                        End If
 
