@@ -551,7 +551,7 @@ devam:
                         Me.txtGönderenSavcı.AccessibleDescription = Me.txtGönderenSavcı.Text
                     End If
                 Else
-                    Me.DosyaList.ListObject.Rows(dIndex).Cells("savcı").Value = gönderensavcı1
+                    Me.DosyaList.ListObject.Rows(dIndex).Cells("gönderensavcı").Value = gönderensavcı1
                     Dim Sqlt As New SQLite.SQLiteCommand
                     Sqlt.Connection = Connection
                     Sqlt.CommandType = CommandType.Text

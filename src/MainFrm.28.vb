@@ -61,8 +61,8 @@ Partial Public Class MainFrm
             ResponseTxt = ""
             GetDataFromWeb(GetDataType.TümDosyalar, "", "", "")
             ' ResponseTxt is cleared before the call so a previous response is never parsed again.
-            ' NODATA or CANCEL here jumps to endDosya with an empty list, so every case is then
-            ' marked KAPALI.
+            ' NODATA or CANCEL here jumps to endDosya with an empty list; after NODATA every case is
+            ' then marked KAPALI.
             If ResponseTxt.ToString.Trim = "NODATA" Or ResponseTxt.ToString.Trim = "CANCEL" Then
                 GoTo endDosya
             End If
@@ -645,13 +645,12 @@ endDosya:
                     MsgBox("Veriler yüklenirken bir hata oluştu." & vbNewLine & vbNewLine & Err.Description, MsgBoxStyle.OkOnly, "Elreto Uzlaştırmacı Uygulaması")
                 End If
             End Using
-        Else
+        ElseIf isConnected AndAlso IsI AndAlso Trim(ResponseTxt) <> "CANCEL" AndAlso Not bCancelLoad Then
             Dim tmpComm As New SQLiteCommand
             tmpComm.Connection = Connection
             tmpComm.CommandType = CommandType.Text
-            ' This branch also runs whenever the open-cases download did not finish: not
-            ' connected, NODATA, CANCEL, or a cancel request. In each of those cases every row in
-            ' Dosya, for every tcme, is set to KAPALI.
+            ' The portal sent no open case (NODATA), so every row in Dosya, for every tcme, is set
+            ' to KAPALI. Without a connection, or after a cancel, the cases are left as they are.
             tmpComm.CommandText = "update Dosya set dosyaDurumu='KAPALI'"
             Using updateCommand As SQLiteCommand = tmpComm
                 Dim sQuerySer As String = ""

@@ -247,10 +247,10 @@ Partial Public Class MainFrm
         Command.CommandType = CommandType.Text
 
         Command.CommandText = "update TC set aktif=@aktif, tarih=@tarih where tcme=@tcme"
-        ' The displayed combo text is stored, not the index. The date column receives the full
-        ' description, including the remaining-time suffix.
+        ' The displayed combo text is stored, not the index, and the date without the remaining
+        ' time, which AddDurumData works out again from it.
         Command.Parameters.AddWithValue("@aktif", cmbDurum.Text)
-        Command.Parameters.AddWithValue("@tarih", cmbDurum.AccessibleDescription)
+        Command.Parameters.AddWithValue("@tarih", x)
         Command.Parameters.AddWithValue("@tcme", gTC)
 
         Err.Clear()

@@ -118,7 +118,7 @@ Partial Public Class MainFrm
                 ' The insert is tried first. If it raises an error, the row is taken as existing
                 ' and updated with the same parameters, keyed on tcme, dosyaId and
                 ' guncelKisiKurumNo.
-                Command.CommandText = "insert into Taraf (tcme, ilkKisiKurumNo, guncelKisiKurumNo, dosyaId, tcNo, adi, soyadi, kisiKurumAdi, tarafSifati, kisiMiKurumMu) values (@tcme, @ilkKisiKurumNo, @guncelKisiKurumNo, @tcNo, @tcNoKurum, @adi, @soyadi, @kisiKurumAdi, @tarafSifati, @kisiMiKurumMu)"
+                Command.CommandText = "insert into Taraf (tcme, ilkKisiKurumNo, guncelKisiKurumNo, dosyaId, tcNo, adi, soyadi, kisiKurumAdi, tarafSifati, kisiMiKurumMu) values (@tcme, @ilkKisiKurumNo, @guncelKisiKurumNo, @dosyaId, @tcNoKurum, @adi, @soyadi, @kisiKurumAdi, @tarafSifati, @kisiMiKurumMu)"
                 Command.Parameters.AddWithValue("@tcme", gTC)
                 Command.Parameters.AddWithValue("@dosyaId", gDosyaID)
                 Command.Parameters.AddWithValue("@ilkKisiKurumNo", ilkKisiKurumNo)

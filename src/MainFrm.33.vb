@@ -81,7 +81,7 @@ Partial Public Class MainFrm
         Dim tarSaat As String = CDate(girisTarihiStr).Hour.ToString.PadLeft(2, "0")
         Dim tarDakika As String = CDate(girisTarihiStr).Minute.ToString.PadLeft(2, "0")
         Dim tarSaniye As String = CDate(girisTarihiStr).Second.ToString.PadLeft(2, "0")
-        Dim girisTarihi = 0
+        Dim girisTarihi = ""
         ' Day 5 and month 3 give "05.03." followed by the four-digit year.
         girisTarihi = tarYil & "." & tarAy & "." & tarGun
         Dim TumVeri = ""
