@@ -69,7 +69,7 @@ Partial Public Class MainFrm
                             Return
                         End If
                         '-- get data
-                        If CDate(rdElreto(i, "lisanszaman")) > CDate(LisansZaman) Then
+                        If TrDate(rdElreto(i, "lisanszaman")) > TrDate(LisansZaman) Then
                             LisansZaman = rdElreto(i, "lisanszaman")
                         End If
                     Next
@@ -276,6 +276,8 @@ Partial Public Class MainFrm
             Loop
         End If
         MyToolTip.SetToolTip(LblKod, "Kodu kopyalamak için Ctrl + C tuşlarını kullanabilirsiniz.")
+        ' Mono gives a TextBox its own edit menu ahead of ContextMenuStrip; without it KodMenu opens.
+        LblKod.ContextMenu = Nothing
         If MainModule.Kodum <> "" Then
             LblKod.Text = MainModule.Kodum
             LblLisans.Text = IIf(Lisans = True, "(Lisans " & LisansZaman & ")", "(Satın Al)")
@@ -372,8 +374,8 @@ Partial Public Class MainFrm
                     If buzaman = "" Then
                         buzaman = Now().Day.ToString.PadLeft(2, "0") & "." & Now().Month.ToString.PadLeft(2, "0") & "." & Now().Year.ToString & " " & Now().Hour.ToString.PadLeft(2, "0") & ":" & Now().Minute.ToString.PadLeft(2, "0") & ":" & Now().Second.ToString.PadLeft(2, "0")
                     End If
-                    bTmp = ReplaceStr(z, CDate(z).Year.ToString.Trim, CInt(CDate(z).Year + 1).ToString.Trim, 1, -1, vbTextCompare).Trim
-                    If CDate(bTmp) >= CDate(buzaman) Then
+                    bTmp = ReplaceStr(z, TrDate(z).Year.ToString.Trim, CInt(TrDate(z).Year + 1).ToString.Trim, 1, -1, vbTextCompare).Trim
+                    If TrDate(bTmp) >= TrDate(buzaman) Then
                         '-- check onayi    
                         If onayicheck = True Then
                             '-- check onaylı yapalım    
@@ -433,7 +435,7 @@ Partial Public Class MainFrm
                 If buzaman = "" Then
                     buzaman = Now().Day.ToString.PadLeft(2, "0") & "." & Now().Month.ToString.PadLeft(2, "0") & "." & Now().Year.ToString & " " & Now().Hour.ToString.PadLeft(2, "0") & ":" & Now().Minute.ToString.PadLeft(2, "0") & ":" & Now().Second.ToString.PadLeft(2, "0")
                 End If
-                If Math.Abs(DateDiff(DateInterval.Day, CDate(IlkZaman), CDate(buzaman), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)) > 30 Then
+                If Math.Abs(DateDiff(DateInterval.Day, TrDate(IlkZaman), TrDate(buzaman), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)) > 30 Then
                     LisansAlarm = 30
                     BackgroundImage = Nothing
                     Show()
@@ -444,7 +446,7 @@ Partial Public Class MainFrm
                     StartTimers(iTimers)
                     Return
                 Else
-                    Text = Text & " Deneme kullanımı için " & (30 - Math.Abs(DateDiff(DateInterval.Day, CDate(IlkZaman), CDate(buzaman), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))).ToString.Trim & " gün kaldı."
+                    Text = Text & " Deneme kullanımı için " & (30 - Math.Abs(DateDiff(DateInterval.Day, TrDate(IlkZaman), TrDate(buzaman), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))).ToString.Trim & " gün kaldı."
                 End If
             End If
             If MainModule.Kodum <> "" And ((IlkZaman <> "" And IlkZaman <> "31.12.3000 23:59:59") And (LisansZaman <> "" And LisansZaman <> "31.12.3000 23:59:59") And Lisans = True) Then
@@ -477,8 +479,8 @@ Partial Public Class MainFrm
                 If buzaman = "" Then
                     buzaman = Now().Day.ToString.PadLeft(2, "0") & "." & Now().Month.ToString.PadLeft(2, "0") & "." & Now().Year.ToString & " " & Now().Hour.ToString.PadLeft(2, "0") & ":" & Now().Minute.ToString.PadLeft(2, "0") & ":" & Now().Second.ToString.PadLeft(2, "0")
                 End If
-                bTmp = ReplaceStr(LisansZaman, CDate(LisansZaman).Year.ToString.Trim, CInt(CDate(LisansZaman).Year + 1).ToString.Trim, 1, -1, vbTextCompare).Trim
-                If CDate(bTmp) < CDate(buzaman) Then '''-- son kullanım tarihi geçmiş    
+                bTmp = ReplaceStr(LisansZaman, TrDate(LisansZaman).Year.ToString.Trim, CInt(TrDate(LisansZaman).Year + 1).ToString.Trim, 1, -1, vbTextCompare).Trim
+                If TrDate(bTmp) < TrDate(buzaman) Then '''-- son kullanım tarihi geçmiş    
                     Lisans = False
                     LisansZaman = ""
                     bChk = False
@@ -521,7 +523,7 @@ Partial Public Class MainFrm
                     StartTimers(iTimers)
                     Return
                 Else
-                    Text = Text & " Lisans bitimi için " & Math.Abs(DateDiff(DateInterval.Day, CDate(buzaman), CDate(bTmp), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)).ToString.Trim & " gün kaldı."
+                    Text = Text & " Lisans bitimi için " & Math.Abs(DateDiff(DateInterval.Day, TrDate(buzaman), TrDate(bTmp), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)).ToString.Trim & " gün kaldı."
                 End If
             End If
         End If
@@ -713,6 +715,12 @@ Partial Public Class MainFrm
 
     Private Shared Function SqlStr(ByVal value As Object) As String
         Return Replace(CStr(value), "'", "''")
+    End Function
+
+    ' The licence dates are "dd.MM.yyyy HH:mm:ss" text (the server's CONVERT 104 and 108), read
+    ' in the Turkish culture whatever the machine's culture is.
+    Private Shared Function TrDate(ByVal value As Object) As Date
+        Return Date.Parse(CStr(value), Globalization.CultureInfo.GetCultureInfo("tr-TR"))
     End Function
 
 End Class
