@@ -483,6 +483,7 @@ Partial Public Class MainFrm
                 If TrDate(bTmp) < TrDate(buzaman) Then '''-- son kullanım tarihi geçmiş    
                     Lisans = False
                     LisansZaman = ""
+                    LblLisans.Text = "(Satın Al)"
                     bChk = False
                     areoinfo = New RESULTAREO
                     areoinfo = MainModule.GetResultFromElreto("get", "update kod set lisans=0, lisanszaman='31.12.3000 23:59:59', zaman='" & SqlStr(buzaman) & "', computername='" & SqlStr(MyComputerName) & "', username='" & SqlStr(MyUserName) & "', ip='" & SqlStr(MyIP) & "', kaynak='" & SqlStr(MyKaynak) & "' output inserted.zaman where kod='" & SqlStr(MainModule.Kodum) & "'", "csv", False)

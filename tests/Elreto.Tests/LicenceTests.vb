@@ -26,13 +26,14 @@ Public Class LicenceTests
 
     ''' <summary>
     ''' A main window whose start-up counts as done (Shown runs it once), with InitLisansDurum run
-    ''' under this culture on a try database whose kod row was first used daysAgo days ago.
-    ''' Returns the captions of the message boxes it showed.
+    ''' under this culture on a try database whose kod row was first used daysAgo days ago (and
+    ''' licensed licenceDaysAgo days ago, if given). Returns the captions of the message boxes it showed.
     ''' </summary>
-    Private Function StartLicence(daysAgo As Integer, culture As String) As List(Of String)
+    Private Function StartLicence(daysAgo As Integer, culture As String, Optional licenceDaysAgo As Integer = -1) As List(Of String)
         Dim first As String = Now.AddDays(-daysAgo).ToString("dd.MM.yyyy HH:mm:ss", CultureInfo.InvariantCulture)
+        Dim licence As String = If(licenceDaysAgo < 0, "0,''", "1,'" & Now.AddDays(-licenceDaysAgo).ToString("dd.MM.yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "'")
         File.WriteAllBytes(Path.Combine(Folder, "Elreto.db"), AppRun.SeedWith(
-            "insert into kod (kod,ilkzaman,zaman) values ('384951','" & first & "','" & first & "')",
+            "insert into kod (kod,ilkzaman,zaman,lisans,lisanszaman) values ('384951','" & first & "','" & first & "'," & licence & ")",
             "insert into TC (tcme,isim,sicil,son,showalert) values ('12345678950','AYŞE YILMAZ','U-1234',1,0)"))
         Connection = New SQLiteConnection("Data Source=" & Path.Combine(Folder, "Elreto.db") & ";Version=3;")
         Connection.Open()
@@ -77,6 +78,15 @@ Public Class LicenceTests
     End Sub
 
     <Fact>
+    Public Sub LicenceYearOver_TellsWhyAndOpensTheLicencePanel()
+        Dim shown As List(Of String) = StartLicence(420, "", 400)
+        Assert.Equal(365, LisansAlarm)
+        Assert.Single(shown)
+        Assert.True(Frm.PanelLisansYöntem.Visible)
+        Assert.Equal("0", Convert.ToString(New SQLiteCommand("select lisans from kod", Connection).ExecuteScalar()))
+    End Sub
+
+    <Fact>
     Public Sub KeyBox_TakesDigitsOnlyAndRefusesWrongKeys()
         Frm = New MainFrm
         Kodum = "384951"
@@ -85,7 +95,7 @@ Public Class LicenceTests
         CallPrivate(Frm, "TxtLisansAnahtar_KeyPress", Frm.TxtLisansAnahtar, digit)
         Assert.Equal(ChrW(0), letter.KeyChar)
         Assert.Equal("7"c, digit.KeyChar)
-        ' A key is 100000 or more and, for this code, less than the code: both keys below are wrong.
+        ' A key is 100000 or more and, for this code, less than the code: 000000 and the code are wrong.
         For Each key As String In {"", "38495", "000000", "384951"}
             Assert.False(CallPrivate(Frm, "CheckAnahtar", key), key)
         Next
