@@ -128,6 +128,9 @@ Partial Public Class MainFrm
     Private Sub Control_Enter(sender As Object, e As EventArgs)
         On Error Resume Next
         Dim s As Object = sender
+        ' Mono raises Enter on PanelT, a plain Panel, also when the focus moves between controls
+        ' inside it: the control that gets the focus is then the one to judge by.
+        If s Is PanelT Then s = ActiveControl
         ' Moving focus anywhere outside a popup and its button closes that popup.
         If Not (s Is BtnBilgilerim) And Not (s Is Panel3) And Not (s.parent Is Panel3) Then
             Panel3.Visible = False

@@ -151,7 +151,9 @@ Partial Public Class MainFrm
    End Sub
 
    Private Sub PanelT_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles PanelT.Enter
-      ' Enter covers keyboard focus; MouseDown below covers clicks.
+      ' Enter covers keyboard focus; MouseDown below covers clicks. Mono raises it also when the
+      ' focus moves within PanelT: into Panel3 or onto its button, Panel3 stays open then.
+      If ActiveControl Is BtnBilgilerim Or Panel3.Contains(ActiveControl) Then Exit Sub
       Panel3.Visible = False : OzetList.Visible = False : PanelGelen.Visible = False
    End Sub
 
