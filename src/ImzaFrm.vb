@@ -1048,6 +1048,8 @@ DevamEt2:
             MsgBox("İmza görselinizi henüz boyutlandırmadınız. Olması gereken boyut için 'Boyutlandır' seçeneğini kullanınız.", MsgBoxStyle.Information)
             Exit Sub
         End If
+        ' After Undo or Redo iClone is an undo slot, which ClearUndo disposes: a copy is kept.
+        iClone = New Bitmap(iClone)
         ClearUndo()
         ImzaValue = iClone
         If Not (ImzaValue Is Nothing) Then
@@ -1056,7 +1058,7 @@ DevamEt2:
             MainFrm.Imzam.Refresh()
             ' The image is stored as BMP bytes, taken from the copy set on MainFrm.Imzam.
             MainFrm.Imzam.Image.Save(ms, Imaging.ImageFormat.Bmp)
-            Dim bytBLOBData As Byte() = ms.GetBuffer()
+            Dim bytBLOBData As Byte() = ms.ToArray()
             Dim bytLength As UInt32 = ms.Length
             ms.Close()
             ' This is an update only, so a row with this ID must already exist in TC. When no row
@@ -1074,6 +1076,10 @@ DevamEt2:
     End Sub
     Private Sub Percent_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles Percent.Scroll
         Percent_ValueChanged(sender, e)
+    End Sub
+    Private Sub ImzaFrm_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        ' Each opening lays out the signature that BtnImza_Click (MainFrm.90.vb) hands in.
+        If Visible Then CMD = "Resize"
     End Sub
     Private Sub ImzaFrm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Closing disposes the undo snapshots.
