@@ -174,7 +174,7 @@ LoadALL:
                     End If
 
                     Dim dt As Byte() = rd("imza") : Dim ms As New IO.MemoryStream(dt) : Imzam.Image = Drawing.Image.FromStream(ms) : Imzam.Refresh()
-                    dt = rd("foto") : ms = New IO.MemoryStream(dt) : ProfilePhoto.Image = Drawing.Image.FromStream(ms) : ProfilePhoto.Refresh()
+                    dt = Nothing : ms = Nothing : dt = rd("foto") : ms = New IO.MemoryStream(dt) : ProfilePhoto.Image = Drawing.Image.FromStream(ms) : ProfilePhoto.Refresh()
 
                     ShowAlert = rd("showalert")
                 End If
@@ -202,7 +202,7 @@ LoadALL:
                         End If
 
                         Dim dt As Byte() = rd("imza") : Dim ms As New IO.MemoryStream(dt) : Imzam.Image = Drawing.Image.FromStream(ms) : Imzam.Refresh()
-                        dt = rd("foto") : ms = New IO.MemoryStream(dt) : ProfilePhoto.Image = Drawing.Image.FromStream(ms) : ProfilePhoto.Refresh()
+                        dt = Nothing : ms = Nothing : dt = rd("foto") : ms = New IO.MemoryStream(dt) : ProfilePhoto.Image = Drawing.Image.FromStream(ms) : ProfilePhoto.Refresh()
 
                         ShowAlert = rd("showalert")
                     Loop
@@ -277,7 +277,7 @@ LoadALL:
                         End If
 
                         Dim dt As Byte() = rd("imza") : Dim ms As New IO.MemoryStream(dt) : Imzam.Image = Drawing.Image.FromStream(ms) : Imzam.Refresh()
-                        dt = rd("foto") : ms = New IO.MemoryStream(dt) : ProfilePhoto.Image = Drawing.Image.FromStream(ms) : ProfilePhoto.Refresh()
+                        dt = Nothing : ms = Nothing : dt = rd("foto") : ms = New IO.MemoryStream(dt) : ProfilePhoto.Image = Drawing.Image.FromStream(ms) : ProfilePhoto.Refresh()
 
                         ShowAlert = rd("showalert")
                     Loop
