@@ -20,6 +20,8 @@ Partial Public Class MainFrm
                              e As System.Drawing.Printing.PrintPageEventArgs)
 
         Dim g As Graphics = e.Graphics
+        ' Mono's printer graphics (libgdiplus) have an empty VisibleClipBounds: the page stands for it.
+        Dim clip As RectangleF = g.VisibleClipBounds : If clip.IsEmpty Then clip = e.PageBounds
         Dim cTarih As String = ""
         ' The state returned here is handed back to StartTimers at the end of the method, so
         ' timers are only resumed as they were before printing.
@@ -87,7 +89,7 @@ Partial Public Class MainFrm
         y += LNheight * 2
 
         For a As Integer = 0 To TarafList.ListObject.Rows.Count - 1
-            g.DrawLine(New Pen(Color.Black), x, y, (g.VisibleClipBounds.Right) - x, y)
+            g.DrawLine(New Pen(Color.Black), x, y, (clip.Right) - x, y)
             y += 6
             ' The party number sits in the left margin, right-aligned 5 px before x.
             g.DrawString((a + 1).ToString, fnt_bold, brsh, x - TextRenderer.MeasureText((a + 1).ToString, fnt_bold).Width - 5, y)
@@ -107,11 +109,11 @@ Partial Public Class MainFrm
                 ' throws. Parts 0 and 1 are not shown.
                 cTarih = Split(cTarih, "<#>")(4) & " (" & Split(cTarih, "<#>")(5) & "), MAHKEME: " & Split(cTarih, "<#>")(2) & " " & Split(cTarih, "<#>")(3) & " Esas, KARAR NO/TARİH: " & Split(cTarih, "<#>")(6) & " / " & Split(cTarih, "<#>")(7) & ", VESAYET TARİHİ: " & Split(cTarih, "<#>")(8)
 
-                g.DrawString(cTarih, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("VASİ : ", fnt).Width, y, g.VisibleClipBounds.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100, LNheight * 10))
+                g.DrawString(cTarih, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("VASİ : ", fnt).Width, y, clip.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100, LNheight * 10))
 
                 ' Estimated wrapped line count is floor(text width / box width) + 1; 1500 px of
                 ' text in a 600 px box gives 3 lines.
-                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(cTarih, fnt).Width / Int(g.VisibleClipBounds.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100)) + 1
+                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(cTarih, fnt).Width / Int(clip.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100)) + 1
                 y += LNheight * cnt_adresSatir + 5
             End If
 
@@ -123,9 +125,9 @@ Partial Public Class MainFrm
                 ' The prison field needs at least 3 "<#>" parts: name, entry and status.
                 cTarih = Split(cTarih, "<#>")(0) & ", GİRİŞ : " & Split(cTarih, "<#>")(1) & ", DURUMU : " & Split(cTarih, "<#>")(2)
 
-                g.DrawString(cTarih, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width, y, g.VisibleClipBounds.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100, LNheight * 10))
+                g.DrawString(cTarih, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width, y, clip.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100, LNheight * 10))
 
-                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(cTarih, fnt).Width / Int(g.VisibleClipBounds.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100)) + 1
+                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(cTarih, fnt).Width / Int(clip.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100)) + 1
                 y += LNheight * cnt_adresSatir + 5
             End If
 
@@ -222,10 +224,10 @@ Partial Public Class MainFrm
             g.DrawString("NOTLAR : ", fnt_bold, brsh, x, y)
             y += LNheight
             ' Notes wrap inside a box up to 50 lines tall.
-            g.DrawString(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("notlar").Value.ToString.Trim, fnt, brsh, New RectangleF(x, y, g.VisibleClipBounds.Width - 100, LNheight * 50))
+            g.DrawString(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("notlar").Value.ToString.Trim, fnt, brsh, New RectangleF(x, y, clip.Width - 100, LNheight * 50))
         End If
 
-        Dim aa As Single = g.VisibleClipBounds.Width
+        Dim aa As Single = clip.Width
         StartTimers(tmr_state)
 
     End Sub
