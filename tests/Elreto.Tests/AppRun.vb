@@ -48,6 +48,13 @@ Public NotInheritable Class AppRun
         Xdotool("windowfocus " & windowId & " key Return")
     End Sub
 
+    ''' <summary>Types the text into the control that has the focus in the main window (on a try,
+    ''' its title tells the trial's days left, "Deneme"), then leaves it with Tab.</summary>
+    Public Sub TypeAndTab(text As String)
+        Xdotool("search --name Deneme windowfocus %1 type --delay 50 " & text)
+        Xdotool("key Tab")
+    End Sub
+
     Public Function Query(sql As String, Optional file As String = "Elreto.db") As String
         Using c As New SQLiteConnection("Data Source=" & Path.Combine(Folder, file) & ";Version=3;Read Only=True;")
             c.Open()

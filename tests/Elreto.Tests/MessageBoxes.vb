@@ -1,15 +1,24 @@
 ''' <summary>
-''' Closes the message boxes that an action shows (they are modal), and returns how many it saw
-''' by their captions.
+''' Answers the modal boxes that an in-process action shows, and returns how many it saw by their
+''' captions: Answer closes message boxes, Accept presses the AcceptButton of dialogs (print dialog
+''' and the like).
 ''' </summary>
 Public Module MessageBoxes
 
     Public Function Answer(action As Action) As List(Of String)
+        Return Watch(action, Function(f) f.GetType.Name.Contains("MessageBox"), Sub(f) f.Close())
+    End Function
+
+    Public Function Accept(action As Action) As List(Of String)
+        Return Watch(action, Function(f) f.Modal AndAlso f.AcceptButton IsNot Nothing, Sub(f) f.AcceptButton.PerformClick())
+    End Function
+
+    Private Function Watch(action As Action, isBox As Func(Of Form, Boolean), reply As Action(Of Form)) As List(Of String)
         Dim shown As New List(Of String)
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick, Sub()
                                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                           If f.GetType.Name.Contains("MessageBox") Then shown.Add(f.Text) : f.Close()
+                                           If isBox(f) Then shown.Add(f.Text) : reply(f)
                                        Next
                                    End Sub
             timer.Start()
