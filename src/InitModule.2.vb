@@ -16,6 +16,8 @@ Partial Module InitModule
         Return dr
     End Function
     Private Sub MsgTimer_Tick(sender As Object, e As EventArgs) Handles MsgTimer.Tick
+        ' Where user32 is missing (Mono), FindWindow fails and the box keeps its own captions.
+        On Error Resume Next
         ' "#32770" is the standard dialog window class; any open dialog with the same title
         ' matches.
         Dim hwndMsgBox As IntPtr = FindWindow("#32770", MsgCaption)
