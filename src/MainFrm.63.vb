@@ -219,6 +219,7 @@ Partial Public Class MainFrm
                         w_Data = ReplaceStr(w_Data, "ØsavcılıkbaşlıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, True), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
+                        w_Data = ReplaceStr(w_Data, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(.Item("gorevlendirmeTarihi").Value.ToString, 10) = "31.12.3000", "", .Item("gorevlendirmeTarihi").Value.ToString), False), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØsonuçØ", sonuc, 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)

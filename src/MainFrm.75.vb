@@ -62,7 +62,7 @@ Partial Public Class MainFrm
 
             ' Unknown lTip values fall back to "Olumlu". For example, 31 gives "Kısmi_Uzlaşma
             ' (Edimli)". This text is also the stem used to find earlier copies.
-            Dim lSonuc = IIf(lTip = 11, "Olumlu (Edimli)", IIf(lTip = 12, "Olumlu (Edimsiz)", IIf(lTip = 2, "Olumsuz", IIf(lTip = 31, "Kısmi_Uzlaşma (Edimli)", IIf(lTip = 32, "Kısmi_Uzlaşma (Edimsiz)", IIf(lTip = 4, "Teklif_Aşamasında_Olumsuz", "Olumlu"))))))
+            Dim lSonuc = IIf(lTip = 11, "Olumlu (Edimli)", IIf(lTip = 12, "Olumlu (Edimsiz)", IIf(lTip = 2, "Olumsuz", IIf(lTip = 31, "Kısmi_Uzlaşma (Edimli)", IIf(lTip = 32, "Kısmi_Uzlaşma (Edimsiz)", IIf(lTip = 4, "Teklif_Aşamasında_Olumsuz", IIf(lTip = 5, "Bilgilendirme_Tutanağı", "Olumlu")))))))
 
             Dim lPath As String = MyDocumentsPath & "\" & lEsasNo & "\rapor_" & lSonuc & " " & Tarihle(Now.ToString, False) & ".udf"
             Dim lPathD As String = MyDocumentsPath & "\" & lEsasNo & "\rapor_" & lSonuc & " " & Tarihle(Now.ToString, False) & ".docx"
