@@ -515,10 +515,14 @@ Public Class ImgFrm
       End If
     Next
     If FirstBmp IsNot Nothing Then
-      Using FlushParams As New EncoderParameters(1)
-        FlushParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
-        FirstBmp.SaveAdd(FlushParams)
-      End Using
+      ' Only added frames need the closing Flush; a single page is complete after Save (Mono's
+      ' libgdiplus implements neither SaveAdd call).
+      If ImgPages.GetUpperBound(0) > ImgPages.GetLowerBound(0) Then
+        Using FlushParams As New EncoderParameters(1)
+          FlushParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
+          FirstBmp.SaveAdd(FlushParams)
+        End Using
+      End If
       FirstBmp.Dispose()
     End If
     encoderParams.Dispose()
