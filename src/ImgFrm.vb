@@ -463,6 +463,9 @@ Public Class ImgFrm
   Public Function CreateMultipageTIF(ByVal Filename As String) As String 'Tif olarak birkaç sayfalı resim kaydediyor.
     On Error GoTo err_Renamed
     Err.Clear()
+    ' GDI+ opens the file itself, where MONO_IOMAP does not reach: the "\" separators of the
+    ' program's paths are made the platform's own.
+    Filename = Filename.Replace("\"c, IO.Path.DirectorySeparatorChar)
     Dim First As Object
     Dim FirstBmp As Bitmap = Nothing
     Dim ClassModule As Object

@@ -143,8 +143,7 @@ Partial Public Class MainFrm
             MsgBox("Hatalı tarih saat bilgisi.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması") : TxtSegbisTarih.Focus()
         Else
             With Err : .Clear() : End With
-            ' The time is offered as "HH.mm" (InitSegbis); the dot is read as the time separator.
-            Dim aq As DateTime = Convert.ToDateTime(TxtSegbisTarih.Text & " " & ReplaceStr(TxtSegbisSaat.Text, ".", ":", 1, -1, CompareMethod.Binary))
+            Dim aq As DateTime = Convert.ToDateTime(TxtSegbisTarih.Text & " " & TxtSegbisSaat.Text)
             If Err.Number <> 0 Then
                 MsgBox("Hatalı tarih saat bilgisi.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması") : TxtSegbisTarih.Focus()
             Else
