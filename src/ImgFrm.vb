@@ -463,6 +463,9 @@ Public Class ImgFrm
   Public Function CreateMultipageTIF(ByVal Filename As String) As String 'Tif olarak birkaç sayfalı resim kaydediyor.
     On Error GoTo err_Renamed
     Err.Clear()
+    ' GDI+ opens the file itself, where MONO_IOMAP does not reach: the "\" separators of the
+    ' program's paths are made the platform's own.
+    Filename = Filename.Replace("\"c, IO.Path.DirectorySeparatorChar)
     Dim First As Object
     Dim FirstBmp As Bitmap = Nothing
     Dim ClassModule As Object
@@ -515,10 +518,14 @@ Public Class ImgFrm
       End If
     Next
     If FirstBmp IsNot Nothing Then
-      Using FlushParams As New EncoderParameters(1)
-        FlushParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
-        FirstBmp.SaveAdd(FlushParams)
-      End Using
+      ' Only added frames need the closing Flush; a single page is complete after Save (Mono's
+      ' libgdiplus implements neither SaveAdd call).
+      If ImgPages.GetUpperBound(0) > ImgPages.GetLowerBound(0) Then
+        Using FlushParams As New EncoderParameters(1)
+          FlushParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
+          FirstBmp.SaveAdd(FlushParams)
+        End Using
+      End If
       FirstBmp.Dispose()
     End If
     encoderParams.Dispose()
