@@ -42,7 +42,7 @@ Public Class CaseWindow
         AppPath = Folder
         ' The program's dates are dd.MM.yyyy; the README starts it under tr-TR.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
-        Frm = Global.Elreto.My.MyProject.Forms.MainFrm
+        Frm = New MainFrm
         Shown = MessageBoxes.Answer(Sub()
                                         Frm.Show()
                                         Dim until As Date = Now.AddMinutes(2)
@@ -92,9 +92,13 @@ Public Class CaseWindow
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' MainFrm's FormClosing ends the process: the window stays open, hidden.
-        Frm.Hide()
+        ' Disposed, never closed: MainFrm's FormClosing ends the process.
+        Frm.Dispose()
+        Connection.Close()
+        SQLiteConnection.ClearAllPools()
         Threading.Thread.CurrentThread.CurrentCulture = Culture
+        Environment.CurrentDirectory = Path.GetTempPath()
+        Directory.Delete(Folder, True)
     End Sub
 End Class
 

@@ -170,6 +170,7 @@ Public Class DocumentTests
         Frm.Dispose()
         MainModule.Connection.Close()
         System.Data.SQLite.SQLiteConnection.ClearAllPools()
+        Environment.CurrentDirectory = Path.GetTempPath()
         Directory.Delete(Folder, True)
     End Sub
 

@@ -121,6 +121,7 @@ Public Class LicenceTests
         SQLiteConnection.ClearAllPools()
         Kodum = ""
         LisansAlarm = 0
+        Environment.CurrentDirectory = Path.GetTempPath()
         Directory.Delete(Folder, True)
     End Sub
 
