@@ -51,9 +51,6 @@ Partial Public Class MainFrm
 
         Dim AkAkparagrafs As String = ""
 
-        ' The text is split on vbNewLine below; bare vbLf line ends are made vbCrLf first.
-        FormattedMetin = ReplaceStr(ReplaceStr(FormattedMetin, vbCrLf, vbLf, 1, -1, CompareMethod.Binary), vbLf, vbCrLf, 1, -1, CompareMethod.Binary)
-
 
         v = "<paragraph Alignment=" & Chr(34) & "3" & Chr(34) & ">"
         l = Nothing

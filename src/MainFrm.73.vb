@@ -53,10 +53,6 @@ Partial Public Class MainFrm
 
         Dim i As Integer
 
-        ' Lines are split on vbCrLf below; templates written over several source lines may hold
-        ' bare vbLf line ends, which are made vbCrLf first.
-        FormattedMetin = ReplaceStr(ReplaceStr(FormattedMetin, vbCrLf, vbLf, 1, -1, CompareMethod.Binary), vbLf, vbCrLf, 1, -1, CompareMethod.Binary)
-
         ' Runs of 1 to 100 spaces between a ">" and a "<" are collapsed to "><", so indentation
         ' between tags does not end up in the content text. Runs longer than 100 spaces are left
         ' as they are.
