@@ -129,15 +129,15 @@ Partial Module MainModule
     ''' response text.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension>
-    Public Function LoadHTML(ByVal cDriver As OpenQA.Selenium.Chrome.ChromeDriver, ByVal Url As String) As Object
-        Return cDriver.ExecuteScript("var x = new XMLHttpRequest(); x.open('GET', arguments[0], false); x.send(null); return x.responseText;", Url)
+    Public Function LoadHTML(ByVal cDriver As OpenQA.Selenium.Chrome.ChromeDriver, ByVal Url As String) As String
+        Return Convert.ToString(cDriver.ExecuteScript("var x = new XMLHttpRequest(); x.open('GET', arguments[0], false); x.send(null); return x.responseText;", Url))
     End Function
 
     ''' <summary>
     ''' Opens Url in the running browser and returns the page it shows.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension>
-    Public Function LoadHTML1(ByVal cDriver As OpenQA.Selenium.Chrome.ChromeDriver, ByVal Url As String) As Object
+    Public Function LoadHTML1(ByVal cDriver As OpenQA.Selenium.Chrome.ChromeDriver, ByVal Url As String) As String
         cDriver.Navigate.GoToUrl(Url)
         Return cDriver.PageSource
     End Function
