@@ -99,6 +99,8 @@ uzlaştırmacıların puanları ile oluşan ortalama komisyon puanına göre oto
         MyToolTip.SetToolTip(cmbIstatistik, "Uzlaştırmacının dosya alma sayısal istatistiği.")
         MyToolTip.SetToolTip(BtnBilgilerim, "Uzlaştırmacının kişisel bilgileri.")
         MyToolTip.SetToolTip(TxtBilgiTitle, "Aşağıdaki bilgi içerisinden, veri olarak kullanmak istediğniz metni seçerek sağ tıklayınız.")
+        ' Mono gives a TextBox its own edit menu ahead of ContextMenuStrip; without it BilgiMenu opens.
+        TxtBilgi.ContextMenu = Nothing
         MyToolTip.SetToolTip(BtnBilgilerim, "Adres, Telefon ve İmza görselinizi düzenleyebilirsiniz.")
 
         MyToolTip.SetToolTip(BtnGenelRefresh, "Durum, Komisyon, Özet ve İstatistik bilgilerinizi günceller.")
