@@ -228,6 +228,10 @@ Partial Public Class MainFrm
                 PanelT_ClientSizeChanged(Nothing, Nothing)
 
                 If rd("hatırla") = True Then txtPass.Text = Decrypt(ReplaceStr(rd("eparola"), "<#>", "'", 1, -1, CompareMethod.Text), "23032010")
+                i = NoLoad
+                NoLoad = True
+                chkHatırla.CheckState = If(rd("hatırla") = True, CheckState.Checked, CheckState.Unchecked)
+                NoLoad = i
 
                 Imzam.Image = Nothing : ProfilePhoto.Image = Nothing
                 Dim dt As Byte() = rd("imza") : Dim ms As New IO.MemoryStream(dt) : Imzam.Image = Drawing.Image.FromStream(ms) : Imzam.Refresh()

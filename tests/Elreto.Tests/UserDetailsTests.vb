@@ -108,11 +108,13 @@ Public Class UserDetailsTests
     End Sub
 
     <Fact>
-    Public Sub ChoosingAnotherUser_LoadsTheirCasesNameSignatureAndAddress()
+    Public Sub ChoosingAnotherUser_LoadsTheirCasesNameSignatureAddressAndRememberedPassword()
+        Dim eparola As String = MainFrm.Encrypt("gizli1", "23032010")
         Using ms As New MemoryStream, imza As New Bitmap(200, 60)
             imza.Save(ms, Imaging.ImageFormat.Bmp)
-            Using cmd As New SQLiteCommand("update TC set imza=@imza where tcme='10000000146'", Connection)
+            Using cmd As New SQLiteCommand("update TC set imza=@imza, hatırla=1, eparola=@eparola where tcme='10000000146'", Connection)
                 cmd.Parameters.AddWithValue("@imza", ms.ToArray())
+                cmd.Parameters.AddWithValue("@eparola", eparola)
                 cmd.ExecuteNonQuery()
             End Using
         End Using
@@ -125,11 +127,15 @@ Public Class UserDetailsTests
             Assert.Equal("Atatürk Cad. No 5 Ankara", Main.TxtAdresim.Text)
             Assert.Equal("532 111 2233", Main.TxtTelefonum.Text)
             Assert.Equal(60, Main.Imzam.Image.Height)
+            ' Hatırla follows the chosen user, as at the start, and the stored password stays.
+            Assert.Equal("gizli1", Main.txtPass.Text)
+            Assert.Equal(CheckState.Checked, Main.chkHatırla.CheckState)
+            Assert.Equal(eparola, Query("select eparola from TC where tcme='10000000146'"))
             Dim cases As DosyaList = CallPrivate(Main, "get_DosyaList")
             Assert.Equal(1, cases.ListObject.Rows.Count)
             Assert.Equal("2024/88 UZL", cases.ListObject.Rows(0).Cells("esasNo").Value)
         Finally
-            Main.txtTC.Items.Clear() : Main.txtKim.Items.Clear()
+            Main.txtTC.Items.Clear() : Main.txtKim.Items.Clear() : Main.chkHatırla.Checked = False
         End Try
     End Sub
 
