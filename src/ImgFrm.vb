@@ -492,8 +492,9 @@ Public Class ImgFrm
           g.SmoothingMode = SmoothingMode.HighQuality
           g.PixelOffsetMode = PixelOffsetMode.HighQuality
           ' Panel coordinates are used directly as bitmap pixels, so the saved position matches
-          ' the screen only while pages are shown unscaled.
-          g.DrawImage(ImzaOriginalBitmap, ImzaBitmap(a).Left, ImzaBitmap(a).Top, ImzaBitmap(a).Width, ImzaBitmap(a).Height)
+          ' the screen only while pages are shown unscaled. A user without a stored signature
+          ' gets the plain page.
+          If ImzaOriginalBitmap IsNot Nothing Then g.DrawImage(ImzaOriginalBitmap, ImzaBitmap(a).Left, ImzaBitmap(a).Top, ImzaBitmap(a).Width, ImzaBitmap(a).Height)
         End Using
         If Err.Number <> 0 Then
           ClassModule = ""

@@ -961,9 +961,9 @@ Partial Public Class MainFrm
                     If rd.HasRows Then
                         While rd.Read()
                             Dim imza() As Byte = Nothing
-                            ' A NULL imza comes back as DBNull, not Nothing, and this cast raises,
-                            ' sending control to Hatali.
-                            imza = CType(rd("imza"), Byte())
+                            ' A NULL imza comes back as DBNull and leaves imza Nothing: the page goes
+                            ' on without a signature.
+                            imza = TryCast(rd("imza"), Byte())
                             If imza IsNot Nothing Then
                                 sicilWidth = GetTextWidth(g, bmp, CStr(rd("sicil")), Nothing, True)
                                 harfHeight = GetTextHeight(g, bmp, "A", Nothing, True)

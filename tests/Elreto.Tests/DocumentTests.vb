@@ -18,7 +18,10 @@ Public Class DocumentTests
     Public Sub New()
         Dim today As String = Now.ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
         Dim imza As String
-        Using bmp As New Bitmap(40, 20), ms As New MemoryStream
+        ' A red block on white: the white is made transparent when the signature is placed.
+        Using bmp As New Bitmap(40, 20), g As Graphics = Graphics.FromImage(bmp), ms As New MemoryStream
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Red, 10, 5, 20, 10)
             bmp.Save(ms, Imaging.ImageFormat.Png)
             imza = BitConverter.ToString(ms.ToArray()).Replace("-", "")
         End Using
@@ -87,7 +90,7 @@ Public Class DocumentTests
     End Sub
 
     <Fact>
-    Public Sub PartyLetter_WritesUdfParagraphsAndSavesItsTifPage()
+    Public Sub PartyLetter_WritesUdfParagraphsAndSavesItsTifPage_WithOrWithoutASignature()
         Frm.Mn_TarafDavet.AccessibleDescription = "1"
         Run("Mn_TarafDavet_Click", Frm.Mn_TarafDavet, 1)
         Dim content As String = Entry(Written("davet Ali Kaya *.udf"), "content.xml")
@@ -96,15 +99,27 @@ Public Class DocumentTests
         Assert.Contains("ŞÜPHELİ konumunda", content)
         Assert.True(content.Split({"<paragraph"}, StringSplitOptions.None).Length > 20)
 
-        Run("Mn_TarafDavet_Click", Frm.Mn_TarafDavet, 3)
-        Dim preview As ImgFrm = Application.OpenForms.OfType(Of ImgFrm).Single()
-        Assert.Single(preview.ImgPages)
-        Dim saved As String = preview.CreateMultipageTIF(preview.TxtPath.Text)
-        MessageBoxes.Answer(Sub() CallPrivate(preview, "BtnClose_Click", Nothing, Nothing))
-        Assert.Equal("", saved)
-        Using tif As Image = Image.FromFile(Written("davet Ali Kaya *.tif"))
-            Assert.Equal(1190, tif.Width)
-        End Using
+        ' With the stored signature, then for a user without one (TC.imza NULL): the middle of the
+        ' signature's place is red, then the plain page.
+        Dim middle As Point
+        For Each red As Boolean In {True, False}
+            Assert.Empty(Run("Mn_TarafDavet_Click", Frm.Mn_TarafDavet, 3))
+            Dim preview As ImgFrm = Application.OpenForms.OfType(Of ImgFrm).Single()
+            Assert.Single(preview.ImgPages)
+            If red Then middle = New Point(preview.ImzaBitmap(0).Left + 20, preview.ImzaBitmap(0).Top + 10)
+            Dim saved As String = preview.CreateMultipageTIF(preview.TxtPath.Text)
+            MessageBoxes.Answer(Sub() CallPrivate(preview, "BtnClose_Click", Nothing, Nothing))
+            Assert.Equal("", saved)
+            Dim tifFile As String = Written("davet Ali Kaya *.tif")
+            Using tif As New Bitmap(tifFile)
+                Assert.Equal(1190, tif.Width)
+                Assert.Equal(red, tif.GetPixel(middle.X, middle.Y).G < 100)
+            End Using
+            File.Delete(tifFile)
+            Using cmd As New System.Data.SQLite.SQLiteCommand("update TC set imza=NULL", MainModule.Connection)
+                cmd.ExecuteNonQuery()
+            End Using
+        Next
     End Sub
 
     <Fact>
