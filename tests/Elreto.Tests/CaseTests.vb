@@ -200,10 +200,10 @@ Public Class CaseTests
         Dim at As Integer = W.Frm.TxtBilgi.Text.IndexOf("HASAN")
         Assert.True(at >= 0)
         W.Frm.TxtBilgi.Select(at, 5)
-        ' A right-click (or the Menu key) reaches the box as WM_CONTEXTMENU. Mono opens the menu in
-        ' Control's context_menu ahead of the ContextMenuStrip: a TextBox's own edit menu stands
-        ' there (its ContextMenu property hides it) unless the program clears it, and then this
-        ' call returns only once that menu is dismissed.
+        ' A right-click reaches the box as WM_CONTEXTMENU. Mono opens the menu in Control's
+        ' context_menu ahead of the ContextMenuStrip: a TextBox's own edit menu stands there (its
+        ' ContextMenu property hides it) unless the program clears it, and then this call returns
+        ' only once that menu is dismissed.
         Assert.Null(GetType(Control).GetField("context_menu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(W.Frm.TxtBilgi))
         CallPrivate(W.Frm.TxtBilgi, "WndProc", Message.Create(W.Frm.TxtBilgi.Handle, &H7B, W.Frm.TxtBilgi.Handle, New IntPtr(-1)))
         Assert.True(W.Frm.BilgiMenu.Visible)
