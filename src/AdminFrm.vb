@@ -1,5 +1,7 @@
 Public Class AdminFrm
 
+    Private CredentialsShown As Boolean
+
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
         Me.Close()
@@ -30,9 +32,18 @@ Public Class AdminFrm
 
         On Error Resume Next
 
-        Me.TextBox1.Text = AdminUsername
-        Me.TextBox2.Text = AdminPassword
+        If Not CredentialsShown Then
+            Me.TextBox1.Text = AdminUsername
+            Me.TextBox2.Text = AdminPassword
+            CredentialsShown = True
+        End If
         Me.TextBox1.Focus()
+
+    End Sub
+
+    Private Sub AdminFrm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+
+        CredentialsShown = False
 
     End Sub
 End Class
