@@ -350,7 +350,7 @@ Public Class DosyaList
                 ' Row number at the left edge, right-aligned in a 32-pixel box.
                 TextRenderer.DrawText(e.Graphics, Row.ToString.Trim, gFont, New Rectangle(3, 3, 32, ListRow(Row).Height - 6), Color.DarkRed, sFormat)
 
-                gFontN = New Font(ListRow(Row).Font.Name, ListRow(Row).Font.Size, FontStyle.Bold)
+                gFontN = gFont
                 gFont = New Font(ListRow(Row).Font.Name, ListRow(Row).Font.Size, FontStyle.Regular)
 
                 sFormat = TextFormatFlags.EndEllipsis Or TextFormatFlags.SingleLine
@@ -474,6 +474,7 @@ Public Class DosyaList
                 End If
 
                 '#Rapor Sonuc
+                varVal = ""
                 varVal = MainFrm.txtSonuç.Items.Item(CInt(ListObject.Rows(Row - 1).Cells("raporSonuc").Value.ToString()))
                 If varVal.ToString().Trim() <> "" Then
                     TextRenderer.DrawText(e.Graphics, varVal, gFontN, New Rectangle(752, 78, 150, ListRow(Row).Height - 6), Color.DarkRed, sFormat)
@@ -647,6 +648,7 @@ ByVal e As System.EventArgs)
         ' filling the frame drawn behind the hovered card.
         Dim Brush As Brush = New System.Drawing.Drawing2D.LinearGradientBrush(Rectangle, Color.Blue, Me.BackColor, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
         e.Graphics.FillRectangle(Brush, Rectangle)
+        Brush.Dispose()
     End Sub
 
 End Class
