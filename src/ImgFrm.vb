@@ -125,12 +125,15 @@ Public Class ImgFrm
                 ' on the background being drawn unscaled from the panel origin.
                 g.DrawImage(ImgPages(DX).BackgroundImage, New Rectangle(NewL - 100, NewT - 100, ImzaBitmap(DX).Width + 200, ImzaBitmap(DX).Height + 200), New Rectangle(NewL - 100, NewT - 100, ImzaBitmap(DX).Width + 200, ImzaBitmap(DX).Height + 200), GraphicsUnit.Pixel)
                 g.DrawImage(ImzaOriginalBitmap, NewL, NewT, ImzaBitmap(DX).Width, ImzaBitmap(DX).Height)
-                Dim DPen As New Pen(Color.DarkGray, 1) With {.EndCap = Drawing2D.LineCap.Round, .Alignment = PenAlignment.Center, .DashStyle = Drawing2D.DashStyle.Dash}
-                g.DrawRectangle(DPen, NewL, NewT, ImzaBitmap(DX).Width, ImzaBitmap(DX).Height)
-                g.FillRectangle(New SolidBrush(Color.Red), NewL, NewT, 4, 4)
-                g.FillRectangle(New SolidBrush(Color.Red), NewL + ImzaBitmap(DX).Width - 4, NewT, 4, 4)
-                g.FillRectangle(New SolidBrush(Color.Red), NewL + ImzaBitmap(DX).Width - 4, NewT + ImzaBitmap(DX).Height - 4, 4, 4)
-                g.FillRectangle(New SolidBrush(Color.Red), NewL, NewT + ImzaBitmap(DX).Height - 4, 4, 4)
+                Using DPen As New Pen(Color.DarkGray, 1) With {.EndCap = Drawing2D.LineCap.Round, .Alignment = PenAlignment.Center, .DashStyle = Drawing2D.DashStyle.Dash}
+                  g.DrawRectangle(DPen, NewL, NewT, ImzaBitmap(DX).Width, ImzaBitmap(DX).Height)
+                End Using
+                Using RedBrush As New SolidBrush(Color.Red)
+                  g.FillRectangle(RedBrush, NewL, NewT, 4, 4)
+                  g.FillRectangle(RedBrush, NewL + ImzaBitmap(DX).Width - 4, NewT, 4, 4)
+                  g.FillRectangle(RedBrush, NewL + ImzaBitmap(DX).Width - 4, NewT + ImzaBitmap(DX).Height - 4, 4, 4)
+                  g.FillRectangle(RedBrush, NewL, NewT + ImzaBitmap(DX).Height - 4, 4, 4)
+                End Using
               End Using
               ' With On Error Resume Next, drawing errors do not stop the handler; any error is
               ' logged once here.
@@ -483,7 +486,7 @@ Public Class ImgFrm
     For a As Integer = ImgPages.GetLowerBound(0) To ImgPages.GetUpperBound(0)
       ' The signature is drawn onto a copy, so the panel background stays the plain page and the
       ' signature can still be moved after saving.
-      Using BMP As Bitmap = New Bitmap(DirectCast(ImgPages(a).BackgroundImage.Clone(), Image))
+      Using BMP As Bitmap = New Bitmap(ImgPages(a).BackgroundImage)
         ' Only the stored resolution changes; the pixel size stays the same.
         BMP.SetResolution(144, 144)
         Using g As Graphics = Graphics.FromImage(BMP)
@@ -510,7 +513,7 @@ Public Class ImgFrm
           ' Only the first frame uses MultiFrame; every later page must be added as a page frame.
           encoderParams.Param(1) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.FrameDimensionPage))
           encoderParams.Param(2) = New EncoderParameter(Encoder.Quality, 100)
-          FirstBmp.SaveAdd(BMP.Clone(), encoderParams)
+          FirstBmp.SaveAdd(BMP, encoderParams)
         End If
       End Using
       If Err.Number <> 0 Then
@@ -573,7 +576,7 @@ err_Renamed:
       g.InterpolationMode = InterpolationMode.HighQualityBicubic
       g.SmoothingMode = SmoothingMode.HighQuality
       g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
-      g.DrawImage(ImgPages(Val(Me.Mn_Delete.Tag)).BackgroundImage, 0, 0)
+      g.DrawImage(ImgPages(Val(Me.Mn_Delete.Tag)).BackgroundImage, 0, 0, ImgPages(Val(Me.Mn_Delete.Tag)).BackgroundImage.Width, ImgPages(Val(Me.Mn_Delete.Tag)).BackgroundImage.Height)
     End Using
     If Err.Number <> 0 Then
       Dim ClassModule As Object = ""
