@@ -47,9 +47,10 @@ Public Class LoginForm
         Dim msg As String = MainFrm.CheckEDevlet(Me, UsernameTextBox.Text)
         If msg = UsernameTextBox.Text Then
             ResetPass = True
-            Dim Myc As New SQLite.SQLiteCommand With {.Connection = Connection, .CommandType = CommandType.Text, .CommandText = "update TC set parola='' where tcme=@tcme"}
-            Myc.Parameters.AddWithValue("@tcme", UsernameTextBox.Text)
-            Myc.ExecuteNonQuery()
+            Using Myc As New SQLite.SQLiteCommand With {.Connection = Connection, .CommandType = CommandType.Text, .CommandText = "update TC set parola='' where tcme=@tcme"}
+                Myc.Parameters.AddWithValue("@tcme", UsernameTextBox.Text)
+                Myc.ExecuteNonQuery()
+            End Using
             MsgBox("Oturumunuz onaylandı. Şimdi yeni bir şifre belirleyebilirsiniz.", MsgBoxStyle.Information)
             PasswordTextBox.Focus()
         End If
