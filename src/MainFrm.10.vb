@@ -46,6 +46,7 @@ Partial Public Class MainFrm
 #Region "Gizli Dosya ve Klasörleri Oluştur"
     Private Sub HiddenContents()
         Dim HiddenDetector As Object
+        Dim TaskError As Exception = Nothing
         Using Compuilations As Task = Task.Run(Sub()
                                                    Dim Files As String() = Directory.GetFiles(AppPath, "*", SearchOption.TopDirectoryOnly)
                                                    For FileIndex = 0 To Files.Length - 1
@@ -54,33 +55,44 @@ Partial Public Class MainFrm
                                                        ' visible. SetAttributes replaces every attribute,
                                                        ' so Normal or Hidden also clears any ReadOnly or
                                                        ' Archive flag.
-                                                       If UpperText(Path.GetFileName(FilePath).Trim, False) = "ELRETO.EXE" Or UpperText(Path.GetFileName(FilePath).Trim, False) = "ELRETO.PDB" Then
-                                                           File.SetAttributes(FilePath, FileAttributes.Normal)
-                                                       Else
-                                                           File.SetAttributes(FilePath, FileAttributes.Hidden)
-                                                       End If
+                                                       Try
+                                                           If UpperText(Path.GetFileName(FilePath).Trim, False) = "ELRETO.EXE" Or UpperText(Path.GetFileName(FilePath).Trim, False) = "ELRETO.PDB" Then
+                                                               File.SetAttributes(FilePath, FileAttributes.Normal)
+                                                           Else
+                                                               File.SetAttributes(FilePath, FileAttributes.Hidden)
+                                                           End If
+                                                       Catch ex As Exception
+                                                           If TaskError Is Nothing Then TaskError = ex
+                                                       End Try
                                                    Next
                                                    Dim Directries As String() = Directory.GetDirectories(AppPath, "*", SearchOption.TopDirectoryOnly)
                                                    For DirIndex = 0 To Directries.Length - 1
                                                        Dim DirPath As String = Directries(DirIndex)
                                                        ' InStr with CompareMethod.Text is case-insensitive
-                                                       ' and matches anywhere in the full path, so names
-                                                       ' that start with these, such as "Downloads", are
-                                                       ' hidden too.
-                                                       If InStr(1, DirPath.Trim, "\Download", CompareMethod.Text) > 0 Or InStr(1, DirPath.Trim, "\ChromeUserData", CompareMethod.Text) > 0 Then
+                                                       ' and is matched against the folder name alone, so
+                                                       ' names that start with these, such as "Downloads",
+                                                       ' are hidden too.
+                                                       Dim DirName As String = "\" & Path.GetFileName(DirPath.Trim)
+                                                       If InStr(1, DirName, "\Download", CompareMethod.Text) > 0 Or InStr(1, DirName, "\ChromeUserData", CompareMethod.Text) > 0 Then
                                                            Dim f As New DirectoryInfo(DirPath)
                                                            ' This replaces the folder's attributes with Hidden
                                                            ' alone.
-                                                           f.Attributes = FileAttributes.Hidden
+                                                           Try
+                                                               f.Attributes = FileAttributes.Hidden
+                                                           Catch ex As Exception
+                                                               If TaskError Is Nothing Then TaskError = ex
+                                                           End Try
                                                        End If
                                                    Next
                                                End Sub)
-            ' DoEvents keeps the form responsive while the task runs. bCancel only ends the wait
-            ' and does not stop the task.
+            ' DoEvents keeps the form responsive while the task runs. bCancel only ends this loop
+            ' and does not stop the task, which is still awaited before it is disposed.
             Do
                 Application.DoEvents()
             Loop Until bCancel Or Compuilations.IsCompleted
+            DirectCast(Compuilations, IAsyncResult).AsyncWaitHandle.WaitOne()
         End Using
+        If TaskError IsNot Nothing Then Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(TaskError)
         If Err.Number <> 0 Then
             HiddenDetector = ""
             WriteLog(Err, HiddenDetector & IIf(HiddenDetector <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod.Name & IIf(HiddenDetector <> "", ")", ""), "")
