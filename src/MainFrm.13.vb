@@ -156,7 +156,7 @@ LoadALL:
             txtKim.Text = "" : txtTC.Text = ""
             LoginForm.UsernameTextBox.Items.Clear() : LoginForm.UsernameTextBoxPass.Items.Clear()
             Do While rd.Read
-                Application.DoEvents() : If bCancel Then Exit Sub
+                Application.DoEvents() : If bCancel Then rd.Close() : Command.Dispose() : Exit Sub
                 txtTC.Items.Add(rd("tcme"))
                 txtKim.Items.Add(rd("isim"))
                 LoginForm.UsernameTextBox.Items.Add(rd("tcme"))
@@ -235,7 +235,7 @@ LoadALL:
                 LoginState = ""
                 LoginForm.Left = Me.Left + 30 : LoginForm.Top = Me.Top + 60 : LoginForm.Height = 250
                 LoginForm.ShowDialog(Me)
-                If LoginState = "" Then Me.Close()
+                If LoginState = "" Then Me.Close() : Exit Sub
             Else
                 LoginState = txtTC.Text & "<~>" & Encrypt("", "ENCRYPTION_KEY_PLACEHOLDER")
             End If
@@ -401,7 +401,7 @@ LoadALL:
         If rd.HasRows Then
             txtSavcı.Items.Clear() : txtSavcı.Items.Add("")
             Do While rd.Read
-                Application.DoEvents() : If bCancel Then Exit Sub
+                Application.DoEvents() : If bCancel Then rd.Close() : Command.Dispose() : Exit Sub
                 txtSavcı.Items.Add(rd("savcı"))
             Loop
         End If
