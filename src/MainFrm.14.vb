@@ -218,6 +218,7 @@ Partial Public Class MainFrm
 ServerOffline:
             ' Dropping the reference makes the next call reconnect instead of querying a dead
             ' connection.
+            If Not ConnectionWeb Is Nothing Then ConnectionWeb.Dispose()
             ConnectionWeb = Nothing
             StatusLabel5.Text = "Çevrimdışı"
             Return False
@@ -361,26 +362,26 @@ ServerOffline:
                 If Not My.Computer.FileSystem.DirectoryExists(Avukat) Then
                     If Not My.Computer.FileSystem.DirectoryExists(AppPath & "\" & Isim) Then
                         If My.Computer.FileSystem.DirectoryExists(AppPath & "\" & txtTC.Text) Then
-                            My.Computer.FileSystem.MoveDirectory(AppPath & "\" & txtTC.Text, Isim & " (" & Sicil & ")")
+                            My.Computer.FileSystem.MoveDirectory(AppPath & "\" & txtTC.Text, CStr(Avukat))
                         Else
                             My.Computer.FileSystem.CreateDirectory(Avukat)
                         End If
                     Else
-                        My.Computer.FileSystem.MoveDirectory(AppPath & "\" & Isim, Isim & " (" & Sicil & ")")
+                        My.Computer.FileSystem.MoveDirectory(AppPath & "\" & Isim, CStr(Avukat))
                     End If
                 End If
             ElseIf Not Isim = "" And Sicil = "" Then
                 Avukat = AppPath & "\" & Isim
                 If Not My.Computer.FileSystem.DirectoryExists(Avukat) Then
                     If My.Computer.FileSystem.DirectoryExists(AppPath & "\" & txtTC.Text) Then
-                        My.Computer.FileSystem.MoveDirectory(AppPath & "\" & txtTC.Text, Isim)
+                        My.Computer.FileSystem.MoveDirectory(AppPath & "\" & txtTC.Text, CStr(Avukat))
                     Else
                         My.Computer.FileSystem.CreateDirectory(Avukat)
                     End If
                 End If
             ElseIf Isim = "" And Sicil = "" Then
                 Avukat = AppPath & "\" & txtTC.Text
-                If Not My.Computer.FileSystem.DirectoryExists(Avukat) Then
+                If txtTC.Text = "" OrElse Not My.Computer.FileSystem.DirectoryExists(Avukat) Then
                     If Not txtTC.Text = "" Then
                         My.Computer.FileSystem.CreateDirectory(Avukat)
                     Else
