@@ -45,13 +45,13 @@ Partial Public Class MainFrm
 
         'F:RAPOR BAŞLIK
         i = rapor_content1
-        i = ReplaceStr(i, "ØsavcılıkØ", UpperText(Dosya("birimAdi").Value.ToString), 1, -1, CompareMethod.Text)
+        i = ReplaceStr(i, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(Dosya("birimAdi").Value.ToString)), 1, -1, CompareMethod.Text)
         i = ReplaceStr(i, "ØbaşlıkØ", IIf(lTip = 5, "BİLGİLENDİRME TUTANAĞI", "UZLAŞTIRMA RAPORU"), 1, -1, CompareMethod.Text)
         DocContent &= i
         'F:SORUŞTURMA NO VEYA MAHKEME BİLGİSİ (HAKİM İŞE KARIŞTIRILACAKSA)
         If Dosya("mahkeme").Value = "" And Dosya("mahkemeNo").Value = "" Then
-            l = ReplaceStr(rapor_contentsoruşturmano, "ØsoruşturmanoØ", Dosya("sorusturmaNo").Value.ToString, 1, -1, CompareMethod.Text)
-            o = ReplaceStr(rapor_contentuzlaştırmano, "ØuzlaştırmanoØ", Dosya("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
+            l = ReplaceStr(rapor_contentsoruşturmano, "ØsoruşturmanoØ", System.Security.SecurityElement.Escape(Dosya("sorusturmaNo").Value.ToString), 1, -1, CompareMethod.Text)
+            o = ReplaceStr(rapor_contentuzlaştırmano, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(Dosya("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
             DocContent &= l
             DocContent &= o
         Else
@@ -64,18 +64,18 @@ Partial Public Class MainFrm
             ElseIf s = MsgBoxResult.Cancel Then
                 GoTo ExitSend
             End If
-            o = ReplaceStr(rapor_contentuzlaştırmano, "ØuzlaştırmanoØ", Dosya("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
-            x = ReplaceStr(rapor_contentmahkeme, "ØmahkemeØ", Dosya("mahkeme").Value.ToString, 1, -1, CompareMethod.Text)
-            y = ReplaceStr(rapor_contentmahkemeno, "ØmahkemeNoØ", Dosya("mahkemeNo").Value.ToString, 1, -1, CompareMethod.Text)
+            o = ReplaceStr(rapor_contentuzlaştırmano, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(Dosya("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
+            x = ReplaceStr(rapor_contentmahkeme, "ØmahkemeØ", System.Security.SecurityElement.Escape(Dosya("mahkeme").Value.ToString), 1, -1, CompareMethod.Text)
+            y = ReplaceStr(rapor_contentmahkemeno, "ØmahkemeNoØ", System.Security.SecurityElement.Escape(Dosya("mahkemeNo").Value.ToString), 1, -1, CompareMethod.Text)
             DocContent &= o
             DocContent &= x
             DocContent &= y
         End If
         'F:Uzlaştırmacı bilgileri
         as1 = rapor_content2
-        as1 = ReplaceStr(as1, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-        as1 = ReplaceStr(as1, "ØisimØ", UpperText(Isim), 1, -1, CompareMethod.Text)
-        as1 = ReplaceStr(as1, "ØadresimØ", Adresim, 1, -1, CompareMethod.Text)
+        as1 = ReplaceStr(as1, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
+        as1 = ReplaceStr(as1, "ØisimØ", System.Security.SecurityElement.Escape(UpperText(Isim)), 1, -1, CompareMethod.Text)
+        as1 = ReplaceStr(as1, "ØadresimØ", System.Security.SecurityElement.Escape(Adresim), 1, -1, CompareMethod.Text)
         as1 = ReplaceStr(as1, "ØgörevtarihiØ", Tarihle(Dosya("gorevlendirmeTarihi").Value), 1, -1, CompareMethod.Text)
         as1 = ReplaceStr(as1, "ØuzatmatarihiØ", Tarihle(Dosya("ekSureTarihi").Value), 1, -1, CompareMethod.Text)
         DocContent &= as1
@@ -87,7 +87,7 @@ Partial Public Class MainFrm
         rdw.Close()
 
         Dim dtZ As DataTable
-        dtZ = dt.Clone()
+        dtZ = dt.Copy()
         Dim lTarafList As Integer = 0
         ' The list starts with one empty element, so it never has zero length. The narrative loops
         ' skip blank entries.
@@ -100,13 +100,13 @@ Partial Public Class MainFrm
             bg = False
             For Each mRow In dtZ.Rows()
                 ' The match key is the upper-cased party name, then "<#>", then tcNo. It is
-                ' compared without regard to case against the whole temsilci or vekil value. A row
-                ' that matches is not listed as a separate party.
-                If mRow("temsilci").ToString.Trim <> "" AndAlso StrComp(UpperText(myRow("kisiKurumAdi").ToString.Trim) & "<#>" & myRow("tcNo").ToString().Trim, mRow("temsilci").ToString.Trim, CompareMethod.Text) = 0 Then
+                ' compared without regard to case against the start of the temsilci or vekil value
+                ' (name<#>tc<#>address<#>phone). A row that matches is not listed as a separate party.
+                If mRow("temsilci").ToString.Trim <> "" AndAlso InStr(1, mRow("temsilci").ToString.Trim & "<#>", UpperText(myRow("kisiKurumAdi").ToString.Trim) & "<#>" & myRow("tcNo").ToString().Trim & "<#>", CompareMethod.Text) = 1 Then
                     bg = True
                     Exit For
                 End If
-                If mRow("vekil").ToString.Trim <> "" AndAlso StrComp(UpperText(myRow("kisiKurumAdi").ToString.Trim) & "<#>" & myRow("tcNo").ToString().Trim, mRow("vekil").ToString.Trim, CompareMethod.Text) = 0 Then
+                If mRow("vekil").ToString.Trim <> "" AndAlso InStr(1, mRow("vekil").ToString.Trim & "<#>", UpperText(myRow("kisiKurumAdi").ToString.Trim) & "<#>" & myRow("tcNo").ToString().Trim & "<#>", CompareMethod.Text) = 1 Then
                     bg = True
                     Exit For
                 End If
@@ -137,12 +137,12 @@ Partial Public Class MainFrm
                             lTel = ""
                         End If
                     End If
-                    by = ReplaceStr(by, "ØtarafsıfatØ", UpperText(myRow("tarafSifati").ToString.Trim, True), 1, -1, CompareMethod.Text)
-                    by = ReplaceStr(by, "ØtarafØ", UpperText(myRow("kisiKurumAdi").ToString.Trim), 1, -1, CompareMethod.Text)
-                    by = ReplaceStr(by, "ØtcnoØ", UpperText(myRow("tcNo").ToString.Trim), 1, -1, CompareMethod.Text)
+                    by = ReplaceStr(by, "ØtarafsıfatØ", System.Security.SecurityElement.Escape(UpperText(myRow("tarafSifati").ToString.Trim, True)), 1, -1, CompareMethod.Text)
+                    by = ReplaceStr(by, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(myRow("kisiKurumAdi").ToString.Trim)), 1, -1, CompareMethod.Text)
+                    by = ReplaceStr(by, "ØtcnoØ", System.Security.SecurityElement.Escape(UpperText(myRow("tcNo").ToString.Trim)), 1, -1, CompareMethod.Text)
                     ' The phone is appended as "address - phone" only when both are present. A
                     ' phone alone is dropped.
-                    by = ReplaceStr(by, "ØadresØ", UpperText(lAdres & IIf(lAdres <> "" And lTel <> "", " - " & lTel, ""), True), 1, -1, CompareMethod.Text)
+                    by = ReplaceStr(by, "ØadresØ", System.Security.SecurityElement.Escape(UpperText(lAdres & IIf(lAdres <> "" And lTel <> "", " - " & lTel, ""), True)), 1, -1, CompareMethod.Text)
                     DocContent &= by
                     'Kanuni Temsilci varsa
                     If myRow("temsilci").ToString.Trim <> "" Then
@@ -152,18 +152,18 @@ Partial Public Class MainFrm
                         ' part 0 goes to the name, part 1 to the number, and parts 2 and 3 are
                         ' joined by a space into the address. With fewer parts the index raises an
                         ' error, which ends in ErrHandle and returns its message.
-                        by = ReplaceStr(by, "ØtarafØ", UpperText(Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(0).Trim), 1, -1, CompareMethod.Text)
-                        by = ReplaceStr(by, "ØtcnoØ", Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(1).Trim, 1, -1, CompareMethod.Text)
-                        by = ReplaceStr(by, "ØadresØ", UpperText(Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(2).Trim & " " & Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(3).Trim, True).Trim, 1, -1, CompareMethod.Text)
+                        by = ReplaceStr(by, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(0).Trim)), 1, -1, CompareMethod.Text)
+                        by = ReplaceStr(by, "ØtcnoØ", System.Security.SecurityElement.Escape(Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(1).Trim), 1, -1, CompareMethod.Text)
+                        by = ReplaceStr(by, "ØadresØ", System.Security.SecurityElement.Escape(UpperText(Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(2).Trim & " " & Split(myRow("temsilci").ToString.Trim, "<#>", , CompareMethod.Binary)(3).Trim, True).Trim), 1, -1, CompareMethod.Text)
                         DocContent &= by
                     End If
                     'Vekil varsa
                     If myRow("vekil").ToString.Trim <> "" Then
                         by = rapor_contenttaraf
                         by = ReplaceStr(by, "ØtarafsıfatØ", "Vekili", 1, -1, CompareMethod.Text)
-                        by = ReplaceStr(by, "ØtarafØ", UpperText(Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(0).Trim), 1, -1, CompareMethod.Text)
-                        by = ReplaceStr(by, "ØtcnoØ", Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(1).Trim, 1, -1, CompareMethod.Text)
-                        by = ReplaceStr(by, "ØadresØ", UpperText(Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(2).Trim & " " & Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(3).Trim, True).Trim, 1, -1, CompareMethod.Text)
+                        by = ReplaceStr(by, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(0).Trim)), 1, -1, CompareMethod.Text)
+                        by = ReplaceStr(by, "ØtcnoØ", System.Security.SecurityElement.Escape(Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(1).Trim), 1, -1, CompareMethod.Text)
+                        by = ReplaceStr(by, "ØadresØ", System.Security.SecurityElement.Escape(UpperText(Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(2).Trim & " " & Split(myRow("vekil").ToString.Trim, "<#>", , CompareMethod.Binary)(3).Trim, True).Trim), 1, -1, CompareMethod.Text)
                         DocContent &= by
                     End If
                 End If
@@ -182,7 +182,7 @@ Partial Public Class MainFrm
         ' The report date is inserted as stored, without going through Tarihle like the dates
         ' above.
         cx = ReplaceStr(cx, "ØraportarihiØ", Dosya("raporTarihi").Value, 1, -1, CompareMethod.Text)
-        cx = ReplaceStr(cx, "ØsuçØ", Dosya("suç").Value, 1, -1, CompareMethod.Text)
+        cx = ReplaceStr(cx, "ØsuçØ", System.Security.SecurityElement.Escape(Dosya("suç").Value), 1, -1, CompareMethod.Text)
         cy = ""
         ' An lTip outside these codes leaves the outcome text empty.
         If lTip = 11 Then cy = "UZLAŞMA GERÇEKLEŞTİ (Edimli)"
@@ -197,7 +197,7 @@ Partial Public Class MainFrm
 
         'F:Yapılan Masraf
         do1 = rapor_contentmasraf
-        do1 = ReplaceStr(do1, "ØmasrafØ", lMasraf, 1, -1, CompareMethod.Text)
+        do1 = ReplaceStr(do1, "ØmasrafØ", System.Security.SecurityElement.Escape(lMasraf), 1, -1, CompareMethod.Text)
         DocContent &= do1
 
         'F:Gelismeler
@@ -235,7 +235,7 @@ Partial Public Class MainFrm
                         Else
                             s1 = lm & " ile yukarıda belirtilen iletişim bilgileri aracılığı ile görüşme sağlanmıştır. Kendisi, adına tanzim edilmiş olan Uzlaşma Teklif Formunu KABUL EDİYORUM ibaresi ile imza altına almış olup, .................... uzlaşma edimini yerine getirmeyi kabul etmiş, işbu uzlaştırma dosyası kapsamında bulunan karşı " & IIf(lTarafList > 2, "taraf(lar)", "taraf") & " ile uzlaşmayı kabul ettiğini beyan etmiştir."
                         End If
-                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", s1, 1, -1, CompareMethod.Text)
+                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", System.Security.SecurityElement.Escape(s1), 1, -1, CompareMethod.Text)
                     End If
                 Next
 
@@ -254,7 +254,7 @@ Partial Public Class MainFrm
                         s1 = ""
                         s1 = lm & " ile yukarıda belirtilen iletişim bilgileri aracılığı ile görüşme sağlanmıştır. Kendisi, adına tanzim edilmiş olan Uzlaşma Teklif Formunu KABUL EDİYORUM ibaresi ile imza altına almış olup, işbu uzlaştırma dosyası kapsamında bulunan karşı " & IIf(lTarafList > 2, "taraf(lar)", "taraf") & " ile herhangi bir edim talep etmeksizin uzlaşmayı kabul ettiğini beyan etmiştir."
 
-                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", s1, 1, -1, CompareMethod.Text)
+                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", System.Security.SecurityElement.Escape(s1), 1, -1, CompareMethod.Text)
                     End If
                 Next
             Case 2
@@ -275,7 +275,7 @@ Partial Public Class MainFrm
                         Else
                             s1 = lm & " ile yukarıda belirtilen iletişim bilgileri aracılığı ile görüşme sağlanmıştır. Kendisi, adına tanzim edilmiş olan Uzlaşma Teklif Formunu KABUL EDİYORUM ibaresi ile imza altına almış ise de, ................... sebebiyle ................... beyan etmiştir."
                         End If
-                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", s1, 1, -1, CompareMethod.Text)
+                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", System.Security.SecurityElement.Escape(s1), 1, -1, CompareMethod.Text)
                     End If
                 Next
             Case 31
@@ -295,7 +295,7 @@ Partial Public Class MainFrm
                         ' In partial agreement, the other party accepted is left as a blank, and
                         ' the remaining parties are recorded as refusing.
                         s1 = lm & " ile yukarıda belirtilen iletişim bilgileri aracılığı ile görüşme sağlanmıştır. Kendisi, adına tanzim edilmiş olan Uzlaşma Teklif Formunu KABUL EDİYORUM ibaresi ile imza altına almış olup, .................... uzlaşma ediminin yerine getirilmesi karşılığı ve neticesinde, .................... ile uzlaşmayı kabul ettiğini, diğer " & IIf(lTarafList > 2, "taraf(lar)", "taraf") & " ile uzlaşmayı kabul etmediğini beyan etmiştir."
-                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", s1, 1, -1, CompareMethod.Text)
+                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", System.Security.SecurityElement.Escape(s1), 1, -1, CompareMethod.Text)
                     End If
                 Next
             Case 32
@@ -312,7 +312,7 @@ Partial Public Class MainFrm
                         lm = ll & " " & in1 & IIf(Split(arrayList(i1), "|")(4).Trim <> "", " (Kanuni Temsilcisi: " & UpperText(Split(Split(arrayList(i1), "|")(4), "<#>")(0).Trim, True) & ")", "")
                         s1 = ""
                         s1 = lm & " ile yukarıda belirtilen iletişim bilgileri aracılığı ile görüşme sağlanmıştır. Kendisi, adına tanzim edilmiş olan Uzlaşma Teklif Formunu KABUL EDİYORUM ibaresi ile imza altına almış olup, .................... ile herhangi bir edim talep etmeksizin uzlaşmayı kabul ettiğini, diğer " & IIf(lTarafList > 2, "taraf(lar)", "taraf") & " ile uzlaşmayı kabul etmediğini beyan etmiştir."
-                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", s1, 1, -1, CompareMethod.Text)
+                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", System.Security.SecurityElement.Escape(s1), 1, -1, CompareMethod.Text)
                     End If
                 Next
             Case 4, 5
@@ -330,7 +330,7 @@ Partial Public Class MainFrm
                         s1 = ""
                         s1 = lm & " ile yukarıda belirtilen iletişim bilgileri aracılığı ile görüşme sağlanmıştır. Kendisi, adına tanzim edilmiş olan Uzlaşma Teklif Formunu KABUL ............. ibaresi ile imza altına almış olup, .................... beyan etmiştir."
 
-                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", s1, 1, -1, CompareMethod.Text)
+                        if1 &= ReplaceStr(rapor_content4parag, "ØgelişmemetniØ", System.Security.SecurityElement.Escape(s1), 1, -1, CompareMethod.Text)
                     End If
                 Next
         End Select
@@ -368,7 +368,7 @@ Partial Public Class MainFrm
             lo = ReplaceStr(lo, "Øsıfat2Ø", "", 1, -1, CompareMethod.Text)
             lo = ReplaceStr(lo, "Øtaraf3Ø", "", 1, -1, CompareMethod.Text)
             lo = ReplaceStr(lo, "Øsıfat3Ø", "", 1, -1, CompareMethod.Text)
-            lo = ReplaceStr(lo, "Øtaraf4Ø", lq, 1, -1, CompareMethod.Text)
+            lo = ReplaceStr(lo, "Øtaraf4Ø", System.Security.SecurityElement.Escape(lq), 1, -1, CompareMethod.Text)
             lo = ReplaceStr(lo, "Øsıfat4Ø", "Uzlaştırmacı", 1, -1, CompareMethod.Text)
             DocContent &= lo
             lo = rapor_contentimza
@@ -390,8 +390,8 @@ Partial Public Class MainFrm
                     ' each part padded by 30 spaces.
                     ll = ll & StrDup(30, " ") & UpperText(Split(Split(arrayList(i1), "|")(4), "<#>")(0).Trim, True) & StrDup(30, " ") & "Kanuni Temsilcisi"
                 End If
-                lo = ReplaceStr(lo, "Øtaraf" & ls.ToString.Trim & "Ø", in1, 1, -1, CompareMethod.Text)
-                lo = ReplaceStr(lo, "Øsıfat" & ls.ToString.Trim & "Ø", ll, 1, -1, CompareMethod.Text)
+                lo = ReplaceStr(lo, "Øtaraf" & ls.ToString.Trim & "Ø", System.Security.SecurityElement.Escape(in1), 1, -1, CompareMethod.Text)
+                lo = ReplaceStr(lo, "Øsıfat" & ls.ToString.Trim & "Ø", System.Security.SecurityElement.Escape(ll), 1, -1, CompareMethod.Text)
                 If ls >= 4 Or i1 = arrayList.GetUpperBound(0) Then
                     lo = ReplaceStr(lo, "Øtaraf1Ø", "", 1, -1, CompareMethod.Text)
                     lo = ReplaceStr(lo, "Øsıfat1Ø", "", 1, -1, CompareMethod.Text)
@@ -406,7 +406,7 @@ Partial Public Class MainFrm
                         lq = UpperText(Isim, True)
                         lr = Split(Isim, " ")(Split(Isim, " ").GetUpperBound(0)).Trim
                         lq = ReplaceStr(lq, " " & lr, " " & UpperText(lr), 1, -1, CompareMethod.Text)
-                        lo = ReplaceStr(lo, "Øtaraf4Ø", lq, 1, -1, CompareMethod.Text)
+                        lo = ReplaceStr(lo, "Øtaraf4Ø", System.Security.SecurityElement.Escape(lq), 1, -1, CompareMethod.Text)
                         lo = ReplaceStr(lo, "Øsıfat4Ø", "Uzlaştırmacı", 1, -1, CompareMethod.Text)
                     Else
                         lo = ReplaceStr(lo, "Øtaraf4Ø", "", 1, -1, CompareMethod.Text)
@@ -435,7 +435,7 @@ Partial Public Class MainFrm
             lq = UpperText(Isim, True)
             lr = Split(Isim, " ")(Split(Isim, " ").GetUpperBound(0)).Trim
             lq = ReplaceStr(lq, " " & lr, " " & UpperText(lr), 1, -1, CompareMethod.Text)
-            lo = ReplaceStr(lo, "Øtaraf4Ø", lq, 1, -1, CompareMethod.Text)
+            lo = ReplaceStr(lo, "Øtaraf4Ø", System.Security.SecurityElement.Escape(lq), 1, -1, CompareMethod.Text)
             lo = ReplaceStr(lo, "Øsıfat4Ø", "Uzlaştırmacı", 1, -1, CompareMethod.Text)
             DocContent &= lo
         End If
@@ -446,7 +446,7 @@ Partial Public Class MainFrm
             lt = ReplaceStr(lt, "ØsavcıØ", "", 1, -1, CompareMethod.Text)
             lt = ReplaceStr(lt, "ØmakamØ", "Hakim", 1, -1, CompareMethod.Text)
         Else
-            lt = ReplaceStr(lt, "ØsavcıØ", Dosya("savcı").Value.ToString, 1, -1, CompareMethod.Text)
+            lt = ReplaceStr(lt, "ØsavcıØ", System.Security.SecurityElement.Escape(Dosya("savcı").Value.ToString), 1, -1, CompareMethod.Text)
             lt = ReplaceStr(lt, "ØmakamØ", "Cumhuriyet Savcısı", 1, -1, CompareMethod.Text)
         End If
 
