@@ -173,8 +173,6 @@ Partial Public Class MainFrm
                 cOptions(0).AddArgument("--disable-infobars")
                 cOptions(0).AddArgument("--disable-cookie-encryption")
                 cOptions(0).AddArgument("--noerrdialogs")
-                cOptions(0).AddArgument("--no-sandbox")
-                cOptions(0).AddArgument("--allow-file-access-from-files")
                 cOptions(0).AddArgument("--enable-file-cookies")
                 cOptions(0).AddArgument("--content-shell-hide-toolbar")
 
@@ -241,7 +239,7 @@ Partial Public Class MainFrm
                                 If s1 > 0 Then
                                     Dim s2 As Object = InStr(s1, Ln, "(", CompareMethod.Text)
                                     If s2 > 0 Then
-                                        DriverVersion = Split(Mid(ChromeLogs, s1 + Len("[INFO]: Starting ChromeDriver")), "(")(0).Trim
+                                        DriverVersion = Split(Mid(Ln, s1 + Len("[INFO]: Starting ChromeDriver")), "(")(0).Trim
                                         ChromeDriverVersion = Split(DriverVersion, ".")(0).Trim.PadLeft(4, "0") & Split(DriverVersion, ".")(1).Trim.PadLeft(4, "0")
                                     End If
                                 End If
