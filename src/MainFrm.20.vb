@@ -318,7 +318,7 @@ devam:
 
                     ResponseTxt1 = ""
                     ResponseTxt1 = Chrome_Response("https://uzlastirmaci.uyap.gov.tr/getUzlastirmaciDurumveKomisyonBilgileri.ajx")
-                    If ResponseTxt1.ToString = "CANCEL" Then Exit Sub
+                    If ResponseTxt1.ToString = "CANCEL" Then isConnected = False : GoTo bitis
 
                     Dim tr As Object = 0
                     tr = InStr(1, ResponseTxt1, """uzlastirmaciId"":", CompareMethod.Text)
@@ -423,10 +423,12 @@ devam:
                         While rd.Read
                             Application.DoEvents()
                             If bCancel = True Then
+                                rd.Close()
+                                Command.Dispose()
                                 StartTimers(enabll)
                                 Exit Sub
                             End If
-                            If CancelConnect = True Then GoTo bitis
+                            If CancelConnect = True Then rd.Close() : Command.Dispose() : GoTo bitis
                             txtTC.Items.Add(rd.Item("tcme"))
                         End While
                         txtTC.Text = tttext
@@ -451,7 +453,7 @@ devam:
                                         Continue For
                                     End If
                                     If bCancel = True Or bCancelLoad = True Then
-                                        Exit Sub
+                                        GoTo bitis
                                     End If
                                     buZaman = rdElreto(msk, "buzaman")
                                 Next
