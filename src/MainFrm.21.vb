@@ -31,7 +31,7 @@ Partial Public Class MainFrm
                 KapalıDosya += 1
             End If
 
-            Select Case Row.Cells("raporSonuc").Value
+            Select Case If(IsDBNull(Row.Cells("raporSonuc").Value), 0, Row.Cells("raporSonuc").Value)
                 Case 1
                     dSonuç1 += 1
                 Case 2
@@ -102,6 +102,8 @@ Partial Public Class MainFrm
             deleteCommandx.CommandType = CommandType.Text
             deleteCommandx.CommandText = "delete from Dosya where " & gSQLText
             n = deleteCommandx.ExecuteNonQuery
+        Else
+            dr.Close()
         End If
 
         FreezeWindow(DosyaList.Handle, True) : StatusLabel1.Text = "Dosya yok..."
