@@ -28,9 +28,9 @@ Partial Public Class MainFrm
             If bCancel = True Or CancelSelectedIndex = True Then
                 GoTo FinishLoad
             End If
-            If DosyaList.ListObject.Rows(I).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(I).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(DosyaList.ListObject.Rows(I).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(I).Cells("dosyaId").Value) = gDosyaID Then
                 ' Stored responses hold "<apos>" in place of apostrophes.
-                myHTTPStr = ReplaceStr(DosyaList.ListObject.Rows(I).Cells("evrakResponse").Value, "<apos>", "'", 1, -1, CompareMethod.Text)
+                myHTTPStr = ReplaceStr(Convert.ToString(DosyaList.ListObject.Rows(I).Cells("evrakResponse").Value), "<apos>", "'", 1, -1, CompareMethod.Text)
                 xRowsLoad = I
                 Exit For
             End If
