@@ -36,8 +36,8 @@ Partial Public Class MainFrm
             For m As Integer = 0 To Me.DosyaList.ListObject.Rows.Count - 1
                 Application.DoEvents()
                 If bCancel Then GoTo Bitir
-                If (Me.DosyaList.ListObject.Rows(m).Cells("tcme").Value = gTC And
-                    Me.DosyaList.ListObject.Rows(m).Cells("dosyaId").Value = gDosyaId) Or CancelSelectedIndex Then
+                If (Convert.ToString(Me.DosyaList.ListObject.Rows(m).Cells("tcme").Value) = gTC And
+                    Convert.ToString(Me.DosyaList.ListObject.Rows(m).Cells("dosyaId").Value) = gDosyaId) Or CancelSelectedIndex Then
                     idx = m
                     Exit For
                 End If
@@ -86,7 +86,7 @@ Partial Public Class MainFrm
                 DocContent = tType
                 catchstr = DocContent
             Else
-                If IsI = False Or isConnected = False Or CancelSelectedIndex Then GoTo Bitir
+                If IsI = False Or isConnected = False Or CancelSelectedIndex Or Evrak = "" Then GoTo Bitir
                 ' Old downloads of this document are removed. The loop below waits up to 10
                 ' seconds for them to disappear, so an old file is not taken for the new one.
                 Kill(DownloadPath & "\" & "*" & Evrak & "*")
@@ -99,18 +99,18 @@ Partial Public Class MainFrm
 
                 onEvrakDownload = True
                 isDownloadBegin = False
-                For Each chrmDocFile As String In Directory.GetFiles(DownloadPath, "evrak_" & Evrak & "*.*", SearchOption.TopDirectoryOnly)
+                For Each chrmDocFile As String In Directory.GetFiles(DownloadPath, "evrak_" & Evrak & ".*", SearchOption.TopDirectoryOnly)
                     My.Computer.FileSystem.DeleteFile(chrmDocFile)
                 Next
 
                 ' Holds "esasNo|evrakQueryId". The part after "|" is sent as dosyaId.
-                EvrakTree.AccessibleDescription = Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim + "|" + Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("evrakQueryId").Value.ToString.Trim
+                EvrakTree.AccessibleDescription = Me.DosyaList.ListObject.Rows(idx).Cells("esasNo").Value.ToString.Trim + "|" + Me.DosyaList.ListObject.Rows(idx).Cells("evrakQueryId").Value.ToString.Trim
                 Dim mstr4 As Object = ""
                 mstr4 = Chrome_Download_GetEvrakID("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(Evrak) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)))
                 DocContent = ""
                 ' The file is saved as MyDocumentsPath\esasNo\zolw, with "/" in esasNo turned into
                 ' "-". "CANCEL" stops before the downloaded files are saved.
-                DocContent = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(Evrak) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), mstr4, MyDocumentsPath & "\" & ReplaceStr(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, vbTextCompare) & "\" & zolw, False)
+                DocContent = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(Evrak) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), mstr4, MyDocumentsPath & "\" & ReplaceStr(Me.DosyaList.ListObject.Rows(idx).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, vbTextCompare) & "\" & zolw, False)
                 If DocContent.ToString = "CANCEL" Then GoTo Bitir
 
                 Dim mstr5 = ""
@@ -122,7 +122,7 @@ Partial Public Class MainFrm
 
                 ' Only a .udf file is read. It is opened as a zip archive, and its content.xml
                 ' entry is the document text.
-                For Each chrmDocFile As String In Directory.GetFiles(MyDocumentsPath & "\" & ReplaceStr(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, vbTextCompare), zolw & ".*", SearchOption.TopDirectoryOnly)
+                For Each chrmDocFile As String In Directory.GetFiles(MyDocumentsPath & "\" & ReplaceStr(Me.DosyaList.ListObject.Rows(idx).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, vbTextCompare), zolw & ".*", SearchOption.TopDirectoryOnly)
                     Application.DoEvents()
                     If CancelSelectedIndex Then GoTo Bitir
                     If LCase(System.IO.Path.GetExtension(chrmDocFile)) = ".udf" Then
@@ -285,8 +285,8 @@ SavciAlindi:
                     MainModule.Command.Dispose()
                     ' DoEvents lets the selection change during the download, so the form is
                     ' filled only if the same case is still selected.
-                    If Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value = gTC And
-                        Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value = gDosyaId Then
+                    If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And
+                        Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
                         If ToKisi <> "" Then
                             Me.txtSavcı.Text = IIf(Len(ToKisi) <= 30, ToKisi, "")
                             Me.txtSavcı.AccessibleDescription = Me.txtSavcı.Text
@@ -313,8 +313,8 @@ SavciAlindi:
                     Command.Parameters.AddWithValue("@dosyaId", gDosyaId)
                     Command.ExecuteNonQuery()
                     Command.Dispose()
-                    If Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value = gTC And
-                        Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value = gDosyaId Then
+                    If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And
+                        Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
                         If ToKisi <> "" Then
                             Me.txtSavcı.Text = IIf(Len(ToKisi) <= 30, ToKisi, "")
                             Me.txtSavcı.AccessibleDescription = Me.txtSavcı.Text
