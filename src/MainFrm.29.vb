@@ -221,7 +221,7 @@ Partial Public Class MainFrm
         sonuc = IIf(Second(CDate(gTarih)) < 10, "0", "") & Second(CDate(gTarih)).ToString
         gTarih = z & "." & az & "." & bz & " " & durum & ":" & puanguncelleme & ":" & sonuc
 
-        If cmbDurum.SelectedIndex = 1 Then
+        If cmbDurum.SelectedIndex = 1 AndAlso Not x.ToString.Trim = "" Then
             ' 4320 hours is 180 days, the six-month passive limit named in the tooltip. For
             ' example, 100 hours since the status update gives 4220, which is shown as "175 Gün 20
             ' Saat".
