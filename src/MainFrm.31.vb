@@ -22,7 +22,7 @@ Partial Class MainFrm
             If bCancel Or CancelSelectedIndex Then
                 GoTo GM
             End If
-            If DosyaList.ListObject.Rows(mLop).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(mLop).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(DosyaList.ListObject.Rows(mLop).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(mLop).Cells("dosyaId").Value) = gDosyaID Then
                 gIndx = mLop
                 Exit For
             End If
@@ -126,9 +126,9 @@ Partial Class MainFrm
                 isd = True
             End If
         End If
-        Command.Dispose()
 
 GM:
+        If newCommand IsNot Nothing Then newCommand.Dispose()
         bCancelLoad = False
         btnGüncelle.Text = "Güncelle"
         If bCancel Then Exit Sub
