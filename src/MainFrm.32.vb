@@ -42,7 +42,7 @@ Partial Public Class MainFrm
                 GoTo Son
             End If
 
-            If DosyaList.ListObject.Rows(n).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(n).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(DosyaList.ListObject.Rows(n).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(n).Cells("dosyaId").Value) = gDosyaID Then
                 i = n
                 Exit For
             End If
@@ -235,6 +235,7 @@ Partial Public Class MainFrm
                 V1.CommandText = "select doğumtarihi from taraf where guncelKisiKurumNo=@no limit 1"
                 V1.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                 Dim dt1 As String = V1.ExecuteScalar.ToString.Trim
+                V1.Dispose()
 
                 Dim V2 As New SQLiteCommand
                 V2.Connection = Connection
@@ -243,6 +244,7 @@ Partial Public Class MainFrm
                 V2.CommandText = "select doğumyeri from taraf where guncelKisiKurumNo=@no limit 1"
                 V2.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                 Dim dy1 As String = V2.ExecuteScalar.ToString.Trim
+                V2.Dispose()
 
                 Dim V3 As New SQLiteCommand
                 V3.Connection = Connection
@@ -251,6 +253,7 @@ Partial Public Class MainFrm
                 V3.CommandText = "select ana from taraf where guncelKisiKurumNo=@no limit 1"
                 V3.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                 Dim an1 As String = V3.ExecuteScalar.ToString.Trim
+                V3.Dispose()
 
                 Dim V4 As New SQLiteCommand
                 V4.Connection = Connection
@@ -259,13 +262,14 @@ Partial Public Class MainFrm
                 V4.CommandText = "select baba from taraf where guncelKisiKurumNo=@no limit 1"
                 V4.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                 Dim ba1 As String = V4.ExecuteScalar.ToString.Trim
+                V4.Dispose()
 
                 ' The date is written only when the stored value is not 10 characters long
                 ' (dd.MM.yyyy). The first 8 source characters are read as yyyyMMdd: 19850312
-                ' becomes 12.03.1985. CDate parses it in the current culture's date order.
-                If dogumTarih <> "" And Len(dt1) <> 10 Then
+                ' becomes 12.03.1985. Nothing is written when they are not a valid date.
+                Dim dt As Date
+                If dogumTarih <> "" And Len(dt1) <> 10 AndAlso Date.TryParseExact(Strings.Left(dogumTarih, 8).Trim, "yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, dt) Then
                     dogumTarih = Strings.Left(dogumTarih, 8).Trim
-                    Dim dt As Date = CDate(Strings.Right(dogumTarih, 2) & "." & Mid(dogumTarih, 5, 2) & "." & Strings.Left(dogumTarih, 4))
                     dogumTarih = dt.Day.ToString.PadLeft(2, "0") & "." & dt.Month.ToString.PadLeft(2, "0") & "." & dt.Year.ToString.Trim
                     Dim v As New SQLiteCommand
                     v.Connection = Connection
@@ -277,6 +281,7 @@ Partial Public Class MainFrm
                     v.Parameters.AddWithValue("@deger", dogumTarih)
                     v.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                     Dim sonuc = v.ExecuteNonQuery()
+                    v.Dispose()
 
                 End If
 
@@ -292,6 +297,7 @@ Partial Public Class MainFrm
                     v.Parameters.AddWithValue("@deger", dogumyer)
                     v.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                     Dim sonuc = v.ExecuteNonQuery()
+                    v.Dispose()
 
                 End If
 
@@ -305,6 +311,7 @@ Partial Public Class MainFrm
                     v.Parameters.AddWithValue("@deger", anneAd)
                     v.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                     Dim sonuc = v.ExecuteNonQuery()
+                    v.Dispose()
 
                 End If
 
@@ -318,6 +325,7 @@ Partial Public Class MainFrm
                     v.Parameters.AddWithValue("@deger", babaAd)
                     v.Parameters.AddWithValue("@no", gGuncelKisiKurumNo)
                     Dim sonuc = v.ExecuteNonQuery()
+                    v.Dispose()
 
                 End If
             End If
