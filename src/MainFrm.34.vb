@@ -40,7 +40,7 @@ Partial Public Class MainFrm
                 Exit For
             End If
 
-            If DosyaList.ListObject.Rows(i).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(i).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(DosyaList.ListObject.Rows(i).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(i).Cells("dosyaId").Value) = gDosyaID Then
                 gHavaleIndex = i
                 Exit For
             End If
@@ -176,7 +176,9 @@ Partial Public Class MainFrm
                                 gStr = ReplaceStr(gStr, "  ", " ", , , vbTextCompare).Trim
                             Next
                             gStr = Mid(gStr, 1, 19)
-                            If Len(gStr) > 10 Then
+                            If Not IsDate(gStr) Then
+                                gStr = ""
+                            ElseIf Len(gStr) > 10 Then
                                 gGun = IIf(CDate(gStr).Day < 10, "0", "") & CDate(gStr).Day.ToString
                                 gAy = IIf(CDate(gStr).Month < 10, "0", "") & CDate(gStr).Month.ToString
                                 gYil = CDate(gStr).Year.ToString
@@ -199,7 +201,9 @@ Partial Public Class MainFrm
                                 gStr = ReplaceStr(gStr, "  ", " ", , , vbTextCompare).Trim
                             Next
                             gStr = Mid(gStr, 1, 19)
-                            If Len(gStr) > 10 Then
+                            If Not IsDate(gStr) Then
+                                gStr = ""
+                            ElseIf Len(gStr) > 10 Then
                                 gGun = IIf(CDate(gStr).Day < 10, "0", "") & CDate(gStr).Day.ToString
                                 gAy = IIf(CDate(gStr).Month < 10, "0", "") & CDate(gStr).Month.ToString
                                 gYil = CDate(gStr).Year.ToString
