@@ -143,7 +143,7 @@ Partial Public Class MainFrm
                 ' Err is cleared first so that an earlier ignored error cannot send this row to
                 ' the update branch.
                 Err.Clear()
-                tmp = Command.ExecuteNonQuery
+                Command.ExecuteNonQuery()
                 If Err.Number <> 0 Then
                     z = ""
                     ' z is always "" here, so the log label is just the method name. A non-empty z
@@ -166,7 +166,7 @@ Partial Public Class MainFrm
                                           "gGEvrakId=@ggEvrakId"
 
                     Err.Clear()
-                    tmp = Command.ExecuteNonQuery
+                    Command.ExecuteNonQuery()
                     If Err.Number <> 0 Then
                         z = ""
                         WriteLog(Err(), z & IIf(z <> "", "(", "") & System.Reflection.MethodInfo.GetCurrentMethod.Name & IIf(z <> "", ")", ""), "")
@@ -255,6 +255,7 @@ EndOfSub:
         i = ""
         l = ""
         For j = 1 To ArrRcv.GetUpperBound(0)
+            If ArrRcv(j).Trim = "" Then Continue For
             ' Each row becomes "field16=field10=date0=date1=status". All rows are joined by line
             ' breaks into one text value, i, which is stored as a single Ozet row.
             l = ArrRcv(j).Split("~")(16).Trim
@@ -338,7 +339,7 @@ EndOfSub:
         Command.Parameters.AddWithValue("@veri", i)
 
         Err.Clear()
-        tmp = Command.ExecuteNonQuery
+        Command.ExecuteNonQuery()
         If Err.Number <> 0 Then
             z = ""
             WriteLog(Err(), z & IIf(z <> "", "(", "") & System.Reflection.MethodInfo.GetCurrentMethod.Name & IIf(z <> "", ")", ""), "")
@@ -348,7 +349,7 @@ EndOfSub:
                 "tcme=@tcme"
 
             Err.Clear()
-            tmp = Command.ExecuteNonQuery
+            Command.ExecuteNonQuery()
             If Err.Number <> 0 Then
                 z = ""
                 WriteLog(Err(), z & IIf(z <> "", "(", "") & System.Reflection.MethodInfo.GetCurrentMethod.Name & IIf(z <> "", ")", ""), "")
