@@ -187,8 +187,6 @@ RetryCounter:
         ' The request is tried up to three times (ConnControl 1 to 3) while the reply is empty or
         ' carries an error or no-session marker.
         sourceCode = Chrome_Response("https://uzlastirmaci.uyap.gov.tr/getUzlastirmaciDurumveKomisyonBilgileri.ajx")
-        Clipboard.Clear()
-        Clipboard.SetText(sourceCode)
 
         ' CANCEL returns False without touching isConnected, the button caption or JSESSIONID.
         If sourceCode = "CANCEL" Then
