@@ -182,6 +182,7 @@ Partial Public Class MainFrm
             BtnPortalSwitch.Enabled = False
         End If
         ' SelectedRow is 1-based, hence the -1 for the Rows index.
+        izm = ""
         izm = UCase(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaDurumu").Value.ToString)
         ' Bulk update buttons are enabled only for an open file, and only when no connection is in
         ' progress.
