@@ -126,7 +126,7 @@ Partial Public Class MainFrm
                     ToolStripProgressBar1.Visible = True
                     StatusStrip1.Refresh()
 
-                    ReDim bytes(fieldSize)
+                    ReDim bytes(fieldSize - 1)
                     While dataIndex < fieldSize
                         If fieldSize - dataIndex >= iBufferSize Then
                             dataIndex = dataIndex + rdWeb.GetBytes(1, bytesRead, bytes, CInt(bytesRead), iBufferSize)
