@@ -85,7 +85,7 @@ Partial Public Class MainFrm
                     Dim v As Integer = 0
                     Dim chr As String = ""
                     Dim _L = Len(bilgi.Trim)
-                    For p As Integer = 1 To _L
+                    For p As Integer = 1 To _L - 9
                         ' Looks for the first 10-character run shaped as two digits, a
                         ' separator, two digits, a separator, then four digits, where a digit
                         ' is a character found in Rakamlar.
@@ -183,7 +183,7 @@ Partial Public Class MainFrm
                     Dim v As Integer = 0
                     Dim chr As String = ""
                     Dim _L = Len(bilgi.Trim)
-                    For p As Integer = 1 To _L
+                    For p As Integer = 1 To _L - 9
                         If InStr(1, Rakamlar, Mid(bilgi.Trim, p, 1)) > 0 Then
                             If (InStr(1, Rakamlar, Mid(bilgi.Trim, p + 1, 1)) > 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 2, 1)) <= 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 3, 1)) > 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 4, 1)) > 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 5, 1)) <= 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 6, 1)) > 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 7, 1)) > 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 8, 1)) > 0 And InStr(1, Rakamlar, Mid(bilgi.Trim, p + 9, 1)) > 0) Then
 
