@@ -68,17 +68,18 @@ Partial Public Class MainFrm
         Dim raporPath As String = Me.MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(lRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\rapor_*.*"
         ' The start value is older than any real file, so the first match always wins. The strict
         ' comparison keeps the earlier-listed file when two files have equal times.
-        Dim MyDate As Date = "01.01.1900 00:00:00"
+        Dim MyDate As Date = New Date(1900, 1, 1, 0, 0, 0)
         Dim MyFile As String = ""
 
         Dim LastFile = Dir(raporPath, FileAttribute.Normal)
         Do While LastFile <> ""
             Dim lPath As String = Me.MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(lRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & LastFile
             Dim fDate As Date = File.GetLastWriteTime(lPath)
+            fDate = fDate.AddTicks(-(fDate.Ticks Mod TimeSpan.TicksPerSecond))
             If fDate > MyDate Then
-                ' The date is rebuilt from a string without fractions of a second, so files are
+                ' The date is rebuilt without fractions of a second, so files are
                 ' compared at whole-second precision.
-                MyDate = fDate.Day.ToString.PadLeft(2, "0") & "." & fDate.Month.ToString.PadLeft(2, "0") & "." & fDate.Year.ToString.PadRight(4, "0") & " " & fDate.Hour.ToString.PadLeft(2, "0") & ":" & fDate.Minute.ToString.PadLeft(2, "0") & ":" & fDate.Second.ToString.PadLeft(2, "0")
+                MyDate = New Date(fDate.Year, fDate.Month, fDate.Day, fDate.Hour, fDate.Minute, fDate.Second)
                 MyFile = Me.MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(lRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & LastFile
             End If
             ' Dir() continues the enumeration begun above; any other Dir call inside this loop
