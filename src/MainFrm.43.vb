@@ -42,7 +42,7 @@ Partial Public Class MainFrm
             Application.DoEvents()
             If bCancel = True Or CancelSelectedIndex = True Then GoTo QF
 
-            If (DosyaList.ListObject.Rows(i).Cells("tcme").Value = gTC) And (DosyaList.ListObject.Rows(i).Cells("dosyaId").Value = gDosyaID) Then
+            If (Convert.ToString(DosyaList.ListObject.Rows(i).Cells("tcme").Value) = gTC) And (Convert.ToString(DosyaList.ListObject.Rows(i).Cells("dosyaId").Value) = gDosyaID) Then
                 tI = i
                 Exit For
             End If
@@ -147,9 +147,12 @@ Partial Public Class MainFrm
                 Application.DoEvents()
                 ' bCancel leaves here without passing QF, so OnProcess stays set and the timers
                 ' are not restarted.
-                If bCancel = True Then Exit Sub
+                If bCancel = True Then
+                    Command.Dispose()
+                    Exit Sub
+                End If
                 If bCancelLoad = True Then GoTo QF
-                If DosyaList.ListObject.Rows(i).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(i).Cells("dosyaId").Value = gDosyaID Then
+                If Convert.ToString(DosyaList.ListObject.Rows(i).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(i).Cells("dosyaId").Value) = gDosyaID Then
                     DosyaList.ListObject.Rows(i).Cells("evrakResponse").Value = ReplaceStr(ResponseTxt, "'", "<apos>", 1, -1, vbTextCompare)
                     DosyaList.ListObject.Rows(i).Cells("evrakQueryId").Value = evrakId
                     If sDosyaId <> "" Then
@@ -169,7 +172,7 @@ Partial Public Class MainFrm
                     ' DosyaList rows and SelectedRow count from 1, ListObject rows from 0.
                     DosyaList(i + 1).Refresh()
                     ' The form boxes are refreshed only when the updated case is the selected one.
-                    If DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("dosyaId").Value = gDosyaID Then
+                    If Convert.ToString(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaID Then
                         txtSoruşturmaNo.Text = DosyaList.ListObject.Rows(i).Cells("sorusturmaNo").Value.ToString
                         txtSoruşturmaBirim.Text = DosyaList.ListObject.Rows(i).Cells("sorusturmaBirim").Value.ToString
                         txtMahkeme.Text = DosyaList.ListObject.Rows(i).Cells("mahkeme").Value.ToString
@@ -259,6 +262,8 @@ QF:
                 ' </div> turns into a line break. Title text not ending in </div> runs straight
                 ' into "Ana Evrak ID:".
                 DosyaId = ReplaceStr(ReplaceStr(ReplaceStr(Mid(t1, t2 + 6, c1 - (t2 + 6)), """", "", 1, -1, vbTextCompare), "<div>", "", 1, -1, vbTextCompare), "</div>", vbNewLine, 1, -1, vbTextCompare).Trim + "Ana Evrak ID: " + c2 + vbNewLine + "Evrak ID: " + c3
+            Else
+                DosyaId = "Ana Evrak ID: " + c2 + vbNewLine + "Evrak ID: " + c3
             End If
         Else
             DosyaId = "Ana Evrak ID: " + c2 + vbNewLine + "Evrak ID: " + c3
