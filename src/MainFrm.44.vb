@@ -112,7 +112,14 @@ Partial Public Class MainFrm
                 Command.Parameters.Clear()
                 Command.Parameters.AddWithValue("@eparola", ReplaceStr(Encrypt(txtPass.Text, "23032010"), "'", "<#>", 1, -1, CompareMethod.Text))
                 Command.Parameters.AddWithValue("@tcme", txtTC.Text)
+                Err.Clear()
                 Command.ExecuteNonQuery()
+                If Err.Number Then
+                    WriteLog(Err, MethodName & IIf(MethodName <> "", "(", "") & Reflection.MethodBase.GetCurrentMethod().Name & IIf(MethodName <> "", ")", ""), "")
+                    NoLoad = True
+                    chkHatırla.Checked = False
+                    NoLoad = False
+                End If
             End If
             Command.Dispose()
         Else
@@ -216,7 +223,11 @@ Partial Public Class MainFrm
         If rd.HasRows Then
             Do While rd.Read
                 System.Windows.Forms.Application.DoEvents()
-                If bCancel Then Exit Sub
+                If bCancel Then
+                    rd.Close()
+                    Command.Dispose()
+                    Exit Sub
+                End If
 
                 Isim = rd("isim")
                 Sicil = rd("sicil")
