@@ -37,8 +37,8 @@ Partial Public Class MainFrm
                 My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & esasNoText)
                 ' The .udf and .docx paths share the same stem and differ only in extension. Two
                 ' forms for the same party with the same Tarihle result share one file name.
-                Dim savePath As String = MyDocumentsPath & "\" & esasNoText & "\" & "teklif_formu " & TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
-                Dim docxPath As String = MyDocumentsPath & "\" & esasNoText & "\" & "teklif_formu " & TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
+                Dim savePath As String = MyDocumentsPath & "\" & esasNoText & "\" & "teklif_formu " & FixPath(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+                Dim docxPath As String = MyDocumentsPath & "\" & esasNoText & "\" & "teklif_formu " & FixPath(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
 
                 Dim soruşturma, Sorgu
                 ' The investigation number is used only when both court fields are empty. If
@@ -94,7 +94,7 @@ Partial Public Class MainFrm
                 If TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("temsilci").Value.ToString.Trim = "" Then
                     sContent = sContent & "<table tableName=" & Chr(34) & "Sabit" & Chr(34) & " columnCount=" & Chr(34) & "3" & Chr(34) & " columnSpans=" & Chr(34) & "90,9,312" & Chr(34) & " border=" & Chr(34) & "borderCell" & Chr(34) & ">" & vbCrLf
                 Else
-                    sContent = sContent & "<table tableName=" & Chr(34) & "Sabit" & Chr(34) & " columnCount=" & Chr(34) & "3" & Chr(34) & " columnSpans=" & Chr(34) & "90,9,156,156" & Chr(34) & " border=" & Chr(34) & "borderCell" & Chr(34) & ">" & vbCrLf
+                    sContent = sContent & "<table tableName=" & Chr(34) & "Sabit" & Chr(34) & " columnCount=" & Chr(34) & "4" & Chr(34) & " columnSpans=" & Chr(34) & "90,9,156,156" & Chr(34) & " border=" & Chr(34) & "borderCell" & Chr(34) & ">" & vbCrLf
                 End If
                 sContent = sContent & "<row rowName=" & Chr(34) & "row1" & Chr(34) & " rowType=" & Chr(34) & "dataRow" & Chr(34) & ">" & vbCrLf
                 sContent = sContent & "<cell>" & vbCrLf
@@ -389,29 +389,29 @@ Partial Public Class MainFrm
                     ' with CompareMethod.Text, so case does not matter. Each placeholder here must
                     ' exist in both form_content and form_content_temsilci, or the literal text
                     ' stays in the document.
-                    content = ReplaceStr(content, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØsoruşturmanoØ", soruşturma, 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(.Item("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØsoruşturmanoØ", System.Security.SecurityElement.Escape(soruşturma), 1, -1, CompareMethod.Text)
                     content = ReplaceStr(content, "ØsoruşturmamahkemeØ", Sorgu, 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØtcØ", TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("tcNo").Value.ToString, 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØsıfatØ", UpperText(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("tarafSifati").Value.ToString, False), 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØtarafØ", UpperText(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("kisikurumAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØbabaanaØ", Baba & IIf(Baba <> "" And Ana <> "", " - ", "") & Ana, 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØdoğumyeritarihiØ", DoğumYeri & IIf((DoğumYeri <> "" And DoğumTarihi <> ""), " - ", "") & DoğumTarihi, 1, -1, CompareMethod.Text)
-                    content = ReplaceStr(content, "ØadrestelefonØ", Telefon & IIf(Telefon <> "" And GSMTelefon <> "", " Telefon: ", "") & GSMTelefon, 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØtcØ", System.Security.SecurityElement.Escape(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("tcNo").Value.ToString), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØsıfatØ", System.Security.SecurityElement.Escape(UpperText(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("tarafSifati").Value.ToString, False)), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("kisikurumAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØbabaanaØ", System.Security.SecurityElement.Escape(Baba & IIf(Baba <> "" And Ana <> "", " - ", "") & Ana), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØdoğumyeritarihiØ", System.Security.SecurityElement.Escape(DoğumYeri & IIf((DoğumYeri <> "" And DoğumTarihi <> ""), " - ", "") & DoğumTarihi), 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØadrestelefonØ", System.Security.SecurityElement.Escape(Telefon & IIf(Telefon <> "" And GSMTelefon <> "", " Telefon: ", "") & GSMTelefon), 1, -1, CompareMethod.Text)
                     If TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("temsilci").Value.ToString.Trim = "" Then
                     Else
                         Dim varray = TarafList.ListObject.Rows(lRowTaraf - 1).Cells.Item("temsilci").Value.ToString.Trim
                         Dim vTelefon As String = UpperText(Split(varray, "<#>")(2).Trim, True)
                         Dim vGSMTelefon As String = Split(varray, "<#>")(3).Trim
-                        content = ReplaceStr(content, "ØvtcØ", Split(varray, "<#>")(1).Trim, 1, -1, CompareMethod.Text)
+                        content = ReplaceStr(content, "ØvtcØ", System.Security.SecurityElement.Escape(Split(varray, "<#>")(1).Trim), 1, -1, CompareMethod.Text)
                         content = ReplaceStr(content, "ØvsıfatØ", "KANUNİ TEMSİLCİ", 1, -1, CompareMethod.Text)
-                        content = ReplaceStr(content, "ØvtarafØ", UpperText(Split(varray, "<#>")(0).Trim, False), 1, -1, CompareMethod.Text)
+                        content = ReplaceStr(content, "ØvtarafØ", System.Security.SecurityElement.Escape(UpperText(Split(varray, "<#>")(0).Trim, False)), 1, -1, CompareMethod.Text)
                         content = ReplaceStr(content, "ØvbabaanaØ", "", 1, -1, CompareMethod.Text)
                         content = ReplaceStr(content, "ØvdoğumyeritarihiØ", "", 1, -1, CompareMethod.Text)
-                        content = ReplaceStr(content, "ØvadrestelefonØ", vTelefon & IIf(vTelefon <> "" And vGSMTelefon <> "", " Telefon: ", "") & vGSMTelefon, 1, -1, CompareMethod.Text)
+                        content = ReplaceStr(content, "ØvadrestelefonØ", System.Security.SecurityElement.Escape(vTelefon & IIf(vTelefon <> "" And vGSMTelefon <> "", " Telefon: ", "") & vGSMTelefon), 1, -1, CompareMethod.Text)
                         ' Widths are swapped only in the representative layout. The sums stay
                         ' equal, 3739 + 3260 = 6999 = 3500 + 3499, so the table keeps its total
                         ' width while the two columns become almost equal. Every occurrence of
@@ -420,7 +420,7 @@ Partial Public Class MainFrm
                         content = ReplaceStr(content, "w:w=""3739""", "w:w=""3500""", 1, -1, CompareMethod.Text)
                         content = ReplaceStr(content, "w:w=""3260""", "w:w=""3499""", 1, -1, CompareMethod.Text)
                     End If
-                    content = ReplaceStr(content, "ØsuçØ", .Item("suç").Value.ToString.ToUpper, 1, -1, CompareMethod.Text)
+                    content = ReplaceStr(content, "ØsuçØ", System.Security.SecurityElement.Escape(.Item("suç").Value.ToString.ToUpper), 1, -1, CompareMethod.Text)
                     content = ReplaceStr(content, "ØsuçlarØ", IIf(InStr(1, .Item("suç").Value.ToString, ",") > 0, "suçlarının", "suçunun"), 1, -1, CompareMethod.Text)
 
                     ' Everything before this point runs under On Error Resume Next, and failures
