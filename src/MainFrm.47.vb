@@ -14,8 +14,8 @@ Partial Public Class MainFrm
 
     Private Sub PrintBilgi(lRowDosya As Long)
 
-        ' A failing step, printing included, is skipped silently and the next line runs.
-        On Error Resume Next
+        ' A failing step, printing included, stops here and its error is shown to the user.
+        On Error GoTo PrintHata
 
         Dim doc As New Printing.PrintDocument()
         Dim dialog As New PrintDialog
@@ -33,17 +33,21 @@ Partial Public Class MainFrm
             doc.Print()
         End If
 
+        Exit Sub
+PrintHata:
+        MsgBox(Err.Description, MsgBoxStyle.Critical, "Elreto Uzlaştırmacı Uygulaması")
+
     End Sub
 
     ''' <summary>
-    ''' Only a property named Image of type Image matches; if it is unset, Nothing is returned.
+    ''' Only a property named Image of type Image matches; if it is unset, the control is drawn instead.
     ''' </summary>
     Private Function GetControlImage(ctlIn As Control) As Image
         'Here we "capture" (snap) an image of our control
 
         Dim imgI As PropertyInfo = ctlIn.GetType.GetProperty("Image", GetType(Image))
         'Check to see if a PictureBox or other image already exists within this control
-        If imgI Is Nothing Then
+        If imgI Is Nothing OrElse imgI.GetValue(ctlIn, Nothing) Is Nothing Then
             'If no image exists then draw the control into a new bitmap
             Dim BuildImg As New Bitmap(ctlIn.Width, ctlIn.Height)
             ctlIn.DrawToBitmap(BuildImg, ctlIn.ClientRectangle)
