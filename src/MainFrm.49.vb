@@ -82,7 +82,7 @@ Partial Public Class MainFrm
 
                 AdresList.Select()
                 AdresList.Focus()
-                t = StopTimers()
+                StopTimers()
                 SelRow = 0
                 ' Modal wait without ShowDialog: SelRow is the handshake flag. 0 means still
                 ' waiting, 1 means accept (double-click, Enter or Button1) and -1 means cancel
@@ -92,7 +92,7 @@ Partial Public Class MainFrm
                     Application.DoEvents()
                     If bCancel Then Exit While
                 End While
-                If bCancel Then StartTimers(t) : Exit Function
+                If bCancel Then PanelAdresSeç.Visible = False : StartTimers(t) : Exit Function
                 StartTimers(t)
                 PanelAdresSeç.Visible = False
                 If SelRow = -1 Then
@@ -186,13 +186,13 @@ Partial Public Class MainFrm
 
                 AdresList.Select()
                 AdresList.Focus()
-                t = StopTimers()
+                StopTimers()
                 SelRow = 0
                 While SelRow = 0
                     Application.DoEvents()
                     If bCancel Then Exit While
                 End While
-                If bCancel Then StartTimers(t) : Exit Function
+                If bCancel Then PanelAdresSeç.Visible = False : StartTimers(t) : Exit Function
                 StartTimers(t)
                 PanelAdresSeç.Visible = False
                 If SelRow = -1 Then
@@ -308,7 +308,7 @@ Partial Public Class MainFrm
         txtMahkeme.Width = Label8.Left - txtMahkeme.Left - 10
         txtSuç.Width = Label8.Left - txtSuç.Left - 10
         txtSavcı.Width = Label8.Left - txtSavcı.Left - 10
-        txtGönderenSavcı.Width = Label8.Left - txtSavcı.Left - 10
+        txtGönderenSavcı.Width = Label8.Left - txtGönderenSavcı.Left - 10
 
         Label9.Left = Me.txtRaporTarihi.Right + 10
         txtSonuç.Left = Label9.Right + 0
