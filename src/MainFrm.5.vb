@@ -166,7 +166,7 @@ Devam:              On Error Resume Next
                             Result = True
                             For i As Integer = 1 To m_rdRows.GetUpperBound(0)
                                 If m_rdRows(i).Trim = "" Then Continue For
-                                If bCancel = True Or bCancelLoad Then Exit Sub
+                                If bCancel = True Or bCancelLoad Then GoTo Final1
 
                                 buZaman = rdElreto(i, "buzaman")
                             Next
