@@ -105,10 +105,10 @@ Partial Public Class MainFrm
                 If rd.HasRows Then
                     Do While rd.Read
 
-                        ProcessAdd(rd("adi").ToString & " " & rd("soyadi").ToString & " Telefonları Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
-                        ProcessAdd(rd("adi").ToString & " " & rd("soyadi").ToString & " Adresleri Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
-                        ProcessAdd(rd("adi").ToString & " " & rd("soyadi").ToString & " Cezaevi Bilgisi Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
-                        ProcessAdd(rd("adi").ToString & " " & rd("soyadi").ToString & " Vasi Bilgisi Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
+                        ProcessAdd((rd("adi").ToString & " " & rd("soyadi").ToString).Replace("-", " ") & " Telefonları Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
+                        ProcessAdd((rd("adi").ToString & " " & rd("soyadi").ToString).Replace("-", " ") & " Adresleri Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
+                        ProcessAdd((rd("adi").ToString & " " & rd("soyadi").ToString).Replace("-", " ") & " Cezaevi Bilgisi Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
+                        ProcessAdd((rd("adi").ToString & " " & rd("soyadi").ToString).Replace("-", " ") & " Vasi Bilgisi Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
 
                     Loop
                 End If
