@@ -77,6 +77,7 @@ Partial Public Class MainFrm
         Exit Sub
 Show_File:
         FoundedPath = ""
+        If UNUL = "" Then Exit Sub
         Dim FList3() As String = System.IO.Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & FoldeRPath, "*" & UNUL & "*.*", System.IO.SearchOption.TopDirectoryOnly)
         For Each FoundedPath In FList3
             If FoundedPath.Trim <> "" Then ShellExecute(Me.Handle, "OPEN", FoundedPath, Nothing, Nothing, 1) : Exit Sub
@@ -171,7 +172,7 @@ Show_File:
         On Error Resume Next
         Dim sLines() As String = Split(sNode.ToolTipText, vbNewLine)
         For Each sLine As String In sLines
-            If StrComp(Strings.Left(sLine.Trim, ("Evrak ID: " & sEid).Length), "Evrak ID: " & sEid, CompareMethod.Text) = 0 And sNode.Text = sText Then Return sNode
+            If Strings.Left(sLine.Trim, Len("Evrak ID:")) = "Evrak ID:" AndAlso StrComp(Split(sLine.Trim, ":")(1).Trim, sEid, CompareMethod.Text) = 0 And sNode.Text = sText Then Return sNode
         Next
         For Each ND In sNode.Nodes
             sNode = GetRealNode(ND, sEid, sText)
@@ -233,13 +234,13 @@ Show_File:
             Loop
             ' Old downloads with either ID are removed first. The loop waits up to 10 seconds, or
             ' until cancel, for them to disappear so they are not mistaken for the new file.
-            Kill(DownloadPath & "\*" & FixPath(nUNUL) & "*")
+            If nUNUL <> "" Then Kill(DownloadPath & "\*" & FixPath(nUNUL) & "*")
             Dim dd As Object = Now()
             Do
                 Application.DoEvents()
             Loop Until bCancel = True Or Dir(DownloadPath & "\*" & FixPath(nUNUL) & "*", vbNormal) = "" Or Math.Abs(DateDiff(DateInterval.Second, dd, Now())) >= 10
             If bCancel = True Then Exit Sub
-            Kill(DownloadPath & "\*" & FixPath(RealEvrakID) & "*")
+            If RealEvrakID <> "" Then Kill(DownloadPath & "\*" & FixPath(RealEvrakID) & "*")
             dd = Now()
             Do
                 Application.DoEvents()
@@ -248,12 +249,16 @@ Show_File:
             onEvrakDownload = True
             isDownloadBegin = False
             ' Leftover files with the "evrak_" prefix are also removed for both IDs.
-            For Each strFile As String In System.IO.Directory.GetFiles(DownloadPath, "evrak_" & FixPath(nUNUL) & "*.*", System.IO.SearchOption.TopDirectoryOnly)
-                My.Computer.FileSystem.DeleteFile(strFile)
-            Next
-            For Each strFile As String In System.IO.Directory.GetFiles(DownloadPath, "evrak_" & FixPath(RealEvrakID) & "*.*", System.IO.SearchOption.TopDirectoryOnly)
-                My.Computer.FileSystem.DeleteFile(strFile)
-            Next
+            If nUNUL <> "" Then
+                For Each strFile As String In System.IO.Directory.GetFiles(DownloadPath, "evrak_" & FixPath(nUNUL) & ".*", System.IO.SearchOption.TopDirectoryOnly)
+                    My.Computer.FileSystem.DeleteFile(strFile)
+                Next
+            End If
+            If RealEvrakID <> "" Then
+                For Each strFile As String In System.IO.Directory.GetFiles(DownloadPath, "evrak_" & FixPath(RealEvrakID) & ".*", System.IO.SearchOption.TopDirectoryOnly)
+                    My.Computer.FileSystem.DeleteFile(strFile)
+                Next
+            End If
             ' This is rebuilt from the selected case row as "esasNo|evrakQueryId". Part 1 is the
             ' dosyaId sent to the portal.
             EvrakTree.AccessibleDescription = DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim & "|" & DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("evrakQueryId").Value.ToString.Trim
