@@ -13,11 +13,11 @@ DoColors:
             ' repeats.
             Application.DoEvents()
             Dim N As Object = Color.FromArgb(255, GetRandom(0, 255), GetRandom(0, 255), GetRandom(0, 255))
-            If N <> System.Drawing.SystemColors.Control _
-                And N <> System.Drawing.SystemColors.ControlLight _
-                And N <> Color.White _
-                And N <> Color.Black _
-                And N <> Color.Blue Then Return Color.FromArgb(255, GetRandom(0, 255), GetRandom(0, 255), GetRandom(0, 255))
+            If N.ToArgb <> System.Drawing.SystemColors.Control.ToArgb _
+                And N.ToArgb <> System.Drawing.SystemColors.ControlLight.ToArgb _
+                And N.ToArgb <> Color.White.ToArgb _
+                And N.ToArgb <> Color.Black.ToArgb _
+                And N.ToArgb <> Color.Blue.ToArgb Then Return N
             GoTo DoColors
 
         Catch ex As Exception
