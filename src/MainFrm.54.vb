@@ -160,9 +160,9 @@ Partial Public Class MainFrm
         TipPanel(i).Tag = "Süreci tamamlayarak Uzlaştırma Bürosuna teslim ettiğiniz dosyalarınıza ait olan ödeme bilgilerini burada görebilirsiniz." & vbNewLine & vbNewLine & "Portala bağlı olduğunuz sürece istediğiniz her zaman Reddiyatlar listenizi güncelleyebilir ve veritabanına kaydedilmesini sağlayabilirsiniz."
 
         ' Reads TipPanel(0), so bubble 0 must be placed before this one.
+        TipPanel(i).Left = TabMain.Parent.Left + TabMain.Left + 5
         TipPanel(i).Width = TipPanel(0).Left - TipPanel(i).Left - 60
         TipPanel(i).Height = 150
-        TipPanel(i).Left = TabMain.Parent.Left + TabMain.Left + 5
         TipPanel(i).Top = TabMain.Parent.Top + TabMain.Top + 15
 
         TipPanel(i).Visible = True
@@ -196,11 +196,11 @@ Partial Public Class MainFrm
         End If
         TipPanel(i).Tag = "Bu uygulama size aynı zamanda bağlı olduğunuz portalı bağımsız olarak kullanma şansı da sunar." & vbNewLine & vbNewLine & "Burada portalınızı görebilir ve kullanabilirsiniz."
 
-        TipPanel(i).Width = TipPanel(0).Left + TipPanel(0).Width - TipPanel(i).Left
         TipPanel(i).Height = 339
         ' Placed 5 to the right of bubble 2 and level with its top, so bubbles 0 and 2 must both
         ' be laid out before this one.
         TipPanel(i).Left = TipPanel(2).Left + TipPanel(2).Width + 5
+        TipPanel(i).Width = TipPanel(0).Left + TipPanel(0).Width - TipPanel(i).Left
         TipPanel(i).Top = TipPanel(2).Top
 
         TipPanel(i).Visible = True
