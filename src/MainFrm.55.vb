@@ -33,6 +33,8 @@ Partial Public Class MainFrm
                 ' once instead of laying out again.
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 ' A regular-style copy of the panel's font, so a bold or italic panel font does
                 ' not carry into the tip text.
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
@@ -124,10 +126,16 @@ Partial Public Class MainFrm
                 ' 10 px in from each side and is exactly H tall, matching the margins added to
                 ' Height.
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 30, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 1
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -172,10 +180,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 30, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 2
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -221,10 +235,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 30, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 3
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -280,10 +300,16 @@ Partial Public Class MainFrm
                 End Using
                 ' Text starts 10 px below the body top at y D.
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10 + (TipPanel(0).Height - (TipPanel(2).Top - TipPanel(0).Top) + 10), TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 4
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -332,10 +358,16 @@ Partial Public Class MainFrm
                 ' Text starts 10 px below the body top. Height = H + 40 leaves 10 px above the
                 ' text, 10 px below it and the 20 px arrow strip.
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 5
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -377,10 +409,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 6
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -422,10 +460,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 7
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -472,10 +516,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10 + (TipPanel(0).Height - (TipPanel(2).Top - TipPanel(0).Top) + 10), TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 8
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -518,10 +568,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 9
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -566,10 +622,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 30, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 10
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 20, 0), TextFormatFlags.WordBreak)
@@ -611,15 +673,21 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 11
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 ' The body ends 21 px from the right edge to leave room for the side arrow, hence
                 ' the narrower measuring width.
-                Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 40, 0), TextFormatFlags.WordBreak)
+                Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 50, 0), TextFormatFlags.WordBreak)
                 Dim H = A.Height
                 TipPanel(i).Width = 400
                 ' There is no arrow strip above or below, so only 10 px go above the text and 10
@@ -665,10 +733,16 @@ Partial Public Class MainFrm
                 ' Text runs from x 10 to Width - 40, for example 360 on a 400 px panel, clear of
                 ' the body edge at 379.
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 10, TipPanel(i).Width - 50, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 12
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size, FontStyle.Regular)
                 Dim R = 10
                 Dim A As Size = TextRenderer.MeasureText(TipPanel(i).Tag, F, New Size(TipPanel(i).Width - 40, 0), TextFormatFlags.WordBreak)
@@ -711,10 +785,16 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 30, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
             Case 13
                 If NoLoad = True Then Exit Sub
                 NoLoad = True
+                Dim OldPath = TipPath(i)
+                Dim OldRegion = TipPanel(i).Region
                 ' Bold and 2 points larger than the panel font. The measure and draw calls both
                 ' use this font, so the height fits the text.
                 Dim F As New Font(TipPanel(i).Font.Name, TipPanel(i).Font.Size + 2, FontStyle.Bold)
@@ -759,6 +839,10 @@ Partial Public Class MainFrm
                     End With
                 End Using
                 TextRenderer.DrawText(e.Graphics, TipPanel(i).Tag, F, New Rectangle(10, 30, TipPanel(i).Width - 20, H), TipPanel(i).ForeColor, TipPanel(i).BackColor, TextFormatFlags.WordBreak Or TextFormatFlags.VerticalCenter)
+                P1.Dispose()
+                F.Dispose()
+                If OldPath IsNot Nothing AndAlso OldPath IsNot TipPath(i) Then OldPath.Dispose()
+                If OldRegion IsNot Nothing AndAlso OldRegion IsNot TipPanel(i).Region Then OldRegion.Dispose()
                 NoLoad = False
         End Select
     End Sub
