@@ -66,6 +66,7 @@ Partial Public Class MainFrm
                 pen.DashStyle = DashStyle.Solid
                 graphic.DrawPath(pen, thePath)
             End Using
+            graphic.Dispose()
 
         End If
 
@@ -94,6 +95,7 @@ Partial Public Class MainFrm
                 pen.DashStyle = DashStyle.Solid
                 graphic.DrawPath(pen, thePath)
             End Using
+            graphic.Dispose()
 
         End If
 
