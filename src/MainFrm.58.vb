@@ -84,9 +84,9 @@ Partial Public Class MainFrm
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & lDosyaPath)
 
         ' All three paths share the same timestamped name, but only the one for lMethod is used.
-        Dim PathUDF As String = MyDocumentsPath & "\" & lDosyaPath & "\" & "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString) & ".udf"
-        Dim PathDOCX As String = MyDocumentsPath & "\" & lDosyaPath & "\" & "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString) & ".docx"
-        Dim PathTIF As String = MyDocumentsPath & "\" & lDosyaPath & "\" & "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString) & ".tif"
+        Dim PathUDF As String = MyDocumentsPath & "\" & lDosyaPath & "\" & "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString) & ".udf"
+        Dim PathDOCX As String = MyDocumentsPath & "\" & lDosyaPath & "\" & "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString) & ".docx"
+        Dim PathTIF As String = MyDocumentsPath & "\" & lDosyaPath & "\" & "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString) & ".tif"
 
         Dim lCezaevi As String = ""
         ' The cezaevi column holds fields separated by "<#>": field 0 is the prison and field 2 is
@@ -131,7 +131,7 @@ Partial Public Class MainFrm
         lSegbisContentUDF = ReplaceStr(lSegbisContentUDF, "[telefonum]", Telefonum, 1, -1, CompareMethod.Binary)
 
         ' Matches earlier files for the same party in this case folder, whatever their timestamp.
-        Dim FileNameSegbis As String = "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value & "*"
+        Dim FileNameSegbis As String = "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & "") & " ??.??.????"
 
         If lMethod = 0 Then 'UDF oluştur
             Dim lExt As String = ".udf"
@@ -142,7 +142,7 @@ Partial Public Class MainFrm
                 File = System.IO.Path.GetFileName(File)
                 ' What remains after removing the prefix and extension is the timestamp shown to
                 ' the user. An empty result means the name had no timestamp.
-                Dim lResBelge As String = ReplaceStr(ReplaceStr(File, "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
+                Dim lResBelge As String = ReplaceStr(ReplaceStr(File, "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
                 If lResBelge <> "" Then
                     If MsgBox("Bu belge " & lResBelge & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then
                         GoTo ExitSub
@@ -214,7 +214,7 @@ Partial Public Class MainFrm
             Dim Files() As String = System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lDosyaPath, FileNameSegbis & lExt, SearchOption.TopDirectoryOnly)
             For Each File As String In Files
                 File = System.IO.Path.GetFileName(File)
-                Dim lResBelge As String = ReplaceStr(ReplaceStr(File, "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
+                Dim lResBelge As String = ReplaceStr(ReplaceStr(File, "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
                 If lResBelge <> "" Then
                     If MsgBox("Bu belge " & lResBelge & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then
                         GoTo ExitSub
@@ -241,21 +241,21 @@ Partial Public Class MainFrm
 
             Dim lSegbisContent As String = segbis_content
             ' The DOCX placeholders are wrapped in Ø and matched case-insensitively.
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØsavcılıkØ", UpperText(lRowDosyaCell.Item("birimAdi").Value.ToString), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØuzlaştırmanoØ", lRowDosyaCell.Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(lRowDosyaCell.Item("birimAdi").Value.ToString)), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(lRowDosyaCell.Item("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
             lSegbisContent = ReplaceStr(lSegbisContent, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(lRowDosyaCell.Item("gorevlendirmeTarihi").Value.ToString.Trim, 10) = "31.12.3000", "", lRowDosyaCell.Item("gorevlendirmeTarihi").Value), False), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØsıfatØ", UpperText(lRowTarafCell.Item("tarafSifati").Value.ToString), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØtarafØ", UpperText(lRowTarafCell.Item("kisiKurumAdi").Value.ToString), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØtcnoinØ", "(" & lRowTarafCell.Item("tcNo").Value.ToString & ")", 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØcezaeviØ", lCezaevi, 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØhükümlüØ", lHukumlu, 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØgünØ", lTarih, 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØsaatØ", lSaat, 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØsıfatØ", System.Security.SecurityElement.Escape(UpperText(lRowTarafCell.Item("tarafSifati").Value.ToString)), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(lRowTarafCell.Item("kisiKurumAdi").Value.ToString)), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØtcnoinØ", System.Security.SecurityElement.Escape("(" & lRowTarafCell.Item("tcNo").Value.ToString & ")"), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØcezaeviØ", System.Security.SecurityElement.Escape(lCezaevi), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØhükümlüØ", System.Security.SecurityElement.Escape(lHukumlu), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØgünØ", System.Security.SecurityElement.Escape(lTarih), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØsaatØ", System.Security.SecurityElement.Escape(lSaat), 1, -1, CompareMethod.Text)
             lSegbisContent = ReplaceStr(lSegbisContent, "ØtarihØ", Tarihle(Now.ToString), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØuzlaştırmacıØ", UpperText(Isim), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØadresimØ", UpperText(Adresim), 1, -1, CompareMethod.Text)
-            lSegbisContent = ReplaceStr(lSegbisContent, "ØtelefonumØ", Telefonum, 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim)), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØadresimØ", System.Security.SecurityElement.Escape(UpperText(Adresim)), 1, -1, CompareMethod.Text)
+            lSegbisContent = ReplaceStr(lSegbisContent, "ØtelefonumØ", System.Security.SecurityElement.Escape(Telefonum), 1, -1, CompareMethod.Text)
 
             ' Clears earlier errors so the check below reflects only the template write and
             ' document rewrite.
@@ -316,7 +316,7 @@ Partial Public Class MainFrm
             Dim Files() As String = System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lDosyaPath, FileNameSegbis & lExt, SearchOption.TopDirectoryOnly)
             For Each File As String In Files
                 File = System.IO.Path.GetFileName(File)
-                Dim lResBelge As String = ReplaceStr(ReplaceStr(File, "segbis " & lRowTarafCell.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
+                Dim lResBelge As String = ReplaceStr(ReplaceStr(File, "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
                 If lResBelge <> "" Then
                     If MsgBox("Bu belge " & lResBelge & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then
                         GoTo ExitSub
