@@ -36,10 +36,10 @@ Partial Public Class MainFrm
 
         ' All three file names share the prefix "talimat <party> <date>", which the duplicate
         ' search below relies on.
-        d = MyDocumentsPath & "\" & Esas & "\talimat " & cTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
+        d = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
 
-        dTif = MyDocumentsPath & "\" & Esas & "\talimat " & cTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
-        Tif = MyDocumentsPath & "\" & Esas & "\talimat " & cTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".tif"
+        dTif = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        Tif = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
 
         If cTaraf("belgeadres").Value.ToString.Trim <> "" Then
             adresSec = cTaraf("belgeadres").Value.ToString.Trim
@@ -108,9 +108,9 @@ Partial Public Class MainFrm
         C = ReplaceStr(C, "[adres]", UpperText(adresSec.ToString, False), 1, -1, CompareMethod.Binary)
         C = ReplaceStr(C, "[telefon]", "İletişim: " & telefonsec, 1, -1, CompareMethod.Binary)
 
-        ' The search pattern is the file prefix followed by any characters, checked only against
-        ' the extension of the chosen format.
-        x = "talimat " & cTaraf("kisiKurumAdi").Value & "*"
+        ' The search pattern is the file prefix, a space and a date of the same shape as today's,
+        ' checked only against the extension of the chosen format.
+        x = "talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & System.Text.RegularExpressions.Regex.Replace(Tarihle(Now.ToString, False), "[0-9]", "?")
         If lMethod = 0 Then 'UDF
             Y = ".udf"
             Dim newLowerFiles() As String = Directory.GetFiles(MyDocumentsPath & "\" & Esas, x & Y, SearchOption.TopDirectoryOnly)
@@ -119,7 +119,7 @@ Partial Public Class MainFrm
                 ' Removing the prefix and the extension leaves the date part of the earlier file
                 ' name. If nothing is left, the generic "already prepared" question is asked
                 ' instead.
-                Dokuman = ReplaceStr(ReplaceStr(newFound, "talimat " & cTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), Y, "", 1, -1, CompareMethod.Text).Trim
+                Dokuman = ReplaceStr(ReplaceStr(newFound, "talimat " & FixPath(cTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), Y, "", 1, -1, CompareMethod.Text).Trim
                 If Dokuman <> "" Then
                     If MsgBox("Bu belge " & Dokuman & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then GoTo Son
                 Else
@@ -185,7 +185,7 @@ Partial Public Class MainFrm
             Dim newLowerFiles() As String = Directory.GetFiles(MyDocumentsPath & "\" & Esas, x & Y, SearchOption.TopDirectoryOnly)
             For Each newFound As String In newLowerFiles
                 newFound = System.IO.Path.GetFileName(newFound)
-                Dokuman = ReplaceStr(ReplaceStr(newFound, "talimat " & cTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), Y, "", 1, -1, CompareMethod.Text).Trim
+                Dokuman = ReplaceStr(ReplaceStr(newFound, "talimat " & FixPath(cTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), Y, "", 1, -1, CompareMethod.Text).Trim
                 If Dokuman <> "" Then
                     If MsgBox("Bu belge " & Dokuman & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then GoTo Son
                 Else
@@ -198,7 +198,7 @@ Partial Public Class MainFrm
             Dim newLowerFiles() As String = Directory.GetFiles(MyDocumentsPath & "\" & Esas, x & Y, SearchOption.TopDirectoryOnly)
             For Each newFound As String In newLowerFiles
                 newFound = System.IO.Path.GetFileName(newFound)
-                Dokuman = ReplaceStr(ReplaceStr(newFound, "talimat " & cTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), Y, "", 1, -1, CompareMethod.Text).Trim
+                Dokuman = ReplaceStr(ReplaceStr(newFound, "talimat " & FixPath(cTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), Y, "", 1, -1, CompareMethod.Text).Trim
                 If Dokuman <> "" Then
                     If MsgBox("Bu belge " & Dokuman & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then GoTo Son
                 Else
@@ -223,19 +223,19 @@ Partial Public Class MainFrm
             Dim u As String = talimat_content
             ' These placeholders are wrapped in Ø and matched case-insensitively, unlike the
             ' bracketed ones above.
-            u = ReplaceStr(u, "ØsavcılıkØ", UpperText(cDosya("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-            u = ReplaceStr(u, "ØuzlaştırmanoØ", cDosya("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
+            u = ReplaceStr(u, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(cDosya("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            u = ReplaceStr(u, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(cDosya("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
             u = ReplaceStr(u, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(cDosya("gorevlendirmeTarihi").Value.ToString.Trim, 10) = "31.12.3000", "", cDosya("gorevlendirmeTarihi").Value), False), 1, -1, CompareMethod.Text)
             u = ReplaceStr(u, "ØsıfatØ", UpperText(cTaraf("tarafSifati").Value.ToString, False), 1, -1, CompareMethod.Text)
-            u = ReplaceStr(u, "ØtarafØ", UpperText(cTaraf("kisiKurumAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+            u = ReplaceStr(u, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(cTaraf("kisiKurumAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
             u = ReplaceStr(u, "ØtcnoinØ", "(" & cTaraf("tcNo").Value.ToString & ")", 1, -1, CompareMethod.Text)
             u = ReplaceStr(u, "ØgidensavcılıkØ", "GİDECEĞİ SAVCILIK", 1, -1, CompareMethod.Text)
             u = ReplaceStr(u, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
-            u = ReplaceStr(u, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-            u = ReplaceStr(u, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
+            u = ReplaceStr(u, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+            u = ReplaceStr(u, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
             ' Here the address is inserted as chosen, without converting it to upper case as the
             ' UDF and TIF text does.
-            u = ReplaceStr(u, "ØadresØ", adresSec, 1, -1, CompareMethod.Text)
+            u = ReplaceStr(u, "ØadresØ", System.Security.SecurityElement.Escape(adresSec), 1, -1, CompareMethod.Text)
             u = ReplaceStr(u, "ØtelefonØ", "İletişim: " & telefonsec, 1, -1, CompareMethod.Text)
 
             ' Errors are cleared so that the Err.Number check after the zip rewrite reflects only
