@@ -45,6 +45,9 @@ Partial Public Class MainFrm
         End If
 
         If sSunucu.ToString.Trim = "" Then
+            sSunucu = ReplaceStr(ReplaceStr(GetResultFromElreto("get", "select top 1 EXEVersion from ugeneral", "csv", False).Result, "EXEVersion", "", , , CompareMethod.Text), " ", "", , , CompareMethod.Text).Trim
+        End If
+        If sSunucu.ToString.Trim = "" Then
         Else
             sSunucu = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(sSunucu, vbCrLf, "", , , CompareMethod.Text), vbCr & vbLf, "", , , CompareMethod.Text), vbCr, "", , , CompareMethod.Text), vbLf, "", , , CompareMethod.Text), " ", "", , , CompareMethod.Text)
             Dim sTemp = sSunucu : sSunucu = Split(sSunucu, ".")(0).Trim.PadLeft(4, "0") &
