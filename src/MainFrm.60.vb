@@ -38,9 +38,9 @@ Partial Public Class MainFrm
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & dosyano)
 
         ' The three names share one stem. Only the one matching lMethod is written.
-        Dim fNameD As String = MyDocumentsPath & "\" & dosyano & "\tebligat " & cTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
-        Dim fNameW As String = MyDocumentsPath & "\" & dosyano & "\tebligat " & cTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
-        Dim fNameT As String = MyDocumentsPath & "\" & dosyano & "\tebligat " & cTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".tif"
+        Dim fNameD As String = MyDocumentsPath & "\" & dosyano & "\tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+        Dim fNameW As String = MyDocumentsPath & "\" & dosyano & "\tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        Dim fNameT As String = MyDocumentsPath & "\" & dosyano & "\tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
 
         sAdres = ""
         ' A stored address wins. Otherwise the user picks one, and the "CANCEL" result aborts
@@ -112,7 +112,7 @@ Partial Public Class MainFrm
 
         ' Matches earlier letters for the same party in this case folder. The extension is
         ' appended per branch.
-        Dim SearchStr As String = "tebligat " & cTaraf("kisiKurumAdi").Value & "*"
+        Dim SearchStr As String = "tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " ??.??.????"
 
         If lMethod = 0 Then
             Dim fn = ".udf"
@@ -122,7 +122,7 @@ Partial Public Class MainFrm
                 ' Strips the prefix and extension, leaving the stamp. For example, "tebligat NAME
                 ' stamp.udf" gives "stamp". A file with nothing after the name gives "", which
                 ' gets the undated question.
-                Dim fndc = ReplaceStr(ReplaceStr(foundFile, "tebligat " & cTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), fn, "", 1, -1, CompareMethod.Text).Trim
+                Dim fndc = ReplaceStr(ReplaceStr(foundFile, "tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), fn, "", 1, -1, CompareMethod.Text).Trim
                 If fndc <> "" Then
                     If MsgBox("Bu belge " & fndc & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then GoTo cikintebligat
                 Else
@@ -198,7 +198,7 @@ Partial Public Class MainFrm
             ' olası alternatifleri listele
             For Each foundFile As String In Directory.GetFiles(MyDocumentsPath & "\" & dosyano, SearchStr & fn, SearchOption.TopDirectoryOnly)
                 foundFile = Path.GetFileName(foundFile)
-                Dim fndc = ReplaceStr(ReplaceStr(foundFile, "tebligat " & cTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), fn, "", 1, -1, CompareMethod.Text).Trim
+                Dim fndc = ReplaceStr(ReplaceStr(foundFile, "tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), fn, "", 1, -1, CompareMethod.Text).Trim
                 If fndc <> "" Then
                     If MsgBox("Bu belge " & fndc & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then GoTo cikintebligat
                 Else
@@ -219,19 +219,19 @@ Partial Public Class MainFrm
             ' These placeholders are delimited by Ø and replaced case-insensitively (Text). The
             ' telephone gets an "İletişim: " prefix.
             Dim sIcerik As String = tebligat_content
-            sIcerik = ReplaceStr(sIcerik, "ØsavcılıkØ", UpperText(cDosya("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØuzlaştırmanoØ", cDosya("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØtarafØ", UpperText(cTaraf("kisiKurumAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(cDosya("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(cDosya("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(cTaraf("kisiKurumAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
             sIcerik = ReplaceStr(sIcerik, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØtcnoØ", cTaraf("tcNo").Value.ToString, 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØbabaØ", UpperText(cTaraf("baba").Value.ToString, False), 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØanaØ", UpperText(cTaraf("ana").Value.ToString, False), 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØdoğumyeriØ", UpperText(cTaraf("doğumyeri").Value.ToString, False), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØtcnoØ", System.Security.SecurityElement.Escape(cTaraf("tcNo").Value.ToString), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØbabaØ", System.Security.SecurityElement.Escape(UpperText(cTaraf("baba").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØanaØ", System.Security.SecurityElement.Escape(UpperText(cTaraf("ana").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØdoğumyeriØ", System.Security.SecurityElement.Escape(UpperText(cTaraf("doğumyeri").Value.ToString, False)), 1, -1, CompareMethod.Text)
             sIcerik = ReplaceStr(sIcerik, "ØdoğumtarihiØ", IIf(Strings.Left(cTaraf("doğumtarihi").Value.ToString.Trim, 10) = "31.12.3000", "", cTaraf("doğumtarihi").Value.ToString), 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØadresØ", sAdres, 1, -1, CompareMethod.Text)
-            sIcerik = ReplaceStr(sIcerik, "ØtelefonØ", "İletişim: " & sTel, 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØadresØ", System.Security.SecurityElement.Escape(sAdres), 1, -1, CompareMethod.Text)
+            sIcerik = ReplaceStr(sIcerik, "ØtelefonØ", System.Security.SecurityElement.Escape("İletişim: " & sTel), 1, -1, CompareMethod.Text)
 
             ' Errors from earlier steps are discarded, so the check below reflects only the
             ' archive rewrite.
@@ -286,7 +286,7 @@ Partial Public Class MainFrm
             ' olası alternatifleri listele
             For Each foundFile As String In Directory.GetFiles(MyDocumentsPath & "\" & dosyano, SearchStr & fn, SearchOption.TopDirectoryOnly)
                 foundFile = Path.GetFileName(foundFile)
-                Dim fndc = ReplaceStr(ReplaceStr(foundFile, "tebligat " & cTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), fn, "", 1, -1, CompareMethod.Text).Trim
+                Dim fndc = ReplaceStr(ReplaceStr(foundFile, "tebligat " & FixPath(cTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), fn, "", 1, -1, CompareMethod.Text).Trim
                 If fndc <> "" Then
                     If MsgBox("Bu belge " & fndc & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then GoTo cikintebligat
                 Else
