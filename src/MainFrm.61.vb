@@ -17,15 +17,16 @@ Partial Public Class MainFrm
         ' A slash cannot appear in a folder name, so a case number such as 12/345 becomes the
         ' folder 12-345.
         Dim sDosyaAdi As Object = ReplaceStr(oCellsDosya("esasNo").Value, "/", "-", 1, -1, CompareMethod.Text)
+        Dim sTarafAdi As String = FixPath(oCellsTaraf("kisiKurumAdi").Value & "")
         ' CreateDirectory makes every missing folder on the path and does nothing if the folder
         ' exists.
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath)
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & sDosyaAdi)
         ' The three paths share one stem ("istinabe", party name, date) and differ only in
         ' extension. The duplicate check below relies on this stem.
-        Dim sPathDocx As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & oCellsTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
-        Dim sPathPdf As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & oCellsTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
-        Dim sPathTif As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & oCellsTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".tif"
+        Dim sPathDocx As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".udf"
+        Dim sPathPdf As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".docx"
+        Dim sPathTif As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".tif"
         Dim sSoruşturmaNo, sSoruşturmaMahkeme
 
         ' With neither court nor court number set, the letter cites the investigation number
@@ -75,7 +76,7 @@ Partial Public Class MainFrm
 
         ' Matches any earlier letter for this party in the case folder, whatever its date, because
         ' the date follows the name in the file stem.
-        Dim inp As Object = "istinabe " & oCellsTaraf("kisiKurumAdi").Value & "*"
+        Dim inp As Object = "istinabe " & sTarafAdi & " ??.??.????"
         Dim sWord As Object = ""
         If lMethod = 0 Then
             Dim searchpattern As Object = ".udf"
@@ -84,7 +85,7 @@ Partial Public Class MainFrm
                 Isminepek = System.IO.Path.GetFileName(Isminepek)
                 ' Removing the prefix and extension leaves the date text from the file name. An
                 ' empty remainder gets the generic prompt instead.
-                Dim sIs As Object = ReplaceStr(ReplaceStr(Isminepek, "istinabe " & oCellsTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), searchpattern, "", 1, -1, CompareMethod.Text).Trim
+                Dim sIs As Object = ReplaceStr(ReplaceStr(Isminepek, "istinabe " & sTarafAdi, "", 1, -1, CompareMethod.Text), searchpattern, "", 1, -1, CompareMethod.Text).Trim
                 If sIs <> "" Then
                     If MsgBox("Bu belge " & sIs & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") = vbYes Then
                         ' Yes on the first match leaves the loop and falls through to CreateUDF.
@@ -156,7 +157,7 @@ Partial Public Class MainFrm
             For Each file As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & sDosyaAdi, inp & searchpattern, System.IO.SearchOption.TopDirectoryOnly)
                 Dim Isminepek As String = file
                 Isminepek = System.IO.Path.GetFileName(Isminepek)
-                Dim sIs As Object = ReplaceStr(ReplaceStr(Isminepek, "istinabe " & oCellsTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), searchpattern, "", 1, -1, CompareMethod.Text).Trim
+                Dim sIs As Object = ReplaceStr(ReplaceStr(Isminepek, "istinabe " & sTarafAdi, "", 1, -1, CompareMethod.Text), searchpattern, "", 1, -1, CompareMethod.Text).Trim
                 If sIs <> "" Then
                     If MsgBox("Bu belge " & sIs & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") = vbYes Then
 
@@ -179,7 +180,7 @@ Partial Public Class MainFrm
             For Each file As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & sDosyaAdi, inp & searchpattern, System.IO.SearchOption.TopDirectoryOnly)
                 Dim Isminepek As String = file
                 Isminepek = System.IO.Path.GetFileName(Isminepek)
-                Dim sIs As Object = ReplaceStr(ReplaceStr(Isminepek, "istinabe " & oCellsTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), searchpattern, "", 1, -1, CompareMethod.Text).Trim
+                Dim sIs As Object = ReplaceStr(ReplaceStr(Isminepek, "istinabe " & sTarafAdi, "", 1, -1, CompareMethod.Text), searchpattern, "", 1, -1, CompareMethod.Text).Trim
                 If sIs <> "" Then
                     If MsgBox("Bu belge " & sIs & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") = vbYes Then
 
@@ -222,14 +223,14 @@ torba:
         _content = ReplaceStr(_content, "ØuzlaştırmanoØ", oCellsDosya("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØsoruşturmanoØ", sSoruşturmaNo, 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØsoruşturmamahkemeØ", sSoruşturmaMahkeme, 1, -1, CompareMethod.Text)
-        _content = ReplaceStr(_content, "ØtarafØ", UpperText(oCellsTaraf("kisiKurumAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+        _content = ReplaceStr(_content, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(oCellsTaraf("kisiKurumAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØsıfatØ", oCellsTaraf("tarafSifati").Value, 1, -1, CompareMethod.Text)
-        _content = ReplaceStr(_content, "ØadresØ", sAdres, 1, -1, CompareMethod.Text)
+        _content = ReplaceStr(_content, "ØadresØ", System.Security.SecurityElement.Escape(sAdres), 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØtelefonØ", "İletişim: " & sTelefon, 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-        _content = ReplaceStr(_content, "ØadresimØ", UpperText(Adresim, False), 1, -1, CompareMethod.Text)
+        _content = ReplaceStr(_content, "ØadresimØ", System.Security.SecurityElement.Escape(UpperText(Adresim, False)), 1, -1, CompareMethod.Text)
         _content = ReplaceStr(_content, "ØtelefonumØ", Telefonum, 1, -1, CompareMethod.Text)
 
         ' Clears any error swallowed by On Error Resume Next in the earlier steps, so the check
