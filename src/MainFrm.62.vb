@@ -25,6 +25,7 @@ Partial Public Class MainFrm
         ' Rounds to two decimals with the current culture's separators. For example, 1234.5
         ' becomes 1,234.50 in an English culture or 1.234,50 in a Turkish one.
         masrafTutar = FormatNumber(InputBox("Dosya için yaptığınız toplam masraf miktarını belirtiniz.", "Elreto Uzlaştırmacı Uygulaması", ""), 2)
+        If masrafTutar = "" Then Exit Sub
         Dim cursor As System.Windows.Forms.Cursor
         ' Restored at sonu, which every exit path reaches.
         cursor = Me.Cursor
@@ -225,11 +226,11 @@ skipb:
             Dim c6 As String
 
             c6 = masraf_content
-            c6 = ReplaceStr(c6, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-            c6 = ReplaceStr(c6, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
+            c6 = ReplaceStr(c6, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            c6 = ReplaceStr(c6, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(.Item("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
             c6 = ReplaceStr(c6, "ØtarihØ", Tarihle(Now().ToString, False), 1, -1, CompareMethod.Text)
-            c6 = ReplaceStr(c6, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-            c6 = ReplaceStr(c6, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
+            c6 = ReplaceStr(c6, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+            c6 = ReplaceStr(c6, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
             c6 = ReplaceStr(c6, "ØmasrafØ", masrafTutar, 1, -1, CompareMethod.Text)
 
             ' Discards any error raised so far, so the check below reacts only to failures from
