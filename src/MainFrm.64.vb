@@ -67,12 +67,12 @@ Partial Public Class MainFrm
             ' the letter. The same label is used for the UDF, TIF and DOCX outputs.
             Dim lSonuc As Object = "SONUÇ"
 
-            If .Item("raporSonuc").Value = 1 Then lSonuc = "EDİMSİZ ve OLUMLU"
-            If .Item("raporSonuc").Value = 2 Then lSonuc = "EDİMLİ ve OLUMLU"
-            If .Item("raporSonuc").Value = 3 Then lSonuc = "OLUMSUZ"
-            If .Item("raporSonuc").Value = 4 Then lSonuc = "EDİMSİZ ve KISMİ OLUMLU"
-            If .Item("raporSonuc").Value = 5 Then lSonuc = "EDİMLİ ve KISMİ OLUMLU"
-            If .Item("raporSonuc").Value = 6 Then lSonuc = "TEKLİF AŞAMASINDA OLUMSUZ"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 1 Then lSonuc = "EDİMSİZ ve OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 2 Then lSonuc = "EDİMLİ ve OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 3 Then lSonuc = "OLUMSUZ"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 4 Then lSonuc = "EDİMSİZ ve KISMİ OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 5 Then lSonuc = "EDİMLİ ve KISMİ OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 6 Then lSonuc = "TEKLİF AŞAMASINDA OLUMSUZ"
 
             ' This paragraph markup feeds only the UDF and TIF outputs. The DOCX uses separate
             ' content with Ø-delimited markers, so a wording change must be made in both.
@@ -311,15 +311,15 @@ Partial Public Class MainFrm
 
                 ' These replacements ignore case, unlike the case-sensitive ones used for the UDF
                 ' markup.
-                bIcerik = ReplaceStr(bIcerik, "ØsavcılıkbaşlıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-                bIcerik = ReplaceStr(bIcerik, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, True), 1, -1, CompareMethod.Text)
+                bIcerik = ReplaceStr(bIcerik, "ØsavcılıkbaşlıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+                bIcerik = ReplaceStr(bIcerik, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, True)), 1, -1, CompareMethod.Text)
                 bIcerik = ReplaceStr(bIcerik, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
-                bIcerik = ReplaceStr(bIcerik, "ØmahkemeØ", .Item("mahkeme").Value.ToString, 1, -1, CompareMethod.Text)
+                bIcerik = ReplaceStr(bIcerik, "ØmahkemeØ", System.Security.SecurityElement.Escape(.Item("mahkeme").Value.ToString), 1, -1, CompareMethod.Text)
                 bIcerik = ReplaceStr(bIcerik, "ØesasØ", .Item("mahkemeNo").Value.ToString, 1, -1, CompareMethod.Text)
                 bIcerik = ReplaceStr(bIcerik, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(.Item("gorevlendirmeTarihi").Value.ToString, 10) = "31.12.3000", "", .Item("gorevlendirmeTarihi").Value.ToString), False), 1, -1, CompareMethod.Text)
                 bIcerik = ReplaceStr(bIcerik, "ØsonuçØ", lSonuc, 1, -1, CompareMethod.Text)
                 bIcerik = ReplaceStr(bIcerik, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
-                bIcerik = ReplaceStr(bIcerik, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
+                bIcerik = ReplaceStr(bIcerik, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
                 bIcerik = ReplaceStr(bIcerik, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
 
                 Dim arText As String
