@@ -31,7 +31,7 @@ Partial Public Class MainFrm
         Dim lUDFFileName As String = MyDocumentsPath & "\" & lEsasNo & "\tutanak " & " " & Tarihle(Now().ToString, False) & ".udf"
         Dim lDocFileName As String = MyDocumentsPath & "\" & lEsasNo & "\tutanak " & " " & Tarihle(Now().ToString, False) & ".docx"
         Dim lTifFileName As String = MyDocumentsPath & "\" & lEsasNo & "\tutanak " & " " & Tarihle(Now().ToString, False) & ".tif"
-        Dim lTemplate = "<paragraph Alignment=""1""><structure>TUTANAKTIR<bold=""true""></structure></paragraph>" & vbCrLf & vbCrLf & vbCrLf & "<paragraph Alignment=""3"" FirstLineIndent=""35.0"">[tarih]</paragraph>" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & "<paragraph Alignment=""1"" FirstLineIndent=""170.0"">[uzlaştırmacı]</paragraph>" & vbCrLf & "<paragraph Alignment=""1"" FirstLineIndent=""170.0"">[sicil]</paragraph>" & vbCrLf & "<paragraph Alignment=""1"" FirstLineIndent=""170.0"">Uzlaştırmacı</paragraph>"
+        Dim lTemplate = "<paragraph Alignment=""1""><structure>T.C.<bold=""true""></structure></paragraph>" & vbCrLf & "<paragraph Alignment=""1""><structure>[savcılık]<bold=""true""></structure></paragraph>" & vbCrLf & "<paragraph Alignment=""1""><structure>UZLAŞTIRMA BÜROSU<bold=""true""></structure></paragraph>" & vbCrLf & vbCrLf & "<paragraph Alignment=""0"" TabSet=""123.0:0:0"" Hanging=""150.0"">Uzlaştırma No" & vbTab & ": [uzlaştırmano]</paragraph>" & vbCrLf & "<paragraph Alignment=""0"" TabSet=""123.0:0:0"" Hanging=""150.0"">Görevlendirme Tarihi" & vbTab & ": [görevtarihi]</paragraph>" & vbCrLf & vbCrLf & "<paragraph Alignment=""1""><structure>TUTANAKTIR<bold=""true""></structure></paragraph>" & vbCrLf & vbCrLf & vbCrLf & "<paragraph Alignment=""3"" FirstLineIndent=""35.0"">[tarih]</paragraph>" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & "<paragraph Alignment=""1"" FirstLineIndent=""170.0"">[uzlaştırmacı]</paragraph>" & vbCrLf & "<paragraph Alignment=""1"" FirstLineIndent=""170.0"">[sicil]</paragraph>" & vbCrLf & "<paragraph Alignment=""1"" FirstLineIndent=""170.0"">Uzlaştırmacı</paragraph>"
         Dim lSavcilikGecici(-1) As String
         Dim lSavcilikKodlar(-1) As String
         lTemplate = ReplaceStr(lTemplate, "[savcılık]", UpperText(lRow("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Binary)
@@ -170,11 +170,11 @@ Partial Public Class MainFrm
             File.WriteAllBytes(lDocFileName, lEmbeddedDosya)
             ' Placeholders in this content are wrapped in Ø and matched case-insensitively.
             Dim lDocContent As String = tutanak_content
-            lDocContent = ReplaceStr(lDocContent, "ØsavcılıkØ", UpperText(lRow("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+            lDocContent = ReplaceStr(lDocContent, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(lRow("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
             lDocContent = ReplaceStr(lDocContent, "ØuzlaştırmanoØ", lRow("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
             lDocContent = ReplaceStr(lDocContent, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(lRow("gorevlendirmeTarihi").Value.ToString, 10) = "31.12.3000", "", lRow("gorevlendirmeTarihi").Value), False), 1, -1, CompareMethod.Text)
             lDocContent = ReplaceStr(lDocContent, "ØtarihØ", Tarihle(Now().ToString, False), 1, -1, CompareMethod.Text)
-            lDocContent = ReplaceStr(lDocContent, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
+            lDocContent = ReplaceStr(lDocContent, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
             lDocContent = ReplaceStr(lDocContent, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
             ' Earlier errors are discarded, so only a failure from here on marks the document as
             ' failed.
