@@ -240,15 +240,15 @@ Partial Public Class MainFrm
                     ' The Word template marks placeholders with Ø on both sides. They are matched
                     ' case-insensitively.
                     Dim strContentWord As String = belge_content
-                    strContentWord = ReplaceStr(strContentWord, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-                    strContentWord = ReplaceStr(strContentWord, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
-                    strContentWord = ReplaceStr(strContentWord, "ØsoruşturmanoØ", strSoruşturma, 1, -1, CompareMethod.Text)
+                    strContentWord = ReplaceStr(strContentWord, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+                    strContentWord = ReplaceStr(strContentWord, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(.Item("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
+                    strContentWord = ReplaceStr(strContentWord, "ØsoruşturmanoØ", System.Security.SecurityElement.Escape(strSoruşturma), 1, -1, CompareMethod.Text)
                     ' A value starting with 31.12.3000 is replaced by empty text before
                     ' formatting.
                     strContentWord = ReplaceStr(strContentWord, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(.Item("gorevlendirmeTarihi").Value.ToString, 10) = "31.12.3000", "", .Item("gorevlendirmeTarihi").Value), False), 1, -1, CompareMethod.Text)
                     strContentWord = ReplaceStr(strContentWord, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
-                    strContentWord = ReplaceStr(strContentWord, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-                    strContentWord = ReplaceStr(strContentWord, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
+                    strContentWord = ReplaceStr(strContentWord, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+                    strContentWord = ReplaceStr(strContentWord, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
 
                     ' Errors raised before this point are discarded, so only the placeholder
                     ' replacement and the zip rewrite decide whether the file is deleted and the
