@@ -43,9 +43,9 @@ Partial Public Class MainFrm
 
         ' All outputs are named "cezaevi <party> <date>" in the case folder; only the extension
         ' differs by lMethod.
-        Dim filename As String = MyDocumentsPath & "\" & c & "\cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString(), False) & ".udf"
-        Dim filenameword As String = MyDocumentsPath & "\" & c & "\cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString(), False) & ".docx"
-        Dim filenametif As String = MyDocumentsPath & "\" & c & "\cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString(), False) & ".tif"
+        Dim filename As String = MyDocumentsPath & "\" & c & "\cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString(), False) & ".udf"
+        Dim filenameword As String = MyDocumentsPath & "\" & c & "\cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString(), False) & ".docx"
+        Dim filenametif As String = MyDocumentsPath & "\" & c & "\cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString(), False) & ".tif"
 
         ' Preset to empty so the placeholder stays blank when the field has fewer "<#>" parts than
         ' the index needs and the failed statement is skipped.
@@ -114,7 +114,7 @@ Partial Public Class MainFrm
 
         ' This matches earlier copies for the same party whatever follows the name, e.g. "cezaevi
         ' <party>*" plus the extension.
-        s = "cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value & "*"
+        s = "cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & "") & "*"
 
         If lMethod = 0 Then
             x = ".udf"
@@ -123,7 +123,8 @@ Partial Public Class MainFrm
                 UDFfile = System.IO.Path.GetFileName(UDFfile)
                 ' Removing the prefix and extension leaves the date part of the existing name. An
                 ' empty remainder gets the generic warning.
-                y = ReplaceStr(ReplaceStr(UDFfile, "cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), x, "", 1, -1, CompareMethod.Text).Trim()
+                y = ReplaceStr(ReplaceStr(UDFfile, "cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), x, "", 1, -1, CompareMethod.Text).Trim()
+                If y <> "" AndAlso Not IsDate(y) Then Continue For
                 If y <> "" Then
                     If MsgBox("Bu belge " & y & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then GoTo Finish
                 Else
@@ -195,7 +196,8 @@ Partial Public Class MainFrm
             Dim DOCX As String() = Directory.GetFiles(MyDocumentsPath & "\" & c, s & x, SearchOption.TopDirectoryOnly)
             For Each DOCXfile In DOCX
                 DOCXfile = System.IO.Path.GetFileName(DOCXfile)
-                y = ReplaceStr(ReplaceStr(DOCXfile, "cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), x, "", 1, -1, CompareMethod.Text).Trim()
+                y = ReplaceStr(ReplaceStr(DOCXfile, "cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), x, "", 1, -1, CompareMethod.Text).Trim()
+                If y <> "" AndAlso Not IsDate(y) Then Continue For
                 If y <> "" Then
                     If MsgBox("Bu belge " & y & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then GoTo Finish
                 Else
@@ -208,7 +210,8 @@ Partial Public Class MainFrm
             Dim TIF As String() = Directory.GetFiles(MyDocumentsPath & "\" & c, s & x, SearchOption.TopDirectoryOnly)
             For Each TIFfile In TIF
                 TIFfile = System.IO.Path.GetFileName(TIFfile)
-                y = ReplaceStr(ReplaceStr(TIFfile, "cezaevi " & cRowTaraf.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), x, "", 1, -1, CompareMethod.Text).Trim()
+                y = ReplaceStr(ReplaceStr(TIFfile, "cezaevi " & FixPath(cRowTaraf.Item("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), x, "", 1, -1, CompareMethod.Text).Trim()
+                If y <> "" AndAlso Not IsDate(y) Then Continue For
                 If y <> "" Then
                     If MsgBox("Bu belge " & y & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then GoTo Finish
                 Else
@@ -240,21 +243,21 @@ Partial Public Class MainFrm
             Dim strFileContent As String = cezaevi_content
             ' The Ø-delimited placeholders are matched case-insensitively, unlike the bracketed
             ' ones in the UDF text.
-            strFileContent = ReplaceStr(strFileContent, "ØsavcılıkØ", UpperText(cRowDosya.Item("birimAdi").Value.ToString(), False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØuzlaştırmanoØ", cRowDosya.Item("esasNo").Value.ToString(), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØtarafØ", UpperText(cRowTaraf.Item("kisiKurumAdi").Value.ToString(), False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØcezaeviØ", i, 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØhükümlüØ", l, 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØtarihØ", Tarihle(Now.ToString(), False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØadresimØ", UpperText(Adresim, False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØtelefonumØ", UpperText(Telefonum, False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØtcnoØ", cRowTaraf.Item("tcno").Value.ToString(), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØbabaØ", UpperText(cRowTaraf.Item("baba").Value.ToString(), False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØanaØ", UpperText(cRowTaraf.Item("ana").Value.ToString(), False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØdoğumyeriØ", UpperText(cRowTaraf.Item("doğumyeri").Value.ToString(), False), 1, -1, CompareMethod.Text)
-            strFileContent = ReplaceStr(strFileContent, "ØdoğumtarihiØ", IIf(Strings.Left(cRowTaraf.Item("doğumtarihi").Value.ToString(), 10) = "31.12.3000", "", cRowTaraf.Item("doğumtarihi").Value.ToString()), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(cRowDosya.Item("birimAdi").Value.ToString(), False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(cRowDosya.Item("esasNo").Value.ToString()), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(cRowTaraf.Item("kisiKurumAdi").Value.ToString(), False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØcezaeviØ", System.Security.SecurityElement.Escape(i), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØhükümlüØ", System.Security.SecurityElement.Escape(l), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØtarihØ", System.Security.SecurityElement.Escape(Tarihle(Now.ToString(), False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØadresimØ", System.Security.SecurityElement.Escape(UpperText(Adresim, False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØtelefonumØ", System.Security.SecurityElement.Escape(UpperText(Telefonum, False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØtcnoØ", System.Security.SecurityElement.Escape(cRowTaraf.Item("tcno").Value.ToString()), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØbabaØ", System.Security.SecurityElement.Escape(UpperText(cRowTaraf.Item("baba").Value.ToString(), False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØanaØ", System.Security.SecurityElement.Escape(UpperText(cRowTaraf.Item("ana").Value.ToString(), False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØdoğumyeriØ", System.Security.SecurityElement.Escape(UpperText(cRowTaraf.Item("doğumyeri").Value.ToString(), False)), 1, -1, CompareMethod.Text)
+            strFileContent = ReplaceStr(strFileContent, "ØdoğumtarihiØ", System.Security.SecurityElement.Escape(IIf(Strings.Left(cRowTaraf.Item("doğumtarihi").Value.ToString(), 10) = "31.12.3000", "", cRowTaraf.Item("doğumtarihi").Value.ToString())), 1, -1, CompareMethod.Text)
 
             ' Clearing here makes Err.Number below reflect only the archive update, not the
             ' lookups and replacements above.
