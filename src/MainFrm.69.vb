@@ -19,13 +19,14 @@ Partial Public Class MainFrm
         ' The case number becomes a folder name, so slashes are replaced, e.g. "12/345" becomes
         ' "12-345".
         Dim varef_esasno = ReplaceStr(varef.Item("esasNo").Value, "/", "-", 1, -1, CompareMethod.Text)
+        Dim vtaraf_ad As String = FixPath(vtaraf.Item("kisiKurumAdi").Value & "")
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath)
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & varef_esasno)
         ' All three output names share one stem ("davet", party name, date stamp), so the
         ' existence checks below can find earlier letters by prefix and extension.
-        Dim fnames As String = MyDocumentsPath & "\" & varef_esasno & "\" & "davet" & " " & vtaraf.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
-        Dim fnamew As String = MyDocumentsPath & "\" & varef_esasno & "\" & "davet" & " " & vtaraf.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
-        Dim fnamet As String = MyDocumentsPath & "\" & varef_esasno & "\" & "davet" & " " & vtaraf.Item("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".tif"
+        Dim fnames As String = MyDocumentsPath & "\" & varef_esasno & "\" & "davet" & " " & vtaraf_ad & " " & Tarihle(Now.ToString, False) & ".udf"
+        Dim fnamew As String = MyDocumentsPath & "\" & varef_esasno & "\" & "davet" & " " & vtaraf_ad & " " & Tarihle(Now.ToString, False) & ".docx"
+        Dim fnamet As String = MyDocumentsPath & "\" & varef_esasno & "\" & "davet" & " " & vtaraf_ad & " " & Tarihle(Now.ToString, False) & ".tif"
         Dim vsorusturmaNo_text
         Dim vsorusturmaNo_text_label
         Dim text As String
@@ -85,7 +86,7 @@ Partial Public Class MainFrm
         Dim s_mask, l_mask As String
         ' The wildcard sits between the party name and the extension, so it matches earlier
         ' letters for this party with any date stamp.
-        s_mask = "davet " & vtaraf.Item("kisiKurumAdi").Value & "*"
+        s_mask = "davet " & vtaraf_ad & "*"
         ' lMethod 0 is UDF, 1 is Word, 2 is TIF; any other value exits without creating anything.
         If lMethod = 0 Then
             l_mask = ".udf"
@@ -95,7 +96,8 @@ Partial Public Class MainFrm
                 Dim f = Path.GetFileName(subdir)
                 ' Removing the prefix and the extension leaves the earlier letter's date stamp,
                 ' which the prompt shows; an empty remainder gets the undated prompt.
-                Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
+                Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf_ad, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
+                If d <> "" AndAlso Not IsDate(d) Then Continue For
                 If d <> "" Then
                     If MsgBox("Bu belge " & d & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then
                         GoTo Bitis
@@ -167,7 +169,8 @@ Partial Public Class MainFrm
             l_mask = ".docx"
             For Each subdir In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
                 Dim f = Path.GetFileName(subdir)
-                Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
+                Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf_ad, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
+                If d <> "" AndAlso Not IsDate(d) Then Continue For
                 If d <> "" Then
                     If MsgBox("Bu belge " & d & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then
                         GoTo Bitis
@@ -186,7 +189,8 @@ Partial Public Class MainFrm
             l_mask = ".tif"
             For Each subdir In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
                 Dim f = Path.GetFileName(subdir)
-                Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf.Item("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
+                Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf_ad, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
+                If d <> "" AndAlso Not IsDate(d) Then Continue For
                 If d <> "" Then
                     If MsgBox("Bu belge " & d & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", vbQuestion + vbYesNo, "Elreto Uzlaştırmacı Uygulaması") <> vbYes Then
                         GoTo Bitis
@@ -230,11 +234,11 @@ Partial Public Class MainFrm
         xDocx = ReplaceStr(xDocx, "ØsoruşturmanoØ", vsorusturmaNo_text, 1, -1, CompareMethod.Text)
         xDocx = ReplaceStr(xDocx, "ØsoruşturmamahkemeØ", vsorusturmaNo_text_label, 1, -1, CompareMethod.Text)
         xDocx = ReplaceStr(xDocx, "ØsıfatØ", UpperText(vtaraf.Item("tarafSifati").Value.ToString, False), 1, -1, CompareMethod.Text)
-        xDocx = ReplaceStr(xDocx, "ØtarafØ", UpperText(vtaraf.Item("kisiKurumAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+        xDocx = ReplaceStr(xDocx, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(vtaraf.Item("kisiKurumAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
         xDocx = ReplaceStr(xDocx, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
         xDocx = ReplaceStr(xDocx, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
         xDocx = ReplaceStr(xDocx, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-        xDocx = ReplaceStr(xDocx, "ØadresimØ", UpperText(Adresim, False), 1, -1, CompareMethod.Text)
+        xDocx = ReplaceStr(xDocx, "ØadresimØ", System.Security.SecurityElement.Escape(UpperText(Adresim, False)), 1, -1, CompareMethod.Text)
         xDocx = ReplaceStr(xDocx, "ØtelefonumØ", Telefonum, 1, -1, CompareMethod.Text)
         ' Clears any earlier error, so only failures from here on count as a failed letter.
         Err.Clear()
