@@ -124,7 +124,7 @@ Partial Public Class MainFrm
         If iD < 0 Then
             Dim ChromeDriverTemp(99) As String
             ChromeDriver = Nothing : ChromeDriverLink = Nothing
-            ReDim ChromeDriver(99) : ReDim ChromeDriverLink(99)
+            ReDim ChromeDriver(98) : ReDim ChromeDriverLink(98)
             TempI = 0 : ChromeDriverTemp(TempI) = "" : ChromeDriverTemp(TempI) = "70.0.3538.16" : ChromeDriver(TempI) = Split(ChromeDriverTemp(TempI), ".")(0).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(1).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(2).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(3).Trim.PadLeft(4, "0"c) : ChromeDriverLink(TempI) = "https://www.driverstore.example/Upload/" & "chromedriver_" & ChromeDriverTemp(TempI) & ".zip"
             TempI = 1 : ChromeDriverTemp(TempI) = "" : ChromeDriverTemp(TempI) = "70.0.3538.67" : ChromeDriver(TempI) = Split(ChromeDriverTemp(TempI), ".")(0).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(1).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(2).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(3).Trim.PadLeft(4, "0"c) : ChromeDriverLink(TempI) = "https://www.driverstore.example/Upload/" & "chromedriver_" & ChromeDriverTemp(TempI) & ".zip"
             TempI = 2 : ChromeDriverTemp(TempI) = "" : ChromeDriverTemp(TempI) = "70.0.3538.97" : ChromeDriver(TempI) = Split(ChromeDriverTemp(TempI), ".")(0).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(1).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(2).Trim.PadLeft(4, "0"c) & Split(ChromeDriverTemp(TempI), ".")(3).Trim.PadLeft(4, "0"c) : ChromeDriverLink(TempI) = "https://www.driverstore.example/Upload/" & "chromedriver_" & ChromeDriverTemp(TempI) & ".zip"
@@ -290,8 +290,10 @@ Partial Public Class MainFrm
                 Do
                     Application.DoEvents()
                 Loop Until bCancel = True Or Not FileInUse(AppPath & "\chromedriver_" & chLastLink & ".zip")
+                Err.Clear()
                 IO.File.Delete(AppPath & "\chromedriver.exe")
                 ExtractToDirectory(AppPath & "\chromedriver_" & chLastLink & ".zip", AppPath)
+                If Err.Number <> 0 Then WriteLog(Err, MethodBase.GetCurrentMethod.Name, "")
                 n = Now
                 Do
                     Application.DoEvents()
