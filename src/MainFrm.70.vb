@@ -33,9 +33,9 @@ Partial Public Class MainFrm
 
         ' All three names follow "telefon <party> <date>.<ext>". The duplicate search below
         ' depends on that prefix.
-        Dim strFileC As String = MyDocumentsPath & "\" & esasno & "\telefon " & CellTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
-        Dim strFiled As String = MyDocumentsPath & "\" & esasno & "\telefon " & CellTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
-        Dim strFileW As String = MyDocumentsPath & "\" & esasno & "\telefon " & CellTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".tif"
+        Dim strFileC As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+        Dim strFiled As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        Dim strFileW As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
 
         Dim sorusturmano As String
         Dim mahkemeykParam As String
@@ -99,7 +99,7 @@ Partial Public Class MainFrm
 
         ' This is a wildcard prefix for Directory.GetFiles. For party "ABC" and ".docx", it finds
         ' "telefon ABC 01.01.2020.docx" and similar names.
-        Dim likeStr = "telefon " & CellTaraf("kisiKurumAdi").Value & "*"
+        Dim likeStr = "telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " ??.??.????"
 
         Dim d As String
 
@@ -116,7 +116,7 @@ Partial Public Class MainFrm
                 fileName = Path.GetFileName(fileName)
                 ' Stripping the prefix and the extension leaves the date stamp from an earlier
                 ' file. It is empty when the file is named exactly "telefon <party>.<ext>".
-                Dim tarihi As String = ReplaceStr(ReplaceStr(fileName, "telefon " & CellTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), filter, "", 1, -1, CompareMethod.Text).Trim
+                Dim tarihi As String = ReplaceStr(ReplaceStr(fileName, "telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), filter, "", 1, -1, CompareMethod.Text).Trim
                 If tarihi <> "" Then
                     If MsgBox("Bu belge " & tarihi & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
                         Me.Cursor = cc
@@ -200,7 +200,7 @@ SearchOption.TopDirectoryOnly)
 
             For Each fileName As String In filePaths
                 fileName = Path.GetFileName(fileName)
-                Dim tarihi As String = ReplaceStr(ReplaceStr(fileName, "telefon " & CellTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), filter, "", 1, -1, CompareMethod.Text).Trim
+                Dim tarihi As String = ReplaceStr(ReplaceStr(fileName, "telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), filter, "", 1, -1, CompareMethod.Text).Trim
                 If tarihi <> "" Then
                     If MsgBox("Bu belge " & tarihi & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
                         Me.Cursor = cc
@@ -225,7 +225,7 @@ SearchOption.TopDirectoryOnly)
 
             For Each fileName As String In filePaths
                 fileName = Path.GetFileName(fileName)
-                Dim tarihi As String = ReplaceStr(ReplaceStr(fileName, "telefon " & CellTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), filter, "", 1, -1, CompareMethod.Text).Trim
+                Dim tarihi As String = ReplaceStr(ReplaceStr(fileName, "telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), filter, "", 1, -1, CompareMethod.Text).Trim
                 If tarihi <> "" Then
                     If MsgBox("Bu belge " & tarihi & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
                         Me.Cursor = cc
@@ -279,7 +279,7 @@ SearchOption.TopDirectoryOnly)
             docContent = ReplaceStr(docContent, "ØsoruşturmanoØ", sorusturmano, 1, -1, vbTextCompare)
             docContent = ReplaceStr(docContent, "ØsoruşturmamahkemeØ", mahkemeykParam, 1, -1, vbTextCompare)
             docContent = ReplaceStr(docContent, "ØsıfatØ", UpperText(CellTaraf("tarafSifati").Value.ToString, False), 1, -1, vbTextCompare)
-            docContent = ReplaceStr(docContent, "ØtarafØ", UpperText(CellTaraf("kisiKurumAdi").Value.ToString, False), 1, -1, vbTextCompare)
+            docContent = ReplaceStr(docContent, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(CellTaraf("kisiKurumAdi").Value.ToString, False)), 1, -1, vbTextCompare)
             docContent = ReplaceStr(docContent, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, vbTextCompare)
             docContent = ReplaceStr(docContent, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, vbTextCompare)
             docContent = ReplaceStr(docContent, "ØsicilØ", Sicil, 1, -1, vbTextCompare)
