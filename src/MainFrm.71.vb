@@ -204,7 +204,7 @@ Partial Public Class MainFrm
                 If AkAkparagrafs.Trim <> "" Then
                     If Strings.Left(AkAkparagrafs, 2) = vbNewLine Then AkAkparagrafs = Mid(AkAkparagrafs, 3)
                     Dim uz As Integer = Len(AkAkparagrafs)
-                    For i As Integer = 1 To uz
+                    For i As Integer = uz To 1 Step -1
 
                         If Mid(AkAkparagrafs, i, 3) = "<~>" Then
                             ' Puts a space before any "<~>" not already after a space, a tab or
@@ -281,9 +281,9 @@ Partial Public Class MainFrm
                                                     ' flag string "bi" for GetFont and the text "word".
                                                     yKelime = ReplaceStr(ReplaceStr(Mid(Split(w, "</~>")(0).Trim(), 4), "<~>", "", 1, -1, CompareMethod.Text), "</~>", "", 1, -1, CompareMethod.Text).Trim()
                                                     w = Split(w, "</~>")(1).Trim()
-                                                    fnt = GetFont("Times New Roman", 12, yKelime)
+                                                    fnt.Dispose() : fnt = GetFont("Times New Roman", 12, yKelime)
                                                 Else
-                                                    fnt = GetFont("Times New Roman", 12, "")
+                                                    fnt.Dispose() : fnt = GetFont("Times New Roman", 12, "")
                                                 End If
                                                 If InStr(1, w, "</~>") > 0 Then
                                                     w = Split(w, "</~>")(1).Trim()
@@ -291,8 +291,8 @@ Partial Public Class MainFrm
 
 
                                                 ' The word gap is the width of "." in the font of
-                                                ' the first word of each line. It is reset on every
-                                                ' wrap so it is measured again.
+                                                ' the first word of each line. It is measured again
+                                                ' on every wrap.
                                                 If y <= 0 Then
                                                     y = GetTextWidth(g, bmp, ".", fnt, True)
                                                 End If
@@ -306,7 +306,7 @@ Partial Public Class MainFrm
                                                         z = z + 1
 
                                                         yGidenx = leftmargin + leftident + IIf(z = 0, ident, 0) + IIf(z > 0, firstlineindent, 0)
-                                                        y = 0
+                                                        y = GetTextWidth(g, bmp, ".", fnt, True)
                                                         ' Line height is the height of "A" in the current
                                                         ' font. At a page break the finished page is cloned
                                                         ' into the current preview page before the bitmap is
@@ -350,7 +350,7 @@ Partial Public Class MainFrm
                                             ' four-gap advance adds nothing.
                                             If Mid(s, oSira, 1) = vbTab And (Mid(s, oSira, 1) <> vbCr And Mid(s, oSira, 1) <> vbLf) Then
 
-                                                If x > ayracTABsets.GetUpperBound(0) Then
+                                                If x > ayracTABsets.GetUpperBound(0) OrElse (firstlineindent <= 0 AndAlso ayracTABsets(x).Trim = "") Then
                                                     yGidenx = yGidenx + (y * 4)
                                                 Else
                                                     If firstlineindent > 0 Then
@@ -435,9 +435,9 @@ Partial Public Class MainFrm
                                                     If Strings.Left(w, 3) = "<~>" Then
                                                         yKelime = ReplaceStr(ReplaceStr(Mid(Split(w, "</~>")(0).Trim(), 4), "<~>", "", 1, -1, CompareMethod.Text), "</~>", "", 1, -1, CompareMethod.Text).Trim()
                                                         w = Split(w, "</~>")(1).Trim()
-                                                        fnt = GetFont("Times New Roman", 12, yKelime)
+                                                        fnt.Dispose() : fnt = GetFont("Times New Roman", 12, yKelime)
                                                     Else
-                                                        fnt = GetFont("Times New Roman", 12, "")
+                                                        fnt.Dispose() : fnt = GetFont("Times New Roman", 12, "")
                                                     End If
 
                                                     If InStr(1, w, "</~>") > 0 Then
@@ -508,7 +508,7 @@ Partial Public Class MainFrm
 
                                                 If Mid(s, oSira, 1) = vbTab And (Mid(s, oSira, 1) <> vbCr And Mid(s, oSira, 1) <> vbLf) Then
 
-                                                    If x > ayracTABsets.GetUpperBound(0) Then
+                                                    If x > ayracTABsets.GetUpperBound(0) OrElse (firstlineindent <= 0 AndAlso ayracTABsets(x).Trim = "") Then
                                                         yGidenx = yGidenx + (y * 4)
                                                     Else
                                                         If firstlineindent > 0 Then
@@ -591,9 +591,9 @@ Partial Public Class MainFrm
                                                     If Strings.Left(w, 3) = "<~>" Then
                                                         yKelime = ReplaceStr(ReplaceStr(Mid(Split(w, "</~>")(0).Trim(), 4), "<~>", "", 1, -1, CompareMethod.Text), "</~>", "", 1, -1, CompareMethod.Text).Trim()
                                                         w = Split(w, "</~>")(1).Trim()
-                                                        fnt = GetFont("Times New Roman", 12, yKelime)
+                                                        fnt.Dispose() : fnt = GetFont("Times New Roman", 12, yKelime)
                                                     Else
-                                                        fnt = GetFont("Times New Roman", 12, "")
+                                                        fnt.Dispose() : fnt = GetFont("Times New Roman", 12, "")
                                                     End If
 
                                                     If InStr(1, w, "</~>") > 0 Then
@@ -648,7 +648,7 @@ Partial Public Class MainFrm
 
                                                 If Mid(s, oSira, 1) = vbTab And (Mid(s, oSira, 1) <> vbCr And Mid(s, oSira, 1) <> vbLf) Then
 
-                                                    If x > ayracTABsets.GetUpperBound(0) Then
+                                                    If x > ayracTABsets.GetUpperBound(0) OrElse (firstlineindent <= 0 AndAlso ayracTABsets(x).Trim = "") Then
                                                         yGidenx = yGidenx + (y * 4)
                                                     Else
                                                         If firstlineindent > 0 Then
@@ -708,7 +708,7 @@ Partial Public Class MainFrm
                                                 w = Mid(s, u, oSira - u + IIf(oSira >= Len(s), 1, 0))
                                                 u = oSira + 1
                                             End If
-                                            If Mid(s, oSira, 1) = vbTab Then w = " "
+                                            If Mid(s, oSira, 1) = vbTab Then w = ReplaceStr(w, vbTab, " ", 1, -1, CompareMethod.Text)
                                             w = w.ToString.Trim
                                             If w <> "" Then
 
@@ -720,7 +720,7 @@ Partial Public Class MainFrm
                                                 Else
                                                     yKelime = ""
                                                 End If
-                                                fnt = GetFont("Times New Roman", 12, yKelime)
+                                                fnt.Dispose() : fnt = GetFont("Times New Roman", 12, yKelime)
                                                 If InStr(1, w, "</~>") > 0 Then
                                                     w = Split(w, "</~>")(1).Trim()
                                                 End If
@@ -767,18 +767,12 @@ Partial Public Class MainFrm
                                         For Each w In j2
                                             If Split(w, "~")(6).Trim <> "" Then
                                                 Dim e As FontStyle = FontStyle.Regular
-                                                If Split(w, "~")(2) = "True" Then
-                                                    e = e Or FontStyle.Bold
-                                                ElseIf Split(w, "~")(3) = "True" Then
-                                                    e = e Or FontStyle.Italic
-                                                ElseIf Split(w, "~")(4) = "True" Then
-                                                    e = e Or FontStyle.Underline
-                                                ElseIf Split(w, "~")(5) = "True" Then
-                                                    e = e Or FontStyle.Strikeout
+                                                If Split(w, "~")(2) = "True" Then e = e Or FontStyle.Bold
+                                                If Split(w, "~")(3) = "True" Then e = e Or FontStyle.Italic
+                                                If Split(w, "~")(4) = "True" Then e = e Or FontStyle.Underline
+                                                If Split(w, "~")(5) = "True" Then e = e Or FontStyle.Strikeout
 
-                                                End If
-
-                                                fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
+                                                fnt.Dispose() : fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
 
                                                 m2 = GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fnt, True)
                                                 Egy = Egy + m2
@@ -801,23 +795,17 @@ Partial Public Class MainFrm
                                             For Each w In j2
                                                 If Split(w, "~")(6).Trim <> "" Then
                                                     Dim e As FontStyle = FontStyle.Regular
-                                                    If Split(w, "~")(2) = "True" Then
-                                                        e = e Or FontStyle.Bold
-                                                    ElseIf Split(w, "~")(3) = "True" Then
-                                                        e = e Or FontStyle.Italic
-                                                    ElseIf Split(w, "~")(4) = "True" Then
-                                                        e = e Or FontStyle.Underline
-                                                    ElseIf Split(w, "~")(5) = "True" Then
-                                                        e = e Or FontStyle.Strikeout
+                                                    If Split(w, "~")(2) = "True" Then e = e Or FontStyle.Bold
+                                                    If Split(w, "~")(3) = "True" Then e = e Or FontStyle.Italic
+                                                    If Split(w, "~")(4) = "True" Then e = e Or FontStyle.Underline
+                                                    If Split(w, "~")(5) = "True" Then e = e Or FontStyle.Strikeout
 
-                                                    End If
-
-                                                    fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
+                                                    fnt.Dispose() : fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
 
                                                     If InStr(1, Split(w, "~")(6).Trim, Sicil, CompareMethod.Text) > 0 Then
                                                         RS = New Rectangle(CInt(yGidenx), CInt(yGideny), Sx + 1, 1)
                                                     End If
-                                                    g.DrawString(Split(w, "~")(6).Trim, fnt, New SolidBrush(Color.Black), CSng(yGidenx), CSng(yGideny), StringFormat.GenericTypographic)
+                                                    g.DrawString(Split(w, "~")(6).Trim, fnt, brush, CSng(yGidenx), CSng(yGideny), StringFormat.GenericTypographic)
                                                     yGidenx = yGidenx + (y + GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fnt, True))
                                                 End If
                                             Next
@@ -826,7 +814,7 @@ Partial Public Class MainFrm
                                             ' the gaps between words (word count - 1). Example: K
                                             ' = 906, word widths summing to 700 and four words
                                             ' give CInt(206 / 3) = 69 px.
-                                            y = CInt((K - Egy) / j2.GetUpperBound(0))
+                                            y = CInt((K - Egy) / Math.Max(j2.GetUpperBound(0), 1))
 
                                             ' Grows the gap by half a pixel, with a gap added for
                                             ' every word, until the line reaches r. The step back
@@ -837,19 +825,14 @@ Partial Public Class MainFrm
                                                 For Each w In j2
                                                     If Split(w, "~")(6).Trim <> "" Then
                                                         Dim e As FontStyle = FontStyle.Regular
-                                                        If Split(w, "~")(2) = "True" Then
-                                                            e = e Or FontStyle.Bold
-                                                        ElseIf Split(w, "~")(3) = "True" Then
-                                                            e = e Or FontStyle.Italic
-                                                        ElseIf Split(w, "~")(4) = "True" Then
-                                                            e = e Or FontStyle.Underline
-                                                        ElseIf Split(w, "~")(5) = "True" Then
-                                                            e = e Or FontStyle.Strikeout
+                                                        If Split(w, "~")(2) = "True" Then e = e Or FontStyle.Bold
+                                                        If Split(w, "~")(3) = "True" Then e = e Or FontStyle.Italic
+                                                        If Split(w, "~")(4) = "True" Then e = e Or FontStyle.Underline
+                                                        If Split(w, "~")(5) = "True" Then e = e Or FontStyle.Strikeout
 
-                                                        End If
-
-                                                        fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
-                                                        yGidenx = yGidenx + (y + GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fnt, True))
+                                                        Using fntOlcu As New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
+                                                            yGidenx = yGidenx + (y + GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fntOlcu, True))
+                                                        End Using
                                                     End If
                                                 Next
                                                 If yGidenx >= r Then Exit Do
@@ -864,18 +847,12 @@ Partial Public Class MainFrm
                                                 w = j2(iK)
                                                 If Split(w, "~")(6).Trim <> "" Then
                                                     Dim e As FontStyle = FontStyle.Regular
-                                                    If Split(w, "~")(2) = "True" Then
-                                                        e = e Or FontStyle.Bold
-                                                    ElseIf Split(w, "~")(3) = "True" Then
-                                                        e = e Or FontStyle.Italic
-                                                    ElseIf Split(w, "~")(4) = "True" Then
-                                                        e = e Or FontStyle.Underline
-                                                    ElseIf Split(w, "~")(5) = "True" Then
-                                                        e = e Or FontStyle.Strikeout
+                                                    If Split(w, "~")(2) = "True" Then e = e Or FontStyle.Bold
+                                                    If Split(w, "~")(3) = "True" Then e = e Or FontStyle.Italic
+                                                    If Split(w, "~")(4) = "True" Then e = e Or FontStyle.Underline
+                                                    If Split(w, "~")(5) = "True" Then e = e Or FontStyle.Strikeout
 
-                                                    End If
-
-                                                    fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
+                                                    fnt.Dispose() : fnt = New Font(Split(w, "~")(0).Trim(), CSng(Split(w, "~")(1)), e)
                                                     If InStr(1, Split(w, "~")(6).Trim, Sicil, CompareMethod.Text) > 0 Then
                                                         RS = New Rectangle(CInt(yGidenx), CInt(yGideny), Sx + 1, 1)
                                                     End If
@@ -883,9 +860,9 @@ Partial Public Class MainFrm
                                                         ' The last word is placed from the right edge, at r
                                                         ' minus its width minus 1, so the line ends flush at
                                                         ' r whatever rounding the gap had.
-                                                        g.DrawString(Split(w, "~")(6).Trim, fnt, New SolidBrush(Color.Black), CSng(r - (GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fnt, True) + 1)), CSng(yGideny), StringFormat.GenericTypographic)
+                                                        g.DrawString(Split(w, "~")(6).Trim, fnt, brush, CSng(r - (GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fnt, True) + 1)), CSng(yGideny), StringFormat.GenericTypographic)
                                                     Else
-                                                        g.DrawString(Split(w, "~")(6).Trim, fnt, New SolidBrush(Color.Black), CSng(yGidenx), CSng(yGideny), StringFormat.GenericTypographic)
+                                                        g.DrawString(Split(w, "~")(6).Trim, fnt, brush, CSng(yGidenx), CSng(yGideny), StringFormat.GenericTypographic)
                                                         yGidenx = yGidenx + (y + GetTextWidth(g, bmp, Split(w, "~")(6).Trim, fnt, True))
                                                     End If
                                                 End If
@@ -1001,7 +978,7 @@ Partial Public Class MainFrm
                                             gr.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
                                             gr.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                                             gr.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
-                                            gr.DrawImage(ImgFrm.ImzaOriginalBitmap, ImgFrm.ImzaBitmap(iP).Left, ImgFrm.ImzaBitmap(iP).Top)
+                                            If iP = RS.Width - 1 Then gr.DrawImage(ImgFrm.ImzaOriginalBitmap, ImgFrm.ImzaBitmap(iP).Left, ImgFrm.ImzaBitmap(iP).Top)
                                         End Using
                                         If Err.Number <> 0 Then nKATMAN = "" : WriteLog(Err, nKATMAN & IIf(nKATMAN <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod().Name & IIf(nKATMAN <> "", ")", ""), "")
                                         ' Tag holds one "page;left;top;width;height" entry per
@@ -1028,5 +1005,9 @@ Hatali:
 
         MsgBox("HATA:" & vbNewLine & vbNewLine & Err.Number & vbNewLine & vbNewLine & Err.Description)
         nKATMAN = "" : WriteLog(Err, nKATMAN & IIf(nKATMAN <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod().Name & IIf(nKATMAN <> "", ")", ""), "")
+        If rd IsNot Nothing AndAlso Not rd.IsClosed Then
+            rd.Close()
+            If Command IsNot Nothing Then Command.Dispose()
+        End If
     End Sub
 End Class
