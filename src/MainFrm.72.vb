@@ -21,17 +21,11 @@ Partial Public Class MainFrm
     Private Function GetFont(Optional fFamily As String = "Times New Roman", Optional fSize As Single = 12, Optional fYapıStr As String = "") As Font
         Dim FonYapi As FontStyle = FontStyle.Regular
         If fYapıStr <> "" Then
-            ' Only the first letter found, checked in the order b, i, u, s, takes effect. "bi"
-            ' gives Bold alone, and "is" gives Italic alone.
-            If InStr(1, fYapıStr, "b") > 0 Then
-                FonYapi = FonYapi Or FontStyle.Bold
-            ElseIf InStr(1, fYapıStr, "i") > 0 Then
-                FonYapi = FonYapi Or FontStyle.Italic
-            ElseIf InStr(1, fYapıStr, "u") > 0 Then
-                FonYapi = FonYapi Or FontStyle.Underline
-            ElseIf InStr(1, fYapıStr, "s") > 0 Then
-                FonYapi = FonYapi Or FontStyle.Strikeout
-            End If
+            ' Each letter found, b, i, u or s, adds its style. "bi" gives Bold and Italic.
+            If InStr(1, fYapıStr, "b") > 0 Then FonYapi = FonYapi Or FontStyle.Bold
+            If InStr(1, fYapıStr, "i") > 0 Then FonYapi = FonYapi Or FontStyle.Italic
+            If InStr(1, fYapıStr, "u") > 0 Then FonYapi = FonYapi Or FontStyle.Underline
+            If InStr(1, fYapıStr, "s") > 0 Then FonYapi = FonYapi Or FontStyle.Strikeout
         End If
         Return New Font(fFamily, fSize, FonYapi)
     End Function
@@ -59,8 +53,8 @@ Partial Public Class MainFrm
             ' CInt rounds the MeasureString size. For example, a width of 52.6 gives 53.
             mBitis = CInt(GrG.MeasureString(wText, xFon).Width)
             lBitis = CInt(GrG.MeasureString(wText, xFon).Height)
-            GrG.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
-            GrG.DrawString(wText, xFon, New SolidBrush(Color.Black), New Point(0, 0))
+            GrG.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
+            GrG.DrawString(wText, xFon, Brushes.Black, New Point(0, 0))
             Y = 0 : X = 0
             ' Row and column 0 are never scanned. Ink there is not counted.
             For ii As Object = 1 To mBitis - 1
@@ -82,19 +76,19 @@ xBul1:
             Next
 xBul2:
             ' Wipes the scratch rectangle again so the caller's bitmap is left white there.
-            GrG.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
+            GrG.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
             If xFon IsNot Nothing Then
                 xFon.Dispose()
                 xFon = Nothing
             End If
             ' No inked pixel found gives 0.
             If X <= 0 Then Return 0
-            Return X - Y
+            Return X - Y + 1
         Else
             ' Text measured wider or taller than the visible clip makes GetPixel throw. That jumps
             ' to xFınl, which falls back to TextRenderer.
             Using TGörüntü As New Bitmap(CInt(GrG.VisibleClipBounds.Width), CInt(GrG.VisibleClipBounds.Height), GrG)
-                Dim TGrfx As Graphics = Graphics.FromImage(TGörüntü)
+                Using TGrfx As Graphics = Graphics.FromImage(TGörüntü)
                 If TGrfx IsNot Nothing Then
                     ' Copies GrG's rendering settings so the glyph pixels match what GrG would
                     ' draw.
@@ -106,8 +100,8 @@ xBul2:
                     TGrfx.Clear(Color.White)
                     mBitis = CInt(TGrfx.MeasureString(wText, xFon).Width)
                     lBitis = CInt(TGrfx.MeasureString(wText, xFon).Height)
-                    TGrfx.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
-                    TGrfx.DrawString(wText, xFon, New SolidBrush(Color.Black), New Point(0, 0))
+                    TGrfx.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
+                    TGrfx.DrawString(wText, xFon, Brushes.Black, New Point(0, 0))
                     Y = 0 : X = 0
                     For ii As Object = 1 To mBitis - 1
                         For iii As Object = 1 To lBitis - 1
@@ -127,7 +121,7 @@ xBul3:
                         Next
                     Next
 xBul4:
-                    TGrfx.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
+                    TGrfx.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
                     If xFon IsNot Nothing Then
                         xFon.Dispose()
                         xFon = Nothing
@@ -135,10 +129,11 @@ xBul4:
                     If X <= 0 Then
                         GetTextWidth = 0
                     Else
-                        GetTextWidth = X - Y
+                        GetTextWidth = X - Y + 1
                     End If
                     Exit Function
                 End If
+                End Using
             End Using
         End If
         ' Reached only when TGrfx is Nothing. With no pending error, the function returns 0.
@@ -175,8 +170,8 @@ xFınl:  fncName = ""
             If GrG Is Nothing OrElse BmB Is Nothing Then Exit Function
             mBitis = CInt(GrG.MeasureString(wText, xFon).Width)
             lBitis = CInt(GrG.MeasureString(wText, xFon).Height)
-            GrG.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
-            GrG.DrawString(wText, xFon, New SolidBrush(Color.Black), New Point(0, 0))
+            GrG.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
+            GrG.DrawString(wText, xFon, Brushes.Black, New Point(0, 0))
             Y = 0 : X = 0
             ' Y becomes the topmost inked row and X the lowest.
             For ii As Object = 1 To lBitis - 1
@@ -197,7 +192,7 @@ xBul1:
                 Next
             Next
 xBul2:
-            GrG.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
+            GrG.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
             If xFon IsNot Nothing Then
                 xFon.Dispose()
                 xFon = Nothing
@@ -209,7 +204,7 @@ xBul2:
             Return IIf(X - Y < lBitis, lBitis, X - Y)
         Else
             Using TGörüntü As New Bitmap(CInt(GrG.VisibleClipBounds.Width), CInt(GrG.VisibleClipBounds.Height), GrG)
-                Dim TGrfx As Graphics = Graphics.FromImage(TGörüntü)
+                Using TGrfx As Graphics = Graphics.FromImage(TGörüntü)
                 If TGrfx IsNot Nothing Then
                     TGrfx.InterpolationMode = GrG.InterpolationMode
                     TGrfx.CompositingQuality = GrG.CompositingQuality
@@ -219,8 +214,8 @@ xBul2:
                     TGrfx.Clear(Color.White)
                     mBitis = CInt(TGrfx.MeasureString(wText, xFon).Width)
                     lBitis = CInt(TGrfx.MeasureString(wText, xFon).Height)
-                    TGrfx.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
-                    TGrfx.DrawString(wText, xFon, New SolidBrush(Color.Black), New Point(0, 0))
+                    TGrfx.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
+                    TGrfx.DrawString(wText, xFon, Brushes.Black, New Point(0, 0))
                     Y = 0 : X = 0
                     For ii As Object = 1 To lBitis - 1
                         For iii As Object = 1 To mBitis - 1
@@ -240,7 +235,7 @@ xBul3:
                         Next
                     Next
 xBul4:
-                    TGrfx.FillRectangle(New SolidBrush(Color.White), 0, 0, mBitis, lBitis)
+                    TGrfx.FillRectangle(Brushes.White, 0, 0, mBitis, lBitis)
                     If xFon IsNot Nothing Then
                         xFon.Dispose()
                         xFon = Nothing
@@ -252,6 +247,7 @@ xBul4:
                     End If
                     Exit Function
                 End If
+                End Using
             End Using
         End If
         If Err.Number = 0 Then Exit Function
