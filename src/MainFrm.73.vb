@@ -87,6 +87,7 @@ Partial Public Class MainFrm
             X = False
             For i = 1 To Len(ntext) 'Str ne kadar kapanış sembolü bulursa onu siler
                 If Mid(ntext, i, 1) = "<" Then
+                    If InStr(i, ntext, ">", CompareMethod.Binary) = 0 Then Exit For
                     Y = Mid(ntext, i, InStr(i, ntext, ">", CompareMethod.Binary) - i + 1)
                     ntext = ReplaceStr(ntext, Y, "", 1, -1, CompareMethod.Text)
                     X = True : Exit For
@@ -171,6 +172,7 @@ Partial Public Class MainFrm
                             X = False
                             For s = 1 To Len(pe2) 'Str ne kadar kapanış sembolü bulursa onu siler
                                 If Mid(pe2, s, 1) = "<" Then
+                                    If InStr(s, pe2, ">", CompareMethod.Binary) = 0 Then Exit For
                                     Y = Mid(pe2, s, InStr(s, pe2, ">", CompareMethod.Binary) - s + 1)
                                     pe2 = ReplaceStr(pe2, Y, "", 1, -1, CompareMethod.Text)
                                     X = True : Exit For
@@ -243,6 +245,13 @@ Partial Public Class MainFrm
         sWriter.Close() : sWriter = Nothing
 
         If My.Computer.FileSystem.FileExists(uFile) = True Then My.Computer.FileSystem.DeleteFile(uFile)
+        ' A file that cannot be replaced, e.g. still open in the editor, is reported instead of
+        ' being opened as if it were the new one.
+        If My.Computer.FileSystem.FileExists(uFile) = True Then
+            My.Computer.FileSystem.DeleteFile(uF)
+            MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
+            Exit Sub
+        End If
 
         Dim fs As New IO.FileStream(uFile, FileMode.Create, FileAccess.ReadWrite)
 
@@ -264,6 +273,7 @@ Partial Public Class MainFrm
         If My.Computer.FileSystem.FileExists(uFile) = False Then File.Move(uF, uFile)
 
         If My.Computer.FileSystem.FileExists(uF) = True Then My.Computer.FileSystem.DeleteFile(uF)
+        If My.Computer.FileSystem.FileExists(uFile) = False Then MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması") : Exit Sub
 
         If IsUYAPInstalled() = True Then
             Dim si As New ProcessStartInfo
