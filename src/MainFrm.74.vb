@@ -49,9 +49,9 @@ Partial Public Class MainFrm
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & lEsasNo)
         ' All three output paths share the stem "vasi_sorgu <party name> <date>" and differ only
         ' in extension. The duplicate search below depends on this stem.
-        lDocPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & lCellsTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".udf"
-        lFileName = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & lCellsTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".docx"
-        lTifPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & lCellsTaraf("kisiKurumAdi").Value & " " & Tarihle(Now.ToString, False) & ".tif"
+        lDocPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+        lFileName = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        lTifPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
         ' Placeholders are replaced case-sensitively (CompareMethod.Binary), so their spelling
         ' here must match the replacement calls exactly. [taraf] occurs twice in this text.
         lText = "<paragraph Alignment=""1""><structure>T.C.<bold=""true""></structure></paragraph>
@@ -107,14 +107,16 @@ Partial Public Class MainFrm
 
         ' Wildcard pattern for earlier letters to the same party. Whatever is left after removing
         ' the prefix and the extension is shown to the user as the earlier date.
-        lTameKisi = "vasi_sorgu " & lCellsTaraf("kisiKurumAdi").Value & "*"
+        lTameKisi = "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & "*"
 
         If lMethod = 0 Then
             lTameEk = ".udf"
 
             For Each asd As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
                 asd = Path.GetFileName(asd)
-                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & lCellsTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+                ' A party whose name only begins with this one leaves extra words before the date.
+                If lTarihliFile <> "" AndAlso Split(lTarihliFile, " ").Length <> Split(Tarihle(Now.ToString, False), " ").Length Then Continue For
                 If lTarihliFile <> "" Then
                     ' Declining restores the cursor and abandons the letter. Accepting leaves the
                     ' loop, so the user is asked at most once even if several earlier files match.
@@ -214,7 +216,8 @@ Partial Public Class MainFrm
 
             For Each asd As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
                 asd = Path.GetFileName(asd)
-                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & lCellsTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+                If lTarihliFile <> "" AndAlso Split(lTarihliFile, " ").Length <> Split(Tarihle(Now.ToString, False), " ").Length Then Continue For
                 If lTarihliFile <> "" Then
                     If MsgBox("Bu belge " & lTarihliFile & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
                         Me.Cursor = lOldCursor
@@ -236,7 +239,8 @@ Partial Public Class MainFrm
 
             For Each asd As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
                 asd = Path.GetFileName(asd)
-                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & lCellsTaraf("kisiKurumAdi").Value, "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+                If lTarihliFile <> "" AndAlso Split(lTarihliFile, " ").Length <> Split(Tarihle(Now.ToString, False), " ").Length Then Continue For
                 If lTarihliFile <> "" Then
                     If MsgBox("Bu belge " & lTarihliFile & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
                         Me.Cursor = lOldCursor
@@ -276,25 +280,26 @@ Partial Public Class MainFrm
                 Exit Sub
             End If
 
+            Dim lOldBytes As Byte() = If(File.Exists(lFileName), File.ReadAllBytes(lFileName), Nothing)
             File.WriteAllBytes(lFileName, lByteArray)
 
             ' The document XML uses Ø-delimited placeholders, replaced case-insensitively
             ' (CompareMethod.Text), unlike the bracket placeholders above.
             lFileContent = vasi_content
-            lFileContent = ReplaceStr(lFileContent, "ØsavcılıkØ", UpperText(lCellsDosya("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(lCellsDosya("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
             lFileContent = ReplaceStr(lFileContent, "ØuzlaştırmanoØ", lCellsDosya("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
 
-            lFileContent = ReplaceStr(lFileContent, "ØtarafØ", UpperText(lCellsTaraf("kisiKurumAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØtarafØ", System.Security.SecurityElement.Escape(UpperText(lCellsTaraf("kisiKurumAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
 
             lFileContent = ReplaceStr(lFileContent, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
-            lFileContent = ReplaceStr(lFileContent, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
             lFileContent = ReplaceStr(lFileContent, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
-            lFileContent = ReplaceStr(lFileContent, "ØadresimØ", UpperText(Adresim, False), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØadresimØ", System.Security.SecurityElement.Escape(UpperText(Adresim, False)), 1, -1, CompareMethod.Text)
             lFileContent = ReplaceStr(lFileContent, "ØtelefonumØ", Telefonum, 1, -1, CompareMethod.Text)
             lFileContent = ReplaceStr(lFileContent, "ØtcnoØ", lCellsTaraf("tcNo").Value.ToString(), 1, -1, CompareMethod.Text)
-            lFileContent = ReplaceStr(lFileContent, "ØbabaØ", UpperText(lCellsTaraf("baba").Value.ToString, False), 1, -1, CompareMethod.Text)
-            lFileContent = ReplaceStr(lFileContent, "ØanaØ", UpperText(lCellsTaraf("ana").Value.ToString, False), 1, -1, CompareMethod.Text)
-            lFileContent = ReplaceStr(lFileContent, "ØdoğumyeriØ", UpperText(lCellsTaraf("doğumyeri").Value.ToString, False), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØbabaØ", System.Security.SecurityElement.Escape(UpperText(lCellsTaraf("baba").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØanaØ", System.Security.SecurityElement.Escape(UpperText(lCellsTaraf("ana").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            lFileContent = ReplaceStr(lFileContent, "ØdoğumyeriØ", System.Security.SecurityElement.Escape(UpperText(lCellsTaraf("doğumyeri").Value.ToString, False)), 1, -1, CompareMethod.Text)
             lFileContent = ReplaceStr(lFileContent, "ØdoğumtarihiØ", IIf(Strings.Left(lCellsTaraf("doğumtarihi").Value.ToString, 10) = "31.12.3000", "", lCellsTaraf("doğumtarihi").Value.ToString), 1, -1, CompareMethod.Text)
 
             ' Clearing here means the check below reflects only the archive update and what
@@ -351,6 +356,8 @@ Partial Public Class MainFrm
                 ' A .docx that existed before this call is kept even when the update failed.
                 If lCreated = True Then
                     My.Computer.FileSystem.DeleteFile(lFileName)
+                Else
+                    File.WriteAllBytes(lFileName, lOldBytes)
                 End If
                 MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
             End If
