@@ -23,6 +23,7 @@ Partial Public Class MainFrm
 
         Dim lCursor As Cursor = Cursor
         Cursor = Cursors.WaitCursor
+        Dim readerT1 As SQLiteDataReader = Nothing
 
         With DosyaList.ListObject.Rows(lRowDosya - 1).Cells
             ' The case number becomes a folder name, so slashes are turned into dashes, e.g.
@@ -39,7 +40,6 @@ Partial Public Class MainFrm
                 Dim tCount = cmdT1.ExecuteScalar
             End Using
 
-            Dim readerT1 As SQLiteDataReader = Nothing
             Dim cmdT As New SQLiteCommand
             cmdT.Connection = Connection
             cmdT.CommandType = CommandType.Text
@@ -192,6 +192,7 @@ Partial Public Class MainFrm
         End With
 ' Every exit passes through here to restore the saved cursor.
 ExitSub:
+        If readerT1 IsNot Nothing Then readerT1.Close()
         Cursor = lCursor
     End Sub
 
@@ -231,7 +232,7 @@ ExitSub:
         ' The tens digit is taken from the first character and the units digit from the last,
         ' which is correct only for two-digit numbers.
         Dim lRem_10 = Val(Strings.Left(tNumber.ToString.Trim, 1))
-        Dim lRem_1 = Val(Strings.Right(tNumber.ToString.Trim, 1))
+        Dim lRem_1 As Object = Val(Strings.Right(tNumber.ToString.Trim, 1))
 
         Select Case lRem_1
             Case 0'0
