@@ -7,24 +7,27 @@ Partial Public Class MainFrm
       On Error Resume Next
 
       Dim Gelen() As String = Split(BtnGelen.AccessibleDescription.Trim(), vbCrLf)
-      If Gelen.Count <= 0 Then Return
+      If Gelen.Count <= 0 OrElse Gelen(0) = "" Then Return
 
       For i As Integer = gLbl.GetLowerBound(0) To gLbl.GetUpperBound(0)
          RemoveHandler gLbl(i).MouseEnter, AddressOf Lbl_MouseEnter
          RemoveHandler gLbl(i).MouseLeave, AddressOf Lbl_MouseLeave
          Me.PanelGelen.Controls.Remove(gLbl(i))
+         gLbl(i).Dispose()
          gLbl(i) = Nothing
 
          RemoveHandler gRed(i).Click, AddressOf Red_Click
          RemoveHandler gRed(i).MouseEnter, AddressOf Red_MouseEnter
          RemoveHandler gRed(i).MouseLeave, AddressOf Red_MouseLeave
          Me.PanelGelen.Controls.Remove(gRed(i))
+         gRed(i).Dispose()
          gRed(i) = Nothing
 
          RemoveHandler gKab(i).Click, AddressOf Kabul_Click
          RemoveHandler gKab(i).MouseEnter, AddressOf Kabul_MouseEnter
          RemoveHandler gKab(i).MouseLeave, AddressOf Kabul_MouseLeave
          Me.PanelGelen.Controls.Remove(gKab(i))
+         gKab(i).Dispose()
          gKab(i) = Nothing
       Next
       ' ReDim without Preserve leaves every slot Nothing, so the loop below always creates fresh
@@ -42,9 +45,9 @@ Partial Public Class MainFrm
       For i As Integer = gLbl.GetLowerBound(0) To gLbl.GetUpperBound(0)
 
          ' Each entry needs six "="-separated fields. If one is missing, the failed assignment is
-         ' skipped and that variable keeps the previous entry's value, since locals declared
-         ' without an initializer inside a loop are not reset on each pass.
-         Dim c, n, t, Mail, Tel, Dogum
+         ' skipped and that variable stays empty, since each local is reset to Nothing on every
+         ' pass.
+         Dim c As Object = Nothing, n As Object = Nothing, t As Object = Nothing, Mail As Object = Nothing, Tel As Object = Nothing, Dogum As Object = Nothing
          c = Val(Split(Gelen(i), "=")(0).Trim)
          n = Split(Gelen(i), "=")(1).Trim
          t = Split(Gelen(i), "=")(2).Trim
@@ -117,8 +120,8 @@ Partial Public Class MainFrm
       ' Vertically centres the label on btnGüncelle using the height of one line of text. For
       ' example, a 30 px button and 14 px text give Top + 8.
       LblLisans.Left = PanelT.Right - LblLisans.Width - 3 : LblLisans.Top = btnGüncelle.Top + (btnGüncelle.Height / 2 - TextRenderer.MeasureText("A", LblLisans.Font).Height / 2)
-      LblKod.Left = LblLisans.Left - LblKod.Width : LblKod.Top = btnGüncelle.Top + (btnGüncelle.Height / 2 - TextRenderer.MeasureText("A", LblKod.Font).Height / 2)
       LblKod.Width = TextRenderer.MeasureText(LblKod.Text, LblKod.Font).Width : LblKod.Height = TextRenderer.MeasureText("A", LblKod.Font).Height
+      LblKod.Left = LblLisans.Left - LblKod.Width : LblKod.Top = btnGüncelle.Top + (btnGüncelle.Height / 2 - TextRenderer.MeasureText("A", LblKod.Font).Height / 2)
 
       LblKodLbl.Left = LblKod.Left - LblKodLbl.Width : LblKodLbl.Top = btnGüncelle.Top + (btnGüncelle.Height / 2 - TextRenderer.MeasureText("A", LblKodLbl.Font).Height / 2)
 
