@@ -41,6 +41,12 @@ Partial Public Class MainFrm
         ChDir(AppPath)
         My.Computer.FileSystem.CurrentDirectory = AppPath
         If My.Computer.FileSystem.FileExists(accdbFile) Then System.IO.File.SetAttributes(accdbFile, System.IO.FileAttributes.Normal)
+        If ConnectionYedek IsNot Nothing Then
+            If ConnectionYedek.State = ConnectionState.Open Then ConnectionYedek.Close()
+            ConnectionYedek.Dispose()
+            ConnectionYedek = Nothing
+        End If
+        SQLiteConnection.ClearAllPools()
         My.Computer.FileSystem.DeleteFile(accdbFile)
         If Connection IsNot Nothing Then
             If Connection.State = ConnectionState.Open Then Connection.Close()
@@ -197,7 +203,7 @@ Partial Public Class MainFrm
 
                 StatusLabel4.Width = 65
                 StatusLabel4.Text = ""
-                CheckSQLDriver = True
+                CheckSQLDriver = (installerProcess IsNot Nothing AndAlso (installerProcess.ExitCode = 0 OrElse installerProcess.ExitCode = 3010))
             Else
                 CheckSQLDriver = False
             End If
