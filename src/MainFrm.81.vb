@@ -125,13 +125,13 @@ Partial Public Class MainFrm
 
         sTmp = TarafList.ListObject.Rows(Val(PanelInput.AccessibleDescription) - 1).Cells("telefonyeni").Value.ToString.Trim
 
+        If EklenenTelList.SelectedItems.Count = 0 Then Exit Sub
         ' Removes the selected phone by matching its item text against the stored string.
         sTmp2 = EklenenTelList.SelectedItems(0).Text
 
-        ' The entry is first removed together with its trailing "<~>". The second replace catches
-        ' the last entry, which has no separator after it.
-        sTmp = ReplaceStr(sTmp, sTmp2 & "<~>", "", 1, -1, CompareMethod.Text).Trim
-        sTmp = ReplaceStr(sTmp, sTmp2, "", 1, -1, CompareMethod.Text).Trim
+        ' Only the first whole entry equal to the item text is removed, together with its
+        ' separator.
+        sTmp = RemoveFirstEntry(sTmp.ToString, sTmp2.ToString)
 
         Do While InStr(1, sTmp, "<~><~>") > 0 And bCancel = False
             Application.DoEvents()
@@ -178,12 +178,12 @@ Partial Public Class MainFrm
 
         sTmp = TarafList.ListObject.Rows(Val(PanelInput.AccessibleDescription) - 1).Cells("adresyeni").Value.ToString.Trim
 
+        If EklenenAdresList.SelectedItems.Count = 0 Then Exit Sub
         ' The list shows only the address text, so the stored "Eklenen Adres<#>" prefix is added
         ' back before matching.
         sTmp2 = "Eklenen Adres<#>" & EklenenAdresList.SelectedItems(0).Text
 
-        sTmp = ReplaceStr(sTmp, sTmp2 & "<~>", "", 1, -1, CompareMethod.Text).Trim
-        sTmp = ReplaceStr(sTmp, sTmp2, "", 1, -1, CompareMethod.Text).Trim
+        sTmp = RemoveFirstEntry(sTmp.ToString, sTmp2.ToString)
 
         Do While (InStr(1, sTmp, "<#><#>") > 0 Or InStr(1, sTmp, "<~><~>") > 0) And bCancel = False
             Application.DoEvents()
@@ -238,16 +238,17 @@ Partial Public Class MainFrm
         ' in a folder name. Example: "12/34" becomes "12-34".
         sTmp = MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & "rapor_*.*"
         ' The 1900 start value makes any existing file count as newer.
-        dFile = "01.01.1900 00:00:00"
+        dFile = New Date(1900, 1, 1, 0, 0, 0)
         sFile = ""
         nFile = Dir(sTmp)
         Do While nFile <> ""
             sTmp2 = MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & nFile
             Dim w As Date = File.GetLastWriteTime(sTmp2)
+            w = w.AddTicks(-(w.Ticks Mod TimeSpan.TicksPerSecond))
             If w > dFile Then
-                ' The best time is kept to whole seconds, so later files are compared against that
-                ' truncated value.
-                dFile = w.Day.ToString.PadLeft(2, "0") & "." & w.Month.ToString.PadLeft(2, "0") & "." & w.Year.ToString.PadRight(4, "0") & " " & w.Hour.ToString.PadLeft(2, "0") & ":" & w.Minute.ToString.PadLeft(2, "0") & ":" & w.Second.ToString.PadLeft(2, "0")
+                ' The best time is kept to whole seconds, like w, so a file from the same second does
+                ' not replace the one found first.
+                dFile = New Date(w.Year, w.Month, w.Day, w.Hour, w.Minute, w.Second)
                 sFile = MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & nFile
             End If
             ' Dir() with no argument continues the search started with the pattern above.
@@ -337,6 +338,17 @@ Partial Public Class MainFrm
         End If
 
     End Sub
+
+    Private Function RemoveFirstEntry(ByVal sList As String, ByVal sEntry As String) As String
+        Dim parts As New System.Collections.Generic.List(Of String)(Split(sList, "<~>"))
+        For i As Integer = 0 To parts.Count - 1
+            If String.Compare(parts(i).Trim, sEntry.Trim, True) = 0 Then
+                parts.RemoveAt(i)
+                Exit For
+            End If
+        Next
+        Return Join(parts.ToArray, "<~>").Trim
+    End Function
 
     Private Sub MainFrm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         On Error Resume Next
