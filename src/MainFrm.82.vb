@@ -280,7 +280,7 @@ Partial Public Class MainFrm
         If Not (AllCook Is Nothing OrElse AllCook.Count = 0) Then
 
 
-            Dim LDomain As String = driver.Manage().Cookies.AllCookies(0).Domain.ToString
+            Dim LDomain As String = If(driver.Manage().Cookies.AllCookies.Count > 0, driver.Manage().Cookies.AllCookies(0).Domain.ToString, "")
             If LDomain.Trim = "" Then
                 LDomain = New Uri(Url).Host
             End If
@@ -308,7 +308,7 @@ Partial Public Class MainFrm
 
         Dim c As Object = Me.ActiveControl
 
-        Using t As Task = Task.Run(
+        Dim t As Task = Task.Run(
         Sub()
             th = Thread.CurrentThread
             driver.Navigate().GoToUrl(Url)
@@ -324,7 +324,7 @@ Partial Public Class MainFrm
             Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or t.IsCompleted Or Not CheckChrome(False, False) Or Not nWait
 
             If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or Not CheckChrome(False, False) Then
-                If th.ThreadState = System.Threading.ThreadState.Running Then
+                If th IsNot Nothing AndAlso th.ThreadState = System.Threading.ThreadState.Running Then
                     th.Abort()
                 End If
                 Chrome_Cancel()
@@ -333,7 +333,6 @@ Partial Public Class MainFrm
                 Return "CANCEL"
             End If
 
-        End Using
         If Not Err.Number = 0 Then
             vNameSpace = ""
             WriteLog(Err, vNameSpace & IIf(Not vNameSpace = "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod.Name & IIf(Not vNameSpace = "", ")", ""), "")
@@ -342,7 +341,8 @@ Partial Public Class MainFrm
 
         c = Me.ActiveControl
 
-        Using ts As Task = Task.Run(
+        th = Nothing
+        Dim ts As Task = Task.Run(
         Sub()
             th = Thread.CurrentThread
             rHTML = driver.PageSource
@@ -356,7 +356,7 @@ Partial Public Class MainFrm
             Loop Until bCancel Or bCancelLoad Or ts.IsCompleted Or Not CheckChrome(False, False) Or Not nWait
 
             If bCancel Or bCancelLoad Or Not CheckChrome(False, False) Then
-                If th.ThreadState = System.Threading.ThreadState.Running Then
+                If th IsNot Nothing AndAlso th.ThreadState = System.Threading.ThreadState.Running Then
                     th.Abort()
                 End If
                 Chrome_Cancel()
@@ -365,7 +365,6 @@ Partial Public Class MainFrm
                 Return "CANCEL"
             End If
 
-        End Using
         If Not Err.Number = 0 Then
             vNameSpace = ""
             WriteLog(Err, vNameSpace & IIf(Not vNameSpace = "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod.Name & IIf(Not vNameSpace = "", ")", ""), "")
@@ -390,43 +389,52 @@ Partial Public Class MainFrm
 
     Private Sub VSplit_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles VSplit.Paint
 
-        Dim Graph As Graphics = Graphics.FromHwndInternal(VSplit.Handle)
-        Graph.Clear(VSplit.BackColor)
+        Using Graph As Graphics = Graphics.FromHwndInternal(VSplit.Handle)
+            Graph.Clear(VSplit.BackColor)
 
-        Dim Derece4_1 = Graph.VisibleClipBounds.Height / 4 * 1
-        Dim Derece4_2 = Graph.VisibleClipBounds.Height / 4 * 2
-        Dim Derece4_3 = Graph.VisibleClipBounds.Height / 4 * 3
+            Dim Derece4_1 = Graph.VisibleClipBounds.Height / 4 * 1
+            Dim Derece4_2 = Graph.VisibleClipBounds.Height / 4 * 2
+            Dim Derece4_3 = Graph.VisibleClipBounds.Height / 4 * 3
 
-        Graph.DrawLine(New Pen(Color.DarkGray), Graph.VisibleClipBounds.Width / 2 - 1, Derece4_2 - 20, Graph.VisibleClipBounds.Width / 2 - 1, Derece4_2 + 20)
-        Graph.DrawLine(New Pen(Color.DarkGray), Graph.VisibleClipBounds.Width / 2 + 1, Derece4_2 - 20, Graph.VisibleClipBounds.Width / 2 + 1, Derece4_2 + 20)
+            Using LPen As New Pen(Color.DarkGray)
+                Graph.DrawLine(LPen, Graph.VisibleClipBounds.Width / 2 - 1, Derece4_2 - 20, Graph.VisibleClipBounds.Width / 2 - 1, Derece4_2 + 20)
+                Graph.DrawLine(LPen, Graph.VisibleClipBounds.Width / 2 + 1, Derece4_2 - 20, Graph.VisibleClipBounds.Width / 2 + 1, Derece4_2 + 20)
+            End Using
+        End Using
 
     End Sub
 
     Private Sub HSplit_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles HSplit.Paint
 
-        Dim Graph As Graphics = Graphics.FromHwndInternal(HSplit.Handle)
-        Graph.Clear(HSplit.BackColor)
+        Using Graph As Graphics = Graphics.FromHwndInternal(HSplit.Handle)
+            Graph.Clear(HSplit.BackColor)
 
-        Dim Derece4_1 = Graph.VisibleClipBounds.Width / 4 * 1
-        Dim Derece4_2 = Graph.VisibleClipBounds.Width / 4 * 2
-        Dim Derece4_3 = Graph.VisibleClipBounds.Width / 4 * 3
+            Dim Derece4_1 = Graph.VisibleClipBounds.Width / 4 * 1
+            Dim Derece4_2 = Graph.VisibleClipBounds.Width / 4 * 2
+            Dim Derece4_3 = Graph.VisibleClipBounds.Width / 4 * 3
 
-        Graph.DrawLine(New Pen(Color.DarkGray), Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 - 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 - 1)
-        Graph.DrawLine(New Pen(Color.DarkGray), Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 + 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 + 1)
+            Using LPen As New Pen(Color.DarkGray)
+                Graph.DrawLine(LPen, Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 - 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 - 1)
+                Graph.DrawLine(LPen, Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 + 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 + 1)
+            End Using
+        End Using
 
     End Sub
 
     Private Sub HSplit1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles HSplit1.Paint
 
-        Dim Graph As Graphics = Graphics.FromHwndInternal(HSplit1.Handle)
-        Graph.Clear(HSplit1.BackColor)
+        Using Graph As Graphics = Graphics.FromHwndInternal(HSplit1.Handle)
+            Graph.Clear(HSplit1.BackColor)
 
-        Dim Derece4_1 = Graph.VisibleClipBounds.Width / 4 * 1
-        Dim Derece4_2 = Graph.VisibleClipBounds.Width / 4 * 2
-        Dim Derece4_3 = Graph.VisibleClipBounds.Width / 4 * 3
+            Dim Derece4_1 = Graph.VisibleClipBounds.Width / 4 * 1
+            Dim Derece4_2 = Graph.VisibleClipBounds.Width / 4 * 2
+            Dim Derece4_3 = Graph.VisibleClipBounds.Width / 4 * 3
 
-        Graph.DrawLine(New Pen(Color.DarkGray), Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 - 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 - 1)
-        Graph.DrawLine(New Pen(Color.DarkGray), Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 + 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 + 1)
+            Using LPen As New Pen(Color.DarkGray)
+                Graph.DrawLine(LPen, Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 - 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 - 1)
+                Graph.DrawLine(LPen, Derece4_2 - 20, Graph.VisibleClipBounds.Height / 2 + 1, Derece4_2 + 20, Graph.VisibleClipBounds.Height / 2 + 1)
+            End Using
+        End Using
 
     End Sub
 
