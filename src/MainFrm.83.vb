@@ -28,7 +28,7 @@ Partial Public Class MainFrm
 
         ' The driver call runs off the UI thread. Answer is written by the task and read only
         ' after the wait ends.
-        Using tsk As Task = Task.Run(Sub()
+        Dim tsk As Task = Task.Run(Sub()
                                          ' Marks the call as a region where an abort or unhandled
                                          ' exception may affect other tasks in the domain.
                                          Thread.BeginCriticalRegion()
@@ -51,8 +51,8 @@ Partial Public Class MainFrm
                 ' Callers must treat this exact string as "cancelled", not as page content.
                 Return "CANCEL"
             End If
-        End Using
 
+        If tsk.IsFaulted Then Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(tsk.Exception.InnerException)
         If Err.Number <> 0 Then
             sFN = ""
             WriteLog(Err, sFN & IIf(sFN <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod().Name & IIf(sFN <> "", ")", ""), "")
@@ -108,6 +108,7 @@ Partial Public Class MainFrm
     Private Function Chrome_Execute(Url As String) As Object
         Dim rsp As Object = Nothing
         Dim Thrd As Thread = Nothing 'threading.thread
+        If driver Is Nothing Then Return Nothing
         Dim tmr As Object = StopTimers()
         Dim sFN As Object = System.Reflection.MethodBase.GetCurrentMethod().Name
         bCancelLoad = False
@@ -115,7 +116,7 @@ Partial Public Class MainFrm
         ' Taken before the task starts so focus can go back to this control during the wait.
         Dim CurCtrl As Object = ActiveControl
 
-        Using tsk As Task = Task.Run(Sub()
+        Dim tsk As Task = Task.Run(Sub()
                                          Thread.BeginCriticalRegion()
                                          rsp = driver.ExecuteScript(Url)
                                          Thread.EndCriticalRegion()
@@ -129,11 +130,11 @@ Partial Public Class MainFrm
                 Chrome_Cancel()
                 StartTimers(tmr)
                 ' A script may have navigated, so the address box is reset from the driver on both
-                ' exits.
-                TxtURL.Text = driver.Url()
+                ' exits while the browser is still open.
+                If CheckChrome(False, False) Then TxtURL.Text = driver.Url()
                 Return "CANCEL"
             End If
-        End Using
+        If tsk.IsFaulted Then Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(tsk.Exception.InnerException)
 
         If Err.Number <> 0 Then
             sFN = ""
@@ -235,7 +236,7 @@ Partial Public Class MainFrm
         bCancelLoad = False
         Dim CurCtrl As Object = ActiveControl
 
-        Using tsk As Task = Task.Run(Sub()
+        Dim tsk As Task = Task.Run(Sub()
                                          Thread.BeginCriticalRegion()
                                          driver.Navigate.Refresh()
                                          Thread.EndCriticalRegion()
@@ -249,10 +250,10 @@ Partial Public Class MainFrm
                 If Thrd IsNot Nothing AndAlso Thrd.ThreadState = System.Threading.ThreadState.Running Then Thrd.Abort()
                 Chrome_Cancel()
                 StartTimers(tmr)
-                TxtURL.Text = driver.Url()
+                If CheckChrome(False, False) Then TxtURL.Text = driver.Url()
                 Return "CANCEL"
             End If
-        End Using
+        If tsk.IsFaulted Then Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(tsk.Exception.InnerException)
         If Err.Number <> 0 Then
             sFN = ""
             WriteLog(Err, sFN & IIf(sFN <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod().Name & IIf(sFN <> "", ")", ""), "")
@@ -263,7 +264,7 @@ Partial Public Class MainFrm
 
         ' Focus is captured again because it may have moved during the first wait.
         CurCtrl = ActiveControl
-        Using tsk As Task = Task.Run(Sub()
+        tsk = Task.Run(Sub()
                                          Thread.BeginCriticalRegion()
                                          ' Loads the address in TxtURL, which the first phase has
                                          ' not updated from the driver. LoadHTML gives the text.
@@ -281,7 +282,7 @@ Partial Public Class MainFrm
                 TxtURL.Text = driver.Url()
                 Return "CANCEL"
             End If
-        End Using
+        If tsk.IsFaulted Then Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(tsk.Exception.InnerException)
 
         If Err.Number <> 0 Then
             sFN = ""
@@ -307,7 +308,7 @@ Partial Public Class MainFrm
 
         Dim CurCtrl As Object = ActiveControl
 
-        Using tsk As Task = Task.Run(Sub()
+        Dim tsk As Task = Task.Run(Sub()
                                          Thread.BeginCriticalRegion()
                                          Answer = driver.PageSource()
                                          Thread.EndCriticalRegion()
@@ -324,7 +325,7 @@ Partial Public Class MainFrm
                 StartTimers(tmr)
                 Return "CANCEL"
             End If
-        End Using
+        If tsk.IsFaulted Then Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(tsk.Exception.InnerException)
 
         If Err.Number <> 0 Then
             sFN = ""
