@@ -77,7 +77,8 @@ Partial Public Class MainFrm
             ' On cancel, or if Chrome is no longer available, the worker is aborted and "CANCEL"
             ' is returned.
             If bCancel Or bCancelLoad Or OnConnect And CancelConnect Or Not CheckChrome(False, False) Then
-                If tThread IsNot Nothing AndAlso tThread.ThreadState = System.Threading.ThreadState.Running Then tThread.Abort()
+                If tThread IsNot Nothing AndAlso Not t.IsCompleted Then tThread.Abort()
+                Try : t.Wait() : Catch : End Try
                 Chrome_Cancel()
                 StartTimers(TimerState)
                 Chrome_Download_GetEvrakID = "CANCEL"
@@ -186,7 +187,8 @@ Partial Public Class MainFrm
             Loop Until bCancel Or bCancelLoad Or OnConnect And CancelConnect Or t.IsCompleted Or Not CheckChrome(False, False)
 
             If bCancel Or bCancelLoad Or OnConnect And CancelConnect Or Not CheckChrome(False, False) Then
-                If tThread IsNot Nothing AndAlso tThread.ThreadState = System.Threading.ThreadState.Running Then tThread.Abort()
+                If tThread IsNot Nothing AndAlso Not t.IsCompleted Then tThread.Abort()
+                Try : t.Wait() : Catch : End Try
                 Chrome_Cancel()
                 StartTimers(TimerState)
                 TxtURL.Text = driver.Url
@@ -229,7 +231,7 @@ GoNext:
                         ALine = ""
                         ALine = DList.Items(i).ToString
                         Application.DoEvents()
-                        For Each S As String In Directory.GetFiles(MainModule.DownloadPath, Split(ALine, "|", -1, CompareMethod.Binary)(1).Trim & "*.*", SearchOption.TopDirectoryOnly)
+                        For Each S As String In Directory.GetFiles(MainModule.DownloadPath, Split(ALine, "|", -1, CompareMethod.Binary)(1).Trim & ".*", SearchOption.TopDirectoryOnly)
                             If DList.Items.Count = 0 Then GoTo chkFnsh
                             ' Strips spaces and dots and folds Turkish letters to ASCII, so an
                             ' extension of ".PDF " is saved as "pdf".
@@ -272,11 +274,11 @@ GoNext:
                                         If Split(ALine, "|", -1, CompareMethod.Binary)(3).Trim = "True" Then
                                             System.Diagnostics.Process.Start(Split(ALine, "|", -1, CompareMethod.Binary)(2).Trim & "." & FilEx)
                                         End If
-                                    End If
 
-                                    ' The result is entries of the form "dosyaId=evrakId=ext"
-                                    ' joined by "~", for example "123=45=pdf~124=46=docx".
-                                    SaveDownloadedFiles = SaveDownloadedFiles & IIf(SaveDownloadedFiles <> "", "~", "") & Split(ALine, "|", -1, CompareMethod.Binary)(0).Trim & "=" & Replace(Split(ALine, "|", -1, CompareMethod.Binary)(1).Trim, "evrak_", "").Trim & "=" & FilEx
+                                        ' The result is entries of the form "dosyaId=evrakId=ext"
+                                        ' joined by "~", for example "123=45=pdf~124=46=docx".
+                                        SaveDownloadedFiles = SaveDownloadedFiles & IIf(SaveDownloadedFiles <> "", "~", "") & Split(ALine, "|", -1, CompareMethod.Binary)(0).Trim & "=" & Replace(Split(ALine, "|", -1, CompareMethod.Binary)(1).Trim, "evrak_", "").Trim & "=" & FilEx
+                                    End If
                                     DList.Items.RemoveAt(i)
                                     ' RemoveAt shifts the later indexes, so the scan restarts from
                                     ' the first entry instead of continuing the same For.
@@ -306,9 +308,8 @@ chkFnsh:
         ToolTxt = Split(sNode.ToolTipText, vbCrLf)
 
         For Each S As String In ToolTxt
-            ' This is a case-insensitive prefix match on each trimmed tooltip line, so an ID of
-            ' "12" also matches "Evrak ID:123".
-            If StrComp(Strings.Left(S.Trim, Len("Evrak ID:" & sEid)), "Evrak ID:" & sEid, CompareMethod.Text) = 0 Then
+            ' This is a case-insensitive match on each whole trimmed tooltip line.
+            If StrComp(S.Trim, "Evrak ID:" & sEid, CompareMethod.Text) = 0 Then
                 sNode.ImageKey = sfType
                 sNode.SelectedImageKey = sfType
                 Exit For
