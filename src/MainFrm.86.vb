@@ -28,6 +28,8 @@ Partial Public Class MainFrm
         For derkap As Integer = derkaplar.GetLowerBound(0) To derkaplar.GetUpperBound(0)
             Application.DoEvents()
 
+            evraktype = ""
+            filetype = ""
             evrakQueryId = Split(derkaplar(derkap), "=")(0).Trim
             evraktype = Split(derkaplar(derkap), "=")(1).Trim
             filetype = Split(derkaplar(derkap), "=")(2).Trim
@@ -63,6 +65,7 @@ Partial Public Class MainFrm
                 DestroyIcon(shinfo.hIcon)
                 shinfo = New SHFILEINFO
             End If
+            filetypetmp = filetype
 
             If evrakQueryId <> "" And evraktype <> "" Then
                 ' The tree icons are updated only when the selected file's dosyaId appears in the
