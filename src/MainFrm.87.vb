@@ -65,6 +65,9 @@ Partial Public Class MainFrm
                 NewBilgi += Mid(bilgi, i, 1)
             End If
         Next
+        ' Words or a label around the date are dropped: the text from the first to the last digit
+        ' is kept, so letters inside the date are still rejected below.
+        If bilgi.IndexOfAny(Rakamlar.ToCharArray) >= 0 Then bilgi = bilgi.Substring(bilgi.IndexOfAny(Rakamlar.ToCharArray), bilgi.LastIndexOfAny(Rakamlar.ToCharArray) - bilgi.IndexOfAny(Rakamlar.ToCharArray) + 1)
 
         ' "/" and "-" become ".", so "01/02/1990" and "01-02-1990" are both stored as
         ' "01.02.1990".
