@@ -13,7 +13,8 @@ Partial Public Class MainFrm
         ' Cleared first so a failed fetch never leaves an earlier photo on screen.
         ProfilePhoto.Image = Nothing
         Dim lsResult, lsTmp As String
-        lsResult = driver.Manage.Cookies.GetCookieNamed("JSESSIONID").Value.ToString.Trim
+        Dim loSessionCookie As Cookie = driver.Manage.Cookies.GetCookieNamed("JSESSIONID")
+        lsResult = If(loSessionCookie Is Nothing, "", loSessionCookie.Value.ToString.Trim)
         ' Pushes the stored session into the browser when its cookie is blank or differs
         ' (ignoring case), but only if a stored session exists.
         If (lsResult.Trim = "" Or (lsResult.Trim <> "" And StrComp(lsResult.Trim, JSESSIONID.Trim, CompareMethod.Text) <> 0)) And JSESSIONID.Trim <> "" Then
