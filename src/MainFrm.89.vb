@@ -35,8 +35,8 @@ Partial Public Class MainFrm
         For k As Integer = 0 To Me.DosyaList.ListObject.Rows.Count - 1
             ' Lets the form process pending messages while the list is scanned.
             System.Windows.Forms.Application.DoEvents()
-            If Me.DosyaList.ListObject.Rows(k).Cells("tcme").Value = gTC And _
-            Me.DosyaList.ListObject.Rows(k).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(Me.DosyaList.ListObject.Rows(k).Cells("tcme").Value) = gTC And _
+            Convert.ToString(Me.DosyaList.ListObject.Rows(k).Cells("dosyaId").Value) = gDosyaID Then
                 Evraks = Me.DosyaList.ListObject.Rows(k).Cells("evrakTypes").Value.ToString.Trim
                 evrakId = Me.DosyaList.ListObject.Rows(k).Cells("evrakQueryId").Value.ToString.Trim
                 ' An empty evrakQueryId falls back to gDosyaID as the prefix for every lookup in
@@ -179,6 +179,7 @@ Label1:
                                                 ggEvrakId = ""
                                                 icname = "generic"
                                                 evrakId2 = ""
+                                                ND3 = Nothing
                                                 ' The inner loop starts on the same row, so the
                                                 ' document's first field is collected too. It runs
                                                 ' until a line shallower than four tabs closes the
@@ -331,7 +332,7 @@ Label1:
                                                                         ' and the third is read but not shown. Any further
                                                                         ' six-tab line inside the same object would start
                                                                         ' another "Ek" node.
-                                                                        If cnt = 6 Then
+                                                                        If cnt = 6 And ND3 IsNot Nothing Then
                                                                             ND4 = Nothing
                                                                             evrakId3 = ""
                                                                             ggEvrakId2 = ""
@@ -417,7 +418,7 @@ Label1:
                                                                             ' The mahkeme cell of the selected listing row
                                                                             ' decides whether GetAnaBaba is called for this
                                                                             ' node.
-                                                                            If Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
+                                                                            If evrakSecilMi >= 0 AndAlso Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
                                                                                 GetAnaBaba(gTC, gDosyaID, ND4)
                                                                             End If
                                                                             xyz = xyz + 1
@@ -472,7 +473,7 @@ Label2:
                                                     End If
                                                     GetSavcıName(gTC, gDosyaID, ND3)
                                                     GetGönderenSavcıName(gTC, gDosyaID, ND3)
-                                                    If Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
+                                                    If evrakSecilMi >= 0 AndAlso Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
                                                         GetAnaBaba(gTC, gDosyaID, ND3)
                                                     End If
                                                 End If
@@ -557,6 +558,7 @@ Label6:
                                 ggEvrakId = ""
                                 evrakId2 = ""
                                 icname = "generic"
+                                ND3 = Nothing
                                 ' As in the first pass, this loop starts on the same row so the
                                 ' first field is kept.
                                 Do While row <= rows.GetUpperBound(0) - 2
@@ -653,7 +655,7 @@ Label6:
                                                         Next
                                                         ' Attachment objects sit at five tabs here, with the
                                                         ' same three-line layout as in the first pass.
-                                                        If cnt = 5 Then
+                                                        If cnt = 5 And ND3 IsNot Nothing Then
                                                             ND4 = Nothing
                                                             ggEvrakId2 = ""
                                                             ggEvrakId2 = ggEvrakId2 & IIf(ggEvrakId2 <> "", vbCrLf, "") & Replace(Replace(Replace(Replace(Replace(Replace(Replace(Replace(str, """,", ""), """", ""), "{", ""), "},", ""), "}", ""), "[", ""), "],", ""), "]", "").Trim
@@ -725,11 +727,11 @@ Label6:
                                                             End If
                                                             GetSavcıName(gTC, gDosyaID, ND4)
                                                             GetGönderenSavcıName(gTC, gDosyaID, ND4)
-                                                            If Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
+                                                            If evrakSecilMi >= 0 AndAlso Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
                                                                 GetAnaBaba(gTC, gDosyaID, ND4)
                                                             End If
                                                             xyz = xyz + 1
-                                                        ElseIf cnt < 3 Then
+                                                        ElseIf cnt < 4 Then
                                                             Exit Do
                                                         End If
                                                         row = row + 1
@@ -767,7 +769,7 @@ Label7:
                                     End If
                                     GetSavcıName(gTC, gDosyaID, ND3)
                                     GetGönderenSavcıName(gTC, gDosyaID, ND3)
-                                    If Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
+                                    If evrakSecilMi >= 0 AndAlso Me.DosyaList.ListObject.Rows(CInt(evrakSecilMi)).Cells("mahkeme").Value.ToString <> "" Then
                                         GetAnaBaba(gTC, gDosyaID, ND3)
                                     End If
                                 End If
