@@ -32,6 +32,7 @@ Partial Public Class MainFrm
             sqlCmd.Parameters.AddWithValue("@tcme", txtTC.Text)
             sqlCmd.ExecuteNonQuery()
         End Using
+        If Err.Number <> 0 Then Exit Sub
 
         Dim myRES As RESULTAREO = New RESULTAREO
         If ConnectionWebOpen = True Then
@@ -67,6 +68,7 @@ err00071:
             sqlCmd.Parameters.AddWithValue("@tcme", txtTC.Text)
             sqlCmd.ExecuteNonQuery()
         End Using
+        If Err.Number <> 0 Then Exit Sub
 
         If ConnectionWebOpen = True Then
             buZaman = ""
