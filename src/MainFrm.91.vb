@@ -89,6 +89,7 @@ Partial Public Class MainFrm
         Dim Metin As String = ResourceSet.GetObject("Lisans")
         If Metin.Trim = "" Then Exit Sub
 
+        If LisansMetni IsNot Nothing Then Me.Controls.Remove(LisansMetni) : LisansMetni.Dispose()
         LisansMetni = New RichTextBox With {.Visible = False, .BorderStyle = BorderStyle.FixedSingle}
         LisansMetni.BackColor = SystemColors.Info
         LisansMetni.ReadOnly = True
@@ -128,6 +129,7 @@ Partial Public Class MainFrm
         On Error Resume Next
         ' Mono raises Shown before the first Activated, which .NET raises first: the start-up runs here then.
         MainFrm_Activated(sender, e)
+        If IsDisposed Then Exit Sub
         If File.Exists(AppPath & "\nonew") = False Then
             KVKKFrm.Tag = "MyChanges" 'Kişisel Verileri Koruma Kanunu istediği için - Metin değişirse kullanıcıya tekrar sorulması lazım
             KVKKFrm.ShowDialog()
