@@ -165,6 +165,7 @@ Partial Public Class MainFrm
         Dim oldEvrakID As String = ""
         Dim oldPttNo As String = ""
         Dim Files As String()
+        Dim Downloaded As Boolean = False
 
         IsI = IsInternet("uzlastirmaci.uyap.gov.tr")
         ' With no internet, nothing is looked up, not even the local table. FilePath stays "", so
@@ -199,6 +200,7 @@ Partial Public Class MainFrm
                     ' ExecuteScalar returns Nothing when no row matches. The resulting error is
                     ' skipped, so oldPttNo stays empty.
                     oldPttNo = cmd.ExecuteScalar.ToString.Trim
+                    cmd.Dispose()
                 End If
                 If oldPttNo.Trim <> "" Then
                     GoTo Devam
@@ -265,6 +267,7 @@ Partial Public Class MainFrm
                 Downloading = ""
                 RealEvrakIDPublic = ""
                 EvrakSaveProcess(False)
+                Downloaded = True
                 EvrakMenu.Tag = ""
 
                 StartTimers(TmToStop)
@@ -275,11 +278,11 @@ Partial Public Class MainFrm
 
 Devam:
         ' Four passes run in order: the node folder by RealEvrakIDPublic, its parent folder, then
-        ' both again by oldEvrakID. Each pass runs only while no number has been found. When
-        ' RealEvrakIDPublic is empty, the pattern becomes "**.*" and every file in the folder is
-        ' tried.
+        ' both again by oldEvrakID. Each pass runs only while no number has been found. The
+        ' RealEvrakIDPublic passes run only after a download in this call, and only when
+        ' RealEvrakIDPublic is not empty.
         If FilePath.Trim <> "" Then
-            If oldPttNo.Trim = "" Then
+            If oldPttNo.Trim = "" And Downloaded And RealEvrakIDPublic.Trim <> "" Then
                 FilePath = ""
                 Files = Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & StatePath, "*" & RealEvrakIDPublic & "*.*", SearchOption.TopDirectoryOnly)
                 For Each FilePath In Files
@@ -296,7 +299,7 @@ Devam:
                 Next
             End If
 
-            If oldPttNo.Trim = "" Then
+            If oldPttNo.Trim = "" And Downloaded And RealEvrakIDPublic.Trim <> "" Then
                 FilePath = ""
                 Files = Directory.GetFiles(Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & StatePath), "*" & RealEvrakIDPublic & "*.*", SearchOption.TopDirectoryOnly)
                 For Each FilePath In Files
@@ -353,6 +356,7 @@ Devam:
             cmd.Parameters.AddWithValue("@eid", oldEvrakID)
             cmd.Parameters.AddWithValue("@takipno", oldPttNo.Trim)
             od = cmd.ExecuteNonQuery
+            cmd.Dispose()
         End If
 
         GetOnlyTakipNo = oldPttNo
