@@ -128,7 +128,7 @@ Partial Public Class MainFrm
         If EvrakPath.Trim <> "" Then
             EvrakPath = ""
             For Each EvrakPath In Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath, "*" & RealEvrakIDPublic & "*.*", SearchOption.TopDirectoryOnly)
-                If EvrakPath.Trim <> "" Then
+                If EvrakPath.Trim <> "" And RealEvrakIDPublic.Trim <> "" Then
 
                     ' The extension is compared without its dot and case-insensitively, so ".PDF"
                     ' also counts.
@@ -149,15 +149,15 @@ Partial Public Class MainFrm
                         EvrakTree_AfterSelect(Nothing, args)
                         PTT(TakipNo)
                     End If
-                    ' The first file that matches ends the handler, even if it is not a PDF or
-                    ' holds no number, so the later searches never run.
-                    Exit Sub
+                    ' The first file that holds a number ends the handler; when no file here holds
+                    ' one, the later searches still run.
+                    If TakipNo.Trim <> "" Then Exit Sub
                 End If
                 EvrakPath = ""
             Next
             EvrakPath = ""
             For Each EvrakPath In Directory.GetFiles(Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath), "*" & RealEvrakIDPublic & "*.*", SearchOption.TopDirectoryOnly)
-                If EvrakPath.Trim <> "" Then
+                If EvrakPath.Trim <> "" And RealEvrakIDPublic.Trim <> "" Then
                     If TakipNo = "" And StrComp(ReplaceStr(IO.Path.GetExtension(EvrakPath), ".", "", 1, -1, CompareMethod.Text).Trim, "pdf", CompareMethod.Text) = 0 Then
                         TakipNo = GetTakipNo(EvrakPath)
                     End If
@@ -173,7 +173,7 @@ Partial Public Class MainFrm
                         EvrakTree_AfterSelect(Nothing, args)
                         PTT(TakipNo)
                     End If
-                    Exit Sub
+                    If TakipNo.Trim <> "" Then Exit Sub
                 End If
                 EvrakPath = ""
             Next
@@ -195,7 +195,7 @@ Partial Public Class MainFrm
                         EvrakTree_AfterSelect(Nothing, args)
                         PTT(TakipNo)
                     End If
-                    Exit Sub
+                    If TakipNo.Trim <> "" Then Exit Sub
                 End If
                 EvrakPath = ""
             Next
@@ -217,7 +217,7 @@ Partial Public Class MainFrm
                         EvrakTree_AfterSelect(Nothing, args)
                         PTT(TakipNo)
                     End If
-                    Exit For
+                    If TakipNo.Trim <> "" Then Exit For
                 End If
                 EvrakPath = ""
             Next
@@ -307,18 +307,22 @@ Partial Public Class MainFrm
         PanelChrome.Refresh()
         If PTTNO.Trim <> "" Then
             IHtml = Chrome_Navigate("https://gonderitakip.ptt.gov.tr/Track/Index", True)
-            If IHtml.ToString = "CANCEL" Then Exit Sub : If CancelConnect = True Then Exit Sub
+            If IHtml.ToString = "CANCEL" Then Exit Sub
+            If CancelConnect = True Then Exit Sub
             ' Stops before typing unless the page shows one of the three texts expected on the
             ' tracking page.
             If InStr(1, IHtml, "Takip Numaranızı Giriniz", vbBinaryCompare) <= 0 And InStr(1, IHtml, "Sorgula - PTT Gönderi Takip", vbBinaryCompare) <= 0 And InStr(1, IHtml, "Bu sayfada görüntülenecek sonuçlar bilgi amaçlıdır", vbBinaryCompare) <= 0 Then Exit Sub
             ' The field is cleared first so the number is not appended to text already in it.
             IHtml = Chrome_Element("Id~" & "search-area" & "~~ACTION~Clear~", False)
-            If IHtml.ToString = "CANCEL" Then Exit Sub : If CancelConnect = True Then Exit Sub
+            If IHtml.ToString = "CANCEL" Then Exit Sub
+            If CancelConnect = True Then Exit Sub
             IHtml = Chrome_Element("Id~" & "search-area" & "~" & "" & "~ACTION~SendKeys~" & PTTNO, False)
-            If IHtml.ToString = "CANCEL" Then Exit Sub : If CancelConnect = True Then Exit Sub
+            If IHtml.ToString = "CANCEL" Then Exit Sub
+            If CancelConnect = True Then Exit Sub
             ' Enter is sent as its own step after the number has been typed.
             IHtml = Chrome_Element("Id~" & "search-area" & "~" & "" & "~ACTION~SendKeys~" & OpenQA.Selenium.Keys.Enter, False)
-            If IHtml.ToString = "CANCEL" Then Exit Sub : If CancelConnect = True Then Exit Sub
+            If IHtml.ToString = "CANCEL" Then Exit Sub
+            If CancelConnect = True Then Exit Sub
             If InStr(1, IHtml, "TAKİP NO :", vbBinaryCompare) <= 0 And InStr(1, IHtml, "ÇIKIŞ", vbBinaryCompare) <= 0 And InStr(1, IHtml, "VARIŞ", vbBinaryCompare) <= 0 Then
             End If
         Else
