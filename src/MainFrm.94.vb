@@ -71,7 +71,7 @@ Partial Public Class MainFrm
                 Li.SubItems.Add(TarafList.ListObject.Rows(tX).Cells.Item("tcNo").Value.ToString)
                 ' Uses only the first address entry (before "<~>") and takes its second "<#>"
                 ' field.
-                Li.SubItems.Add(Strings.Split(Strings.Split(TarafList.ListObject.Rows(tX).Cells.Item("adres").Value.ToString, "<~>")(0), "<#>")(1).Trim)
+                Li.SubItems.Add(Strings.Split(Strings.Split(TarafList.ListObject.Rows(tX).Cells.Item("adres").Value.ToString, "<~>")(0) & "<#>", "<#>")(1).Trim)
                 Li.SubItems.Add(ReplaceStr(Strings.Split(TarafList.ListObject.Rows(tX).Cells.Item("telefon").Value.ToString, "<~>")(0).Trim, "[Dosyada]", "", 1, -1, CompareMethod.Text).Trim)
                 Li.SubItems.Add(TarafList.ListObject.Rows(tX).Cells.Item("tarafSifati").Value.ToString)
 
@@ -177,6 +177,10 @@ Partial Public Class MainFrm
                 End Using
                 If Err.Number = 0 Then TarafList.ListObject.Rows(Val(Panel7.AccessibleDescription) - 1).Cells("vekil").Value = tt
         End Select
+        If Err.Number <> 0 Then
+            MsgBox("Kayıt güncellenirken bir hata oluştu." & vbCrLf & vbCrLf & Err.Description, MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
+            Exit Sub
+        End If
 
         Dim i As Object = TarafList.SelectedRow
         AddTarafData(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("tcme").Value.ToString, DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("dosyaId").Value.ToString)
