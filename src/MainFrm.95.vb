@@ -96,8 +96,9 @@ Partial Public Class MainFrm
 
                             If webRequest.HaveResponse Then
                                 If webResponse IsNot Nothing Then
-                                    Dim readStream = New StreamReader(webResponse.GetResponseStream())
-                                    outRes = readStream.ReadToEnd()
+                                    Using readStream = New StreamReader(webResponse.GetResponseStream())
+                                        outRes = readStream.ReadToEnd()
+                                    End Using
                                 End If
                             End If
 
@@ -248,6 +249,7 @@ Partial Public Class MainFrm
                         Catch ex As Exception
                         End Try
                         x = driver.ExecuteScript(val)
+                        outRes = Convert.ToString(x)
                     Catch ex As Exception
                         ' Script errors are logged here and not rethrown to the caller.
                         MainModule.WriteLog(Err, ICmdLine & IIf(ICmdLine <> "", "(", "") & MethodBase.GetCurrentMethod.Name & IIf(ICmdLine <> "", ")", ""), "")
@@ -535,7 +537,7 @@ Partial Public Class MainFrm
                     CurrentThread = Thread.CurrentThread
 
                     Try
-                        outRes = driver.FindElement(By.ClassName(ElmentClass)).Location
+                        outRes = driver.FindElement(By.ClassName(ElmentClass)).Location.ToString()
                     Catch ex As Exception
                         MainModule.WriteLog(Err, ICmdLine & IIf(ICmdLine <> "", "(", "") & MethodBase.GetCurrentMethod.Name & IIf(ICmdLine <> "", ")", ""), "")
                         outRes = ""
@@ -599,7 +601,7 @@ Partial Public Class MainFrm
                     CurrentThread = Thread.CurrentThread
 
                     Try
-                        outRes = driver.FindElement(By.ClassName(ElmentClass)).Size
+                        outRes = driver.FindElement(By.ClassName(ElmentClass)).Size.ToString()
                     Catch ex As Exception
                         MainModule.WriteLog(Err, ICmdLine & IIf(ICmdLine <> "", "(", "") & MethodBase.GetCurrentMethod.Name & IIf(ICmdLine <> "", ")", ""), "")
                         outRes = ""
