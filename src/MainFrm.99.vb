@@ -17,10 +17,10 @@ Partial Public Class MainFrm
     ''' position.
     ''' </summary>
     Private Structure RECT
-        Dim Left As Long
-        Dim Top As Long
-        Dim Right As Long
-        Dim Bottom As Long
+        Dim Left As Integer
+        Dim Top As Integer
+        Dim Right As Integer
+        Dim Bottom As Integer
     End Structure
 
 End Class
