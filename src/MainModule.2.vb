@@ -74,6 +74,7 @@ Partial Module MainModule
     ''' </summary>
     Public Function CheckStatusCode(iUrl As String) As Boolean
         Dim thr As System.Threading.Thread = Nothing
+        Dim cReq As Net.WebRequest = Nothing
         Dim cStatusCode As Boolean = False
         ' The flag is cleared on every call, so a cancel left over from an earlier request cannot
         ' end this wait at once.
@@ -81,6 +82,7 @@ Partial Module MainModule
         Using tsk As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub()
                                                                          Try
                                                                              Dim req = Net.HttpWebRequest.Create(iUrl)
+                                                                             cReq = req
                                                                              Dim res As Net.HttpWebResponse = req.GetResponse()
                                                                              cStatusCode = (res.StatusCode = 200)
                                                                              req.Abort()
@@ -98,7 +100,8 @@ Partial Module MainModule
                 Application.DoEvents()
             Loop Until bCancel Or bCancelLoad Or tsk.IsCompleted
             If bCancel Or bCancelLoad Then
-                If thr.ThreadState = Threading.ThreadState.Running Then thr.Abort()
+                If cReq IsNot Nothing Then cReq.Abort()
+                tsk.Wait()
             End If
         End Using
         ' After a cancel this is still False unless the task had already stored a result.
