@@ -182,7 +182,7 @@ Partial Public Class MainFrm
         ' The date 31.12.3000 is shown as no date at all.
         br = IIf(Strings.Left(br, 10).Trim = "31.12.3000", "", br)
 
-        If cmbDurum.SelectedIndex = 1 Then
+        If cmbDurum.SelectedIndex = 1 AndAlso Not br.ToString.Trim = "" Then
 
             ' 4320 hours is 180 days, the six-month passive limit given in the tooltip. For
             ' example, a date 100 hours ago leaves 4220 hours, which is 175 days and 20 hours,
