@@ -35,8 +35,8 @@ Partial Public Class MainFrm
                 If bCancel Then GoTo cik
                 ' CancelSelectedIndex makes the first row match. The check at the next condition
                 ' then leaves at once.
-                If (Me.DosyaList.ListObject.Rows(i).Cells("tcme").Value = gTC And _
-                        Me.DosyaList.ListObject.Rows(i).Cells("dosyaId").Value = gDosyaId) Or _
+                If (Convert.ToString(Me.DosyaList.ListObject.Rows(i).Cells("tcme").Value) = gTC And _
+                        Convert.ToString(Me.DosyaList.ListObject.Rows(i).Cells("dosyaId").Value) = gDosyaId) Or _
                         CancelSelectedIndex Then
                     dIndex = i
                     Exit For
@@ -88,8 +88,8 @@ Partial Public Class MainFrm
                     End If
                 Next
 
-                ' With neither ID there is nothing to request.
-                If EvrakID = "" And AnaEvrakID = "" Then
+                ' Without an Evrak ID there is nothing to request.
+                If EvrakID = "" Then
                     onEvrakDownload = False
                     GoTo cik
                 End If
@@ -117,12 +117,12 @@ Partial Public Class MainFrm
                 isDownloadBegin = False
                 ' "evrak_<id>" files in the download folder are removed too, so leftovers are not
                 ' mistaken for the new download.
-                For Each foundFile As String In Directory.GetFiles(DownloadPath, "evrak_" & EvrakID & "*.*", SearchOption.TopDirectoryOnly)
+                For Each foundFile As String In Directory.GetFiles(DownloadPath, "evrak_" & EvrakID & ".*", SearchOption.TopDirectoryOnly)
                     My.Computer.FileSystem.DeleteFile(foundFile)
                 Next
                 ' Stored as "esasNo|evrakQueryId". The part after the first "|" is sent as dosyaId
                 ' in both download requests.
-                EvrakTree.AccessibleDescription = Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim & "|" & Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("evrakQueryId").Value.ToString.Trim
+                EvrakTree.AccessibleDescription = Me.DosyaList.ListObject.Rows(dIndex).Cells("esasNo").Value.ToString.Trim & "|" & Me.DosyaList.ListObject.Rows(dIndex).Cells("evrakQueryId").Value.ToString.Trim
                 Dim tDosyaid As Object = ""
 
                 ' The first call resolves the ID that the second call needs to save the same
@@ -133,7 +133,7 @@ Partial Public Class MainFrm
                 ' The file is saved under MyDocumentsPath, in a folder named after esasNo with "/"
                 ' replaced by "-", with Adres1 as the relative name. "CANCEL" stops before
                 ' anything is recorded.
-                doc_text = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & MainModule.ToUrl(EvrakID) & "&dosyaId=" & MainModule.ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), tDosyaid, MyDocumentsPath & "\" & MainModule.ReplaceStr(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim, "/", "-") & "\" & Adres1, False)
+                doc_text = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & MainModule.ToUrl(EvrakID) & "&dosyaId=" & MainModule.ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), tDosyaid, MyDocumentsPath & "\" & MainModule.ReplaceStr(Me.DosyaList.ListObject.Rows(dIndex).Cells("esasNo").Value.ToString.Trim, "/", "-") & "\" & Adres1, False)
                 If doc_text.ToString = "CANCEL" Or CancelSelectedIndex Then GoTo cik
                 Dim kayneveri As Object = ""
                 ' Downloaded files are recorded before the "EXIT" check, so they are kept even
@@ -141,7 +141,7 @@ Partial Public Class MainFrm
                 kayneveri = SaveDownloadedFiles()
                 SaveFileTypes(kayneveri)
                 If doc_text = "EXIT" Or CancelSelectedIndex Then GoTo cik
-                For Each filen As String In Directory.GetFiles(MyDocumentsPath & "\" & MainModule.ReplaceStr(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim, "/", "-"), Adres1 & ".*", SearchOption.TopDirectoryOnly)
+                For Each filen As String In Directory.GetFiles(MyDocumentsPath & "\" & MainModule.ReplaceStr(Me.DosyaList.ListObject.Rows(dIndex).Cells("esasNo").Value.ToString.Trim, "/", "-"), Adres1 & ".*", SearchOption.TopDirectoryOnly)
                     Application.DoEvents()
                     If CancelSelectedIndex Then GoTo cik
                     ' A .udf file is a zip archive. Its content.xml holds the decision text. It is
@@ -327,7 +327,7 @@ devam:
                                 If ana <> "" And IsContainNumber(ana) = False Then SaveAna(ana, i + 1, False)
                                 Dim doğumtarihi As Object = 0
                                 Dim doğumtarihi1 As Object = ""
-                                For i4 As Integer = 1 To Len(kişiler(j).Trim)
+                                For i4 As Integer = 1 To Len(kişiler(j).Trim) - 9
                                     If InStr(1, Rakamlar, Mid(kişiler(j).Trim, i4, 1)) > 0 Then
                                         ' Birth date pattern over 10 characters: two digits, a
                                         ' non-digit, two digits, a non-digit, four digits. The
@@ -389,7 +389,7 @@ devam:
                                 Next
                                 Dim doğumtarihi As Object = 0
                                 Dim doğumtarihi1 As Object = ""
-                                For i4 As Integer = 1 To Len(kişiler(j).Trim)
+                                For i4 As Integer = 1 To Len(kişiler(j).Trim) - 9
                                     If InStr(1, Rakamlar, Mid(kişiler(j).Trim, i4, 1)) > 0 Then
                                         If InStr(1, Rakamlar, Mid(kişiler(j).Trim, i4 + 1, 1)) > 0 And InStr(1, Rakamlar, Mid(kişiler(j).Trim, i4 + 2, 1)) <= 0 And _
                                                 InStr(1, Rakamlar, Mid(kişiler(j).Trim, i4 + 3, 1)) > 0 And InStr(1, Rakamlar, Mid(kişiler(j).Trim, i4 + 4, 1)) > 0 And _
@@ -479,8 +479,8 @@ devam:
                 End Using
                 ' The text boxes are updated only if the selected row is still this case, since
                 ' DoEvents lets the selection change while parsing.
-                If Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value = gTC And _
-                        Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value = gDosyaId Then
+                If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And _
+                        Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
                     Me.txtSuç.Text = suç
                     Me.txtSuç.AccessibleDescription = Me.txtSuç.Text
                 End If
@@ -502,8 +502,8 @@ devam:
                 Using cmd As SQLite.SQLiteCommand = Sqlt
                     cmd.ExecuteNonQuery()
                 End Using
-                If Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value = gTC And _
-                        Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value = gDosyaId Then
+                If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And _
+                        Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
                     Me.txtSuçTarihi.Text = suçtarihi
                     Me.txtSuçTarihi.AccessibleDescription = Me.txtSuçTarihi.Text
                 End If
@@ -545,8 +545,8 @@ devam:
                     Using cmd As SQLite.SQLiteCommand = Sqlt
                         cmd.ExecuteNonQuery()
                     End Using
-                    If Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value = gTC And _
-                            Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value = gDosyaId Then
+                    If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And _
+                            Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
                         Me.txtGönderenSavcı.Text = gönderensavcı1
                         Me.txtGönderenSavcı.AccessibleDescription = Me.txtGönderenSavcı.Text
                     End If
