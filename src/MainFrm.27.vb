@@ -91,7 +91,7 @@ Partial Public Class MainFrm
                     GoTo ExitGetAnaBaba
                 End If
                 ' When CancelSelectedIndex is set, the first row is taken.
-                If (DosyaList.ListObject.Rows(x).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(x).Cells("dosyaId").Value = gDosyaId) Or CancelSelectedIndex = True Then
+                If (Convert.ToString(DosyaList.ListObject.Rows(x).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(x).Cells("dosyaId").Value) = gDosyaId) Or CancelSelectedIndex = True Then
                     isRowFound = x
                     Exit For
                 End If
@@ -143,7 +143,7 @@ Partial Public Class MainFrm
                         End If
                     Next bb
 
-                    If (gEvrakId = "" And gAnaEvrakId = "") Then
+                    If (gEvrakId = "") Then
                         onEvrakDownload = False
                         GoTo ExitGetAnaBaba
                     End If
@@ -174,19 +174,19 @@ Partial Public Class MainFrm
 
                     onEvrakDownload = True
                     isDownloadBegin = False
-                    For Each dFile In Directory.GetFiles(DownloadPath, "evrak_" & gEvrakId & "*.*", SearchOption.TopDirectoryOnly)
+                    For Each dFile In Directory.GetFiles(DownloadPath, "evrak_" & gEvrakId & ".*", SearchOption.TopDirectoryOnly)
                         My.Computer.FileSystem.DeleteFile(dFile)
                     Next dFile
 
                     ' Stored as "esasNo|evrakQueryId". The part after "|" is sent as dosyaId.
-                    EvrakTree.AccessibleDescription = DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim & "|" & DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("evrakQueryId").Value.ToString.Trim
+                    EvrakTree.AccessibleDescription = DosyaList.ListObject.Rows(isRowFound).Cells("esasNo").Value.ToString.Trim & "|" & DosyaList.ListObject.Rows(isRowFound).Cells("evrakQueryId").Value.ToString.Trim
 
                     Dim evrakName = ""
                     evrakName = Chrome_Download_GetEvrakID("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(gEvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)))
                     gEvrakText = ""
                     ' "/" in the case number becomes "-" to form a folder name, e.g. "12/345"
                     ' becomes "12-345".
-                    gEvrakText = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(gEvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), evrakName, MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text) & "\" & DPath, False)
+                    gEvrakText = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(gEvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), evrakName, MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(isRowFound).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text) & "\" & DPath, False)
 
                     ' "CANCEL" stops before anything is saved. "EXIT" stops only after
                     ' SaveDownloadedFiles has recorded what arrived.
@@ -202,7 +202,7 @@ Partial Public Class MainFrm
                         GoTo ExitGetAnaBaba
                     End If
 
-                    For Each ret In Directory.GetFiles(MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text), DPath & ".*", SearchOption.TopDirectoryOnly)
+                    For Each ret In Directory.GetFiles(MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(isRowFound).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text), DPath & ".*", SearchOption.TopDirectoryOnly)
                         Application.DoEvents()
                         If (CancelSelectedIndex = True) Then
                             GoTo ExitGetAnaBaba
