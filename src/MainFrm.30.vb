@@ -48,7 +48,7 @@ Partial Public Class MainFrm
             Application.DoEvents()
             If bCancel Or CancelSelectedIndex Then GoTo exitsub
 
-            If DosyaList.ListObject.Rows(iTotalRow).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(iTotalRow).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(DosyaList.ListObject.Rows(iTotalRow).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(iTotalRow).Cells("dosyaId").Value) = gDosyaID Then
                 iListing = iTotalRow
                 Exit For
             End If
@@ -210,7 +210,7 @@ exitsub:
             Application.DoEvents()
             If bCancel Or CancelSelectedIndex Then GoTo exitsub
 
-            If DosyaList.ListObject.Rows(iTotalRow).Cells("tcme").Value = gTC And DosyaList.ListObject.Rows(iTotalRow).Cells("dosyaId").Value = gDosyaID Then
+            If Convert.ToString(DosyaList.ListObject.Rows(iTotalRow).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(iTotalRow).Cells("dosyaId").Value) = gDosyaID Then
                 iListing = iTotalRow
                 Exit For
             End If
