@@ -29,7 +29,7 @@ Partial Public Class MainFrm
             ' scan.
             Application.DoEvents()
             If bCancel Or CancelSelectedIndex Then GoTo Bitis
-            If (DosyaList.ListObject.Rows(i).Cells("tcme").Value = gTC) And (DosyaList.ListObject.Rows(i).Cells("dosyaId").Value = gDosyaID) Then
+            If (Convert.ToString(DosyaList.ListObject.Rows(i).Cells("tcme").Value) = gTC) And (Convert.ToString(DosyaList.ListObject.Rows(i).Cells("dosyaId").Value) = gDosyaID) Then
                 RowIndex = i
                 Exit For
             End If
