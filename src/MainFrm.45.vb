@@ -185,12 +185,12 @@ Hangi uygulamayı kullanmak istersiniz?", "Elreto Uzlaştırmacı Uygulaması", 
             Dim documentxml As String = sure_content
             ' The DOCX template uses Ø-delimited placeholders, while the UDF/TIF text uses
             ' bracketed ones. Here the match is Text; the bracketed replacements above use Binary.
-            documentxml = ReplaceStr(documentxml, "ØsavcılıkØ", UpperText(row("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-            documentxml = ReplaceStr(documentxml, "ØuzlaştırmanoØ", row("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
+            documentxml = ReplaceStr(documentxml, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(row("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+            documentxml = ReplaceStr(documentxml, "ØuzlaştırmanoØ", System.Security.SecurityElement.Escape(row("esasNo").Value.ToString), 1, -1, CompareMethod.Text)
             documentxml = ReplaceStr(documentxml, "ØgörevtarihiØ", Tarihle(row("gorevlendirmeTarihi").Value.ToString, False), 1, -1, CompareMethod.Text)
             documentxml = ReplaceStr(documentxml, "ØtarihØ", Tarihle(txtEkSüreTarihi.Text, False), 1, -1, CompareMethod.Text)
-            documentxml = ReplaceStr(documentxml, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
-            documentxml = ReplaceStr(documentxml, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
+            documentxml = ReplaceStr(documentxml, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
+            documentxml = ReplaceStr(documentxml, "ØsicilØ", System.Security.SecurityElement.Escape(Sicil), 1, -1, CompareMethod.Text)
 
             ' Clears errors from the steps above, so Err.Number below only reflects the zip
             ' rewrite. Errors before this point are ignored under On Error Resume Next.
