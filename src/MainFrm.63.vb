@@ -40,12 +40,12 @@ Partial Public Class MainFrm
 
             ' "SONUÇ" is left in the letter whenever raporSonuc is not one of 1 to 6.
             Dim sonuc = "SONUÇ"
-            If .Item("raporSonuc").Value = 1 Then sonuc = "EDİMSİZ ve OLUMLU"
-            If .Item("raporSonuc").Value = 2 Then sonuc = "EDİMLİ ve OLUMLU"
-            If .Item("raporSonuc").Value = 3 Then sonuc = "OLUMSUZ"
-            If .Item("raporSonuc").Value = 4 Then sonuc = "EDİMSİZ ve KISMİ OLUMLU"
-            If .Item("raporSonuc").Value = 5 Then sonuc = "EDİMLİ ve KISMİ OLUMLU"
-            If .Item("raporSonuc").Value = 6 Then sonuc = "TEKLİF AŞAMASINDA OLUMSUZ"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 1 Then sonuc = "EDİMSİZ ve OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 2 Then sonuc = "EDİMLİ ve OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 3 Then sonuc = "OLUMSUZ"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 4 Then sonuc = "EDİMSİZ ve KISMİ OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 5 Then sonuc = "EDİMLİ ve KISMİ OLUMLU"
+            If Val(Convert.ToString(.Item("raporSonuc").Value)) = 6 Then sonuc = "TEKLİF AŞAMASINDA OLUMSUZ"
 
             Dim sContent = "<paragraph Alignment=""1""><structure>T.C.<bold=""true""></structure></paragraph>
 <paragraph Alignment=""1""><structure>[savcılıkbaşlık]<bold=""true""></structure></paragraph>
@@ -216,13 +216,13 @@ Partial Public Class MainFrm
                         ' its Ø-delimited placeholders are filled in.
                         Dim w_Data As String = tutanakteslim_content
 
-                        w_Data = ReplaceStr(w_Data, "ØsavcılıkbaşlıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, CompareMethod.Text)
-                        w_Data = ReplaceStr(w_Data, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, True), 1, -1, CompareMethod.Text)
+                        w_Data = ReplaceStr(w_Data, "ØsavcılıkbaşlıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, False)), 1, -1, CompareMethod.Text)
+                        w_Data = ReplaceStr(w_Data, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, True)), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØgörevtarihiØ", Tarihle(IIf(Strings.Left(.Item("gorevlendirmeTarihi").Value.ToString, 10) = "31.12.3000", "", .Item("gorevlendirmeTarihi").Value.ToString), False), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØsonuçØ", sonuc, 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, CompareMethod.Text)
-                        w_Data = ReplaceStr(w_Data, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, CompareMethod.Text)
+                        w_Data = ReplaceStr(w_Data, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, CompareMethod.Text)
                         w_Data = ReplaceStr(w_Data, "ØsicilØ", Sicil, 1, -1, CompareMethod.Text)
 
                         ' Only errors raised from here on count toward the check below. A failure
