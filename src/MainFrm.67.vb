@@ -231,7 +231,7 @@ Partial Public Class MainFrm
                 File.WriteAllBytes(docFileName, bytes)
 
                 Dim cekilmeContent As String = cekilme_content
-                cekilmeContent = ReplaceStr(cekilmeContent, "ØsavcılıkØ", UpperText(.Item("birimAdi").Value.ToString, False), 1, -1, vbTextCompare)
+                cekilmeContent = ReplaceStr(cekilmeContent, "ØsavcılıkØ", System.Security.SecurityElement.Escape(UpperText(.Item("birimAdi").Value.ToString, False)), 1, -1, vbTextCompare)
 
                 cekilmeContent = ReplaceStr(cekilmeContent, "ØuzlaştırmanoØ", .Item("esasNo").Value.ToString, 1, -1, vbTextCompare)
 
@@ -241,7 +241,7 @@ Partial Public Class MainFrm
 
                 cekilmeContent = ReplaceStr(cekilmeContent, "ØtarihØ", Tarihle(Now.ToString, False), 1, -1, vbTextCompare)
 
-                cekilmeContent = ReplaceStr(cekilmeContent, "ØuzlaştırmacıØ", UpperText(Isim, False), 1, -1, vbTextCompare)
+                cekilmeContent = ReplaceStr(cekilmeContent, "ØuzlaştırmacıØ", System.Security.SecurityElement.Escape(UpperText(Isim, False)), 1, -1, vbTextCompare)
 
                 cekilmeContent = ReplaceStr(cekilmeContent, "ØsicilØ", Sicil, 1, -1, vbTextCompare)
 
