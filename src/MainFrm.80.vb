@@ -26,7 +26,7 @@ Partial Public Class MainFrm
             If PanelInput.Visible Then PanelInput.Visible = False
             If Panel7.Visible Then Panel7.Visible = False
             If PanelAdresSeç.Visible Then PanelAdresSeç.Visible = False
-            If LisansMetni.Visible Then LisansMetni.Visible = False : LisansMetni = Nothing
+            If LisansMetni.Visible Then LisansMetni.Visible = False : Me.Controls.Remove(LisansMetni) : LisansMetni.Dispose() : LisansMetni = Nothing
             e.SuppressKeyPress = True
         End If
         If e.KeyCode = Keys.F1 Then
