@@ -64,7 +64,7 @@ Partial Module MainModule
         ' Cleared here so a cancel left over from an earlier call does not end this one at once.
         bCancelLoad = False
 
-        Using tsk As Task = Task.Run(
+        Dim tsk As Task = Task.Run(
                     Sub()
                         Try
                             oThd = Threading.Thread.CurrentThread
@@ -99,7 +99,6 @@ Partial Module MainModule
                 If oThd.ThreadState = Threading.ThreadState.Running Then oThd.Abort()
                 Return False
             End If
-        End Using
 
         If Err.Number <> 0 Then
             WriteLog(Err, wMetod & IIf(wMetod <> "", "(", "") & System.Reflection.MethodInfo.GetCurrentMethod.Name & IIf(wMetod <> "", ")", ""))
