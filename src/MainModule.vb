@@ -215,11 +215,6 @@ Partial Module MainModule
         result = Replace(result, "\n", " ").Trim
         result = Replace(result, "\u003d", "").Trim
         result = Replace(result, "\u003e", "").Trim
-        ' The formatted text also replaces whatever is on the clipboard. Clipboard calls need an
-        ' STA thread. Under On Error Resume Next a clipboard failure is passed over and the text
-        ' is still returned.
-        Clipboard.Clear()
-        Clipboard.SetText(result)
         Return result
     End Function
 
