@@ -188,9 +188,13 @@ Public Class CaseTests
         W.Frm.txtDTarihi.Text = "01011990"
         W.Frm.txtYeniTel.Text = "5321234567"
         W.Frm.BtnTelAdresEkle.PerformClick()
+        ' The same number added twice, then the selected one removed: the other stays.
+        W.Frm.txtYeniTel.Text = "5321234567"
+        W.Frm.BtnTelAdresEkle.PerformClick()
+        W.Frm.BtnTelSil.PerformClick()
         W.Frm.btnInputSave.PerformClick()
         Assert.Equal("HASAN|AYSE|ANKARA|01.01.1990", W.Db("select baba||'|'||ana||'|'||doğumyeri||'|'||doğumtarihi from Taraf where dosyaId='100001' and guncelKisiKurumNo='9002'"))
-        Assert.Contains("532 123 4567", W.Db("select telefonyeni from Taraf where dosyaId='100001' and guncelKisiKurumNo='9002'"))
+        Assert.Equal(1, Split(W.Db("select telefonyeni from Taraf where dosyaId='100001' and guncelKisiKurumNo='9002'"), "532 123 4567").Length - 1)
     End Sub
 
     <Fact>

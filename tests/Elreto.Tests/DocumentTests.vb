@@ -166,6 +166,21 @@ Public Class DocumentTests
     End Sub
 
     <Fact>
+    Public Sub WordDocuments_KeepAnAmpersandInTheNameAsText()
+        Using cmd As New System.Data.SQLite.SQLiteCommand("update Taraf set kisiKurumAdi='Ali & Kaya Ltd.'", MainModule.Connection)
+            cmd.ExecuteNonQuery()
+        End Using
+        CType(GetPrivate(Frm, "TarafList"), TarafList).ListObject.Rows(0).Cells("kisiKurumAdi").Value = "Ali & Kaya Ltd."
+        Run("Mn_TarafForm_Click", Frm.Mn_TarafForm, 2)
+        Run("Mn_DosyaOlumsuz_Click", Frm.Mn_DosyaOlumsuz)
+        For Each pattern In {"teklif_formu *.docx", "rapor_Olumsuz *.docx"}
+            Dim xml As String = Entry(Written(pattern), "word/document.xml")
+            System.Xml.Linq.XDocument.Parse(xml)
+            Assert.Contains("ALİ &amp; KAYA LTD.", xml)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MessageBoxEx_AsksAndGivesTheAnswer()
         Dim answer As DialogResult
         Using timer As New Timer With {.Interval = 300}
