@@ -77,9 +77,9 @@ Partial Public Class MainFrm
             Dim fDate As Date = File.GetLastWriteTime(lPath)
             fDate = fDate.AddTicks(-(fDate.Ticks Mod TimeSpan.TicksPerSecond))
             If fDate > MyDate Then
-                ' The date is rebuilt without fractions of a second, so files are
-                ' compared at whole-second precision.
-                MyDate = New Date(fDate.Year, fDate.Month, fDate.Day, fDate.Hour, fDate.Minute, fDate.Second)
+                ' fDate is already cut to whole seconds, so files are compared at whole-second
+                ' precision.
+                MyDate = fDate
                 MyFile = Me.MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(lRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & LastFile
             End If
             ' Dir() continues the enumeration begun above; any other Dir call inside this loop

@@ -130,7 +130,8 @@ Partial Public Class MainFrm
         lSegbisContentUDF = ReplaceStr(lSegbisContentUDF, "[adresim]", UpperText(Adresim), 1, -1, CompareMethod.Binary)
         lSegbisContentUDF = ReplaceStr(lSegbisContentUDF, "[telefonum]", Telefonum, 1, -1, CompareMethod.Binary)
 
-        ' Matches earlier files for the same party in this case folder, whatever their timestamp.
+        ' Matches earlier files for the same party in this case folder: the name, a space and a
+        ' dd.MM.yyyy stamp, so another party whose name begins with this one is not matched.
         Dim FileNameSegbis As String = "segbis " & FixPath(lRowTarafCell.Item("kisiKurumAdi").Value & "") & " ??.??.????"
 
         If lMethod = 0 Then 'UDF oluştur

@@ -74,8 +74,8 @@ Partial Public Class MainFrm
         content = ReplaceStr(content, "[adresim]", UpperText(Adresim, False), 1, -1, CompareMethod.Binary)
         content = ReplaceStr(content, "[telefonum]", Telefonum, 1, -1, CompareMethod.Binary)
 
-        ' Matches any earlier letter for this party in the case folder, whatever its date, because
-        ' the date follows the name in the file stem.
+        ' Matches any earlier letter for this party in the case folder: the name, a space and the
+        ' dd.MM.yyyy stamp that follows it in the file stem.
         Dim inp As Object = "istinabe " & sTarafAdi & " ??.??.????"
         Dim sWord As Object = ""
         If lMethod = 0 Then

@@ -248,7 +248,7 @@ Partial Public Class MainFrm
             If w > dFile Then
                 ' The best time is kept to whole seconds, like w, so a file from the same second does
                 ' not replace the one found first.
-                dFile = New Date(w.Year, w.Month, w.Day, w.Hour, w.Minute, w.Second)
+                dFile = w
                 sFile = MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("esasNo").Value.ToString, "/", "-", 1, -1, CompareMethod.Text) & "\" & nFile
             End If
             ' Dir() with no argument continues the search started with the pattern above.
