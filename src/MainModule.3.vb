@@ -333,7 +333,9 @@ Partial Module MainModule
             g.CompositingQuality = CompositingQuality.HighQuality
             g.InterpolationMode = InterpolationMode.HighQualityBicubic
             g.Clear(DWFRM.BackColor)
-            TextRenderer.DrawText(g, "İndirilen dosya : " & dSite & dFile, New Drawing.Font("Calibri", 10, FontStyle.Bold), New Rectangle(10, 0, DWFRM.Width - 20, DWFRM.Height), DWFRM.ForeColor, DWFRM.BackColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine)
+            Using dFont As New Drawing.Font("Calibri", 10, FontStyle.Bold)
+                TextRenderer.DrawText(g, "İndirilen dosya : " & dSite & dFile, dFont, New Rectangle(10, 0, DWFRM.Width - 20, DWFRM.Height), DWFRM.ForeColor, DWFRM.BackColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine)
+            End Using
         End Using
 
 
@@ -375,18 +377,21 @@ Partial Module MainModule
     Public Function GetChromeProcessCommandLine(ByVal gSearch As String) As Integer
         On Error Resume Next
 
-        Dim r_Win32_Process As ManagementObjectSearcher =
+        Using r_Win32_Process As ManagementObjectSearcher =
                 New ManagementObjectSearcher("SELECT Name,CommandLine,ProcessId FROM Win32_Process WHERE Name = 'chrome.exe'")
-        If Not r_Win32_Process Is Nothing Then
-            For Each r_Item As ManagementObject In r_Win32_Process.Get
-                Dim r_cmdline = r_Item("CommandLine")
-                If Not r_cmdline Is Nothing Then
-                    If InStr(1, r_cmdline.ToString, gSearch, CompareMethod.Text) > 0 Then
-                        Return CInt(r_Item("ProcessId"))
-                    End If
-                End If
-            Next
-        End If
+            If Not r_Win32_Process Is Nothing Then
+                Using r_Results As ManagementObjectCollection = r_Win32_Process.Get
+                    For Each r_Item As ManagementObject In r_Results
+                        Dim r_cmdline = r_Item("CommandLine")
+                        If Not r_cmdline Is Nothing Then
+                            If InStr(1, r_cmdline.ToString, gSearch, CompareMethod.Text) > 0 Then
+                                Return CInt(r_Item("ProcessId"))
+                            End If
+                        End If
+                    Next
+                End Using
+            End If
+        End Using
         Return 0
 
     End Function
@@ -558,6 +563,9 @@ Partial Module MainModule
                 If xSize > 0 Then
                     wSize = 0
                     wSize = InStr(xSize, zURL, vbCrLf, 0)
+                    If wSize = 0 Then
+                        wSize = Len(zURL) + 1
+                    End If
                     If wSize > 0 Then
                         cz = ReplaceStr(ReplaceStr(Mid(zURL, xSize + 15, wSize - xSize - 15), vbCrLf, "", 1, -1, CompareMethod.Text).Trim, ":", "", 1, -1, CompareMethod.Text).Trim
                     End If
