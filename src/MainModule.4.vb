@@ -72,8 +72,8 @@ Partial Module MainModule
             psi.FileName = AppPath & "\curl\curl.exe"
             psi.WorkingDirectory = AppPath & "\curl"
             ' -sI sends a silent HEAD request, so only response headers come back. The 5-second
-            ' limit covers connecting only.
-            psi.Arguments = "--connect-timeout 5 -H ""User-Agent: Mozilla/5.0 (Windows NT 10.0; WOW64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0.6099.217 Safari/537.36"" --proxy ""http://10.201.61.60:80"" --proxy-user " & QuoteArg(adminusername & ":" & adminpassword) & " -sI " & QuoteArg(URL)
+            ' limit covers connecting, and the 30-second limit covers the whole request.
+            psi.Arguments = "--connect-timeout 5 --max-time 30 -H ""User-Agent: Mozilla/5.0 (Windows NT 10.0; WOW64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0.6099.217 Safari/537.36"" --proxy ""http://10.201.61.60:80"" --proxy-user " & QuoteArg(adminusername & ":" & adminpassword) & " -sI " & QuoteArg(URL)
             psi.UseShellExecute = False
             psi.RedirectStandardOutput = True
             psi.RedirectStandardError = True
@@ -95,6 +95,7 @@ Partial Module MainModule
                     i = 0 : i = InStr(1, rq, "Content-Length", CompareMethod.Text)
                     If i > 0 Then
                         l = 0 : l = InStr(i, rq, vbCrLf)
+                        If l = 0 Then l = Len(rq) + 1
                         ' Skips the 14-character name and its colon. For "Content-Length: 1234"
                         ' with CRLF at 21, Mid(rq, 16, 5) gives " 1234".
                         If l > 0 Then contentlength = ReplaceStr(ReplaceStr(Mid(rq, i + 15, l - i - 15), vbCrLf, "", 1, -1, CompareMethod.Text).Trim, ":", "", 1, -1, CompareMethod.Text).Trim
