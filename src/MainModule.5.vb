@@ -111,7 +111,7 @@ Partial Module MainModule
                 ElseIf DownloadedFileSize > 1099511627776 And DownloadedFileSize < 1125899906842624 Then
                     DownloadedFileSizeText = " " & Format(DownloadedFileSize / 1099511627776, "##,##0.00") & " Tb"
                 ElseIf DownloadedFileSize > 1125899906842624 And DownloadedFileSize < 1.152921504606847E+18 Then
-                    DownloadedFileSizeText = " " & Format(DownloadedFileSize / 1099511627776, "##,##0.00") & " Pb"
+                    DownloadedFileSizeText = " " & Format(DownloadedFileSize / 1125899906842624, "##,##0.00") & " Pb"
                 End If
 
 
@@ -222,6 +222,7 @@ Partial Module MainModule
                             Exit For
                         End If
                     End If
+                    bpi.Arguments = "--fail -L " & bpi.Arguments
                     ' With UseShellExecute True, CreateNoWindow is ignored, and the Hidden window
                     ' style keeps the console out of sight.
                     bpi.UseShellExecute = True
@@ -255,9 +256,12 @@ Partial Module MainModule
                     ' Kill stops curl when the loop ended on bCancel. After a normal exit it
                     ' raises an error that is skipped.
                     pc.Kill()
+                    pc.WaitForExit()
+                    If bCancel OrElse pc.ExitCode <> 0 Then File.Delete(Local)
                     bpi = Nothing
                     pc.Dispose()
                     pc = Nothing
+                    If bCancel Then GoTo GotoCcc
                     ' The bar is set to full using the last length seen. If no size was known,
                     ' that length may be 0 or left over from an earlier attempt.
                     pBar.Maximum = DownloadedFileLength
@@ -267,7 +271,7 @@ Partial Module MainModule
                     Exit For
                 End If
             Next
-            ' Success is judged only by Local existing; the curl exit code is never read. Result
+            ' Success is judged by Local existing; a failed or cancelled curl run removes it. Result
             ' is left False here and is set at the end from File.Exists.
             If Not File.Exists(Local) Then
             Else
@@ -322,8 +326,8 @@ GotoBbb:
         If Not HttpWebRequestX Is Nothing Then
             HttpRequestCachePolicyX1 = New System.Net.Cache.HttpRequestCachePolicy(System.Net.Cache.HttpRequestCacheLevel.NoCacheNoStore)
             HttpWebRequestX.CachePolicy = HttpRequestCachePolicyX1
-            ' A redirect response is returned as it is, not followed.
-            HttpWebRequestX.AllowAutoRedirect = False
+            ' A redirect response is followed to its target.
+            HttpWebRequestX.AllowAutoRedirect = True
             If Not CredentialsNC Is Nothing Then HttpWebRequestX.UseDefaultCredentials = False
             HttpWebRequestX.Proxy = IIf(isAdalet, New WebProxy("http://10.201.61.60:80"), System.Net.WebRequest.GetSystemWebProxy)
             ' CredentialsNC is set only after stored credentials are found. Until then, the
@@ -360,7 +364,7 @@ GotoBbb:
 
                         Do
                             Application.DoEvents()
-                            ' bCancelDownload is checked only here, not in the curl loop.
+                            ' bCancelDownload is checked in this request only, not in the curl loop.
                             If bCancel Or bCancelDownload Then
                                 Exit Do
                             End If
@@ -408,6 +412,7 @@ GotoBbb:
             HttpWebRequestX = Nothing
             ' This is the only path that sets Result before GotoCcc. The final value is still
             ' taken from File.Exists.
+            If bCancel Or bCancelDownload Then File.Delete(Local) : GoTo GotoCcc
             If FileDownloaded And File.Exists(Local) Then Result = True : GoTo GotoCcc
         End If
 
@@ -474,7 +479,7 @@ GotoBbb:
             AdminUsername = InputBox(URL & vbCrLf & vbCrLf & " notkasına erişim için sistem kullanıcı adınızı giriniz. Vazgeçmek için boş geçebilirsiniz.", "Kullanıcı Adı")
             If Not AdminUsername.Trim = "" Then
                 AdminPassword = InputBox(URL & vbCrLf & vbCrLf & " notkasına erişim için sistem parolanızı giriniz. Vazgeçmek için boş geçebilirsiniz.", "Parola")
-                If Not AdminPassword.Trim = "" Then GoTo GotoBbb
+                If Not AdminPassword.Trim = "" Then CredentialsNC = New System.Net.NetworkCredential(AdminUsername, AdminPassword) : GoTo GotoBbb
             End If
         End If
         ' The remaining methods each run only while Local is still missing. The counter advances
