@@ -305,6 +305,7 @@ Partial Module MainModule
                 jSon = Trim(Replace(Replace(jSon, "{", ""), "}", ""))
                 If jSon <> "" Then
                     value = ""
+                    Dim n As Integer = 0
                     For Each field In fields
                         Dim i As Object = 0
                         ' This is the length of the quoted name plus the colon. For the field "id"
@@ -322,7 +323,7 @@ Partial Module MainModule
                                 If m > 0 Then
                                     Dim v As Object = ""
                                     v = Mid(jSon, k + l + 1, m - k - l - 1)
-                                    value = value & IIf(value <> "", delimiter, "") & v
+                                    value = value & IIf(n > 0, delimiter, "") & v
                                 End If
                             Else
                                 Dim m As Object = 0
@@ -334,19 +335,19 @@ Partial Module MainModule
                                     Dim v As Object = ""
                                     v = Mid(jSon, k + l, m - k - l)
 
-                                    value = value & IIf(value <> "", delimiter, "") & v
+                                    value = value & IIf(n > 0, delimiter, "") & v
                                 Else
                                     Dim v As Object = ""
                                     v = Mid(jSon, k + l)
 
-                                    value = value & IIf(value <> "", delimiter, "") & v
+                                    value = value & IIf(n > 0, delimiter, "") & v
                                 End If
                             End If
                         Else
-                            ' An absent field adds only a delimiter, and only when the row already
-                            ' holds text.
-                            value = value & IIf(value <> "", delimiter, "") & ""
+                            ' An absent field adds only a delimiter, except in the first column.
+                            value = value & IIf(n > 0, delimiter, "") & ""
                         End If
+                        n += 1
                     Next
                     ' Rows are joined with CR LF, and the header line comes first.
                     res = res & IIf(res <> "", vbCrLf, "") & value
