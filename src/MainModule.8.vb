@@ -238,18 +238,20 @@ Partial Module MainModule
         Err.Clear()
         Try
             Dim t1 = Task.Run(Sub()
+                                  t = Thread.CurrentThread
                                   webSent = GetSQLCommandAareo1(tkn, Url, CommandType, RunCommand, ErrDescription, ResponseType, WithRowNumber)
                               End Sub)
             Do
                 Application.DoEvents()
             Loop Until bCancel Or bCancelLoad Or t1.IsCompleted
 
-            If (bCancel Or bCancelLoad) AndAlso t.ThreadState = Threading.ThreadState.Running Then
+            If (bCancel Or bCancelLoad) AndAlso t IsNot Nothing AndAlso t.ThreadState = Threading.ThreadState.Running Then
                 t.Abort()
             End If
 
         Catch ex As Exception
             ErrDescription = Err.Description
+            Result.ErrDescription = ErrDescription
         End Try
 
         If webSent IsNot Nothing Then
@@ -261,9 +263,9 @@ Partial Module MainModule
                 Result.Token = webSent.Result.Token
                 Result.Result = webSent.Result.Result
                 Result.ErrDescription = webSent.Result.ErrDescription
-            ElseIf webSent.Exception.Message.Trim <> "" Then
+            ElseIf webSent.Exception IsNot Nothing AndAlso webSent.Exception.Message.Trim <> "" Then
                 Result.ErrDescription = webSent.Exception.Message.Trim
-            ElseIf webSent.Exception.Message.Trim = "" Then
+            Else
                 Result.ErrDescription = ErrDescription
             End If
         End If
@@ -292,18 +294,20 @@ Partial Module MainModule
         Err.Clear()
         Try
             Dim t1 = Task.Run(Sub()
+                                  t = Thread.CurrentThread
                                   webSent = GetSQLCommandAareo(tkn, Url, CommandType, RunCommand, ErrDescription, ResponseType, WithRowNumber)
                               End Sub)
             Do
                 Application.DoEvents()
             Loop Until bCancel Or bCancelLoad Or t1.IsCompleted
 
-            If (bCancel Or bCancelLoad) AndAlso t.ThreadState = Threading.ThreadState.Running Then
+            If (bCancel Or bCancelLoad) AndAlso t IsNot Nothing AndAlso t.ThreadState = Threading.ThreadState.Running Then
                 t.Abort()
             End If
 
         Catch ex As Exception
             ErrDescription = Err.Description
+            Result.ErrDescription = ErrDescription
         End Try
 
         If webSent IsNot Nothing Then
@@ -315,9 +319,9 @@ Partial Module MainModule
                 Result.Token = webSent.Result.Token
                 Result.Result = webSent.Result.Result
                 Result.ErrDescription = webSent.Result.ErrDescription
-            ElseIf webSent.Exception.Message.Trim <> "" Then
+            ElseIf webSent.Exception IsNot Nothing AndAlso webSent.Exception.Message.Trim <> "" Then
                 Result.ErrDescription = webSent.Exception.Message.Trim
-            ElseIf webSent.Exception.Message.Trim = "" Then
+            Else
                 Result.ErrDescription = ErrDescription
             End If
         End If
