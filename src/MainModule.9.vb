@@ -60,13 +60,15 @@ Partial Module MainModule
                     Dim fStrm As New IO.FileStream(dwFilePath, IO.FileMode.Create)
                     Dim iBufferSize As Integer = 256
                     Dim bBuffer(iBufferSize - 1) As Byte
-                    Dim iBytesRead As Integer = dwnldstrm.Read(bBuffer, 0, bBuffer.Length)
+                    Dim iBytesRead As Integer = 0
                     Try
+                        iBytesRead = dwnldstrm.Read(bBuffer, 0, bBuffer.Length)
                         Do While iBytesRead > 0
                             fStrm.Write(bBuffer, 0, iBytesRead)
                             iBytesRead = dwnldstrm.Read(bBuffer, 0, bBuffer.Length)
                         Loop
                     Catch ex As Exception
+                        fStrm.Close()
                         IO.File.Delete(dwFilePath)
                     End Try
                     fStrm.Close()
