@@ -88,8 +88,8 @@ Partial Module MainModule
     End Function
 
     Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As IntPtr, ByVal hWnd2 As IntPtr, ByVal lpsz1 As String, ByVal lpsz2 As String) As IntPtr
-    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As Long) As Long
-    Public Declare Function ShowWindow Lib "user32" (ByVal hwnd As Long, ByVal nCmdShow As Long) As Long
+    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As Integer) As Integer
+    Public Declare Function ShowWindow Lib "user32" (ByVal hwnd As Integer, ByVal nCmdShow As Integer) As Integer
     Public Declare Function GetWindowPlacement Lib "user32" (ByVal hwnd As Long, ByVal lpwndpl As WINDOWPLACEMENT) As Long
     Public Declare Function SetWindowPlacement Lib "user32" (ByVal hwnd As Long, ByVal lpwndpl As WINDOWPLACEMENT) As Long
     Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
@@ -193,6 +193,7 @@ Partial Module MainModule
         result = ""
         indent = 0
         For n As Integer = lines.GetLowerBound(0) To lines.GetUpperBound(0)
+            If lines(n).Trim = "" Then Continue For
             ' A closing bracket is written one tab less than the current depth, so it lines up
             ' with its opening line. The depth drops only after it is written.
             result = result & IIf(result <> "", vbCrLf, "") & StrDup(indent - IIf(lines(n).Trim.Substring(0, 1) = "]" Or lines(n).Trim.Substring(0, 1) = "}", 1, 0), ControlChars.Tab) & lines(n).Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, "")
