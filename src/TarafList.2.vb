@@ -175,6 +175,8 @@ Partial Public Class TarafList
         For R As Long = 1 To m_Rows
             ListRow(R).Width = ListWidth
         Next R
+        YaziBoldFont.Dispose()
+        YaziFont.Dispose()
     End Sub
     Public Property Rows() As Long
         Get
