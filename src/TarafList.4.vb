@@ -1,6 +1,8 @@
 Partial Class TarafList
     Inherits System.Windows.Forms.UserControl
 
+    Private Declare Function ReleaseDC Lib "user32" (ByVal hWnd As IntPtr, ByVal hDC As IntPtr) As Integer
+
     Private Sub Row_Paint(sender As Object, e As PaintEventArgs)
         ' Any runtime error skips to the next statement instead of ending the paint. A failed
         ' split or a missing cell therefore leaves the variable holding its previous value, and
@@ -52,19 +54,29 @@ Partial Class TarafList
             'sira Numarası
 
             If i1 = SelectedRow Then
-                g1.FillRectangle(New SolidBrush(IIf(ForPrint, Color.White, ColorTranslator.FromOle(&H4FA8FF))), New Rectangle(3, 3, 25, ListRow(i1).Height - 6)) ' ilk yuvarlak, sonra kare yapınca bozukluk oluyor.
+                Using NoBrush As New SolidBrush(IIf(ForPrint, Color.White, ColorTranslator.FromOle(&H4FA8FF)))
+                    g1.FillRectangle(NoBrush, New Rectangle(3, 3, 25, ListRow(i1).Height - 6)) ' ilk yuvarlak, sonra kare yapınca bozukluk oluyor.
+                End Using
             Else
-                g1.FillRectangle(New SolidBrush(IIf(ForPrint, Color.White, ColorTranslator.FromOle(&HCDCDCD))), New Rectangle(3, 3, 25, ListRow(i1).Height - 6)) ' ilk yuvarlak, sonra kare yapınca bozukluk oluyor.
+                Using NoBrush As New SolidBrush(IIf(ForPrint, Color.White, ColorTranslator.FromOle(&HCDCDCD)))
+                    g1.FillRectangle(NoBrush, New Rectangle(3, 3, 25, ListRow(i1).Height - 6)) ' ilk yuvarlak, sonra kare yapınca bozukluk oluyor.
+                End Using
 
             End If
 
-            g1.DrawRectangle(New Pen(Color.LightGray), New Rectangle(3, 3, 25, ListRow(i1).Height - 6))
+            Using BoxPen As New Pen(Color.LightGray)
+                g1.DrawRectangle(BoxPen, New Rectangle(3, 3, 25, ListRow(i1).Height - 6))
+            End Using
             'sıra numarasını çiz bitti
 
             'bilgi alanı
-            g1.DrawRectangle(New Pen(Color.LightGray), New Rectangle(32, 3, ListRow(i1).Width - 35, ListRow(i1).Height - 6))
+            Using BoxPen As New Pen(Color.LightGray)
+                g1.DrawRectangle(BoxPen, New Rectangle(32, 3, ListRow(i1).Width - 35, ListRow(i1).Height - 6))
+            End Using
             ' This 35 px band (y 4 to 39) sits behind the two top text lines at y=6 and y=23.
-            g1.FillRectangle(New SolidBrush(IIf(ForPrint, Color.White, Color.LightGreen)), New Rectangle(33, 4, ListRow(i1).Width - 36, 35))
+            Using BandBrush As New SolidBrush(IIf(ForPrint, Color.White, Color.LightGreen))
+                g1.FillRectangle(BandBrush, New Rectangle(33, 4, ListRow(i1).Width - 36, 35))
+            End Using
 
 
             'i1 yazdır
@@ -75,6 +87,7 @@ Partial Class TarafList
             ' The row number is drawn right-aligned inside the 25 px box on the left.
             System.Windows.Forms.TextRenderer.DrawText(g1, i1.ToString.Trim, MyFont, New Rectangle(3, 6, 25, ListRow(i1).Height - 12), IIf(ForPrint, Color.Black, Color.DarkRed), Flags)
             'i1 yazdır bitti .
+            MyFont.Dispose()
 
             Font1 = New Font(ListRow(i1).Font.Name, ListRow(i1).Font.Size, FontStyle.Bold)
             MyFont = New Font(ListRow(i1).Font.Name, ListRow(i1).Font.Size, FontStyle.Regular)
@@ -478,6 +491,7 @@ Partial Class TarafList
             Flags = TextFormatFlags.Default
             MyFont.Dispose() : MyFont = Nothing
             Font1.Dispose() : Font1 = Nothing
+            ReleaseDC(ListRow(i1).Handle, New IntPtr(ConDC))
         End If
     End Sub
 
