@@ -41,6 +41,7 @@ Partial Public Class TarafList
                 .Parameters.AddWithValue("@guncelKisiKurumNo", Split(txtField.Tag, "#")(1).Trim)
                 Dim rv = .ExecuteNonQuery
             End With
+            FieldCommand.Dispose()
             If Err.Number = 0 Then
                 ' The grid shows the new address only when the update raised no error.
                 ListObject.Rows(m_SelectedRow - 1).Cells("belgeadres").Value = ts
@@ -94,7 +95,7 @@ Partial Public Class TarafList
                     Command.Parameters.AddWithValue("@guncelKisiKurumNo", gukinokno)
 
                     Err.Clear()
-                    Command.ExecuteNonQueryAsync()
+                    Command.ExecuteNonQuery()
                     If Err.Number = 0 Then
                         ListObject.SelectedRows(0).Cells("tarafSifati").Value = UpperText(ReplaceStr(cmbField.Text, "tarafSifati", "", 1, -1, vbTextCompare), False).Trim
                         ReDraw(0, True)
