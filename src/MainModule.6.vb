@@ -96,7 +96,7 @@ Partial Module MainModule
             Loop Until bCancel Or bCancelLoad Or tsk.IsCompleted
 
             If bCancel Or bCancelLoad Then
-                If oThd.ThreadState = Threading.ThreadState.Running Then oThd.Abort()
+                If oThd IsNot Nothing AndAlso oThd.ThreadState = Threading.ThreadState.Running Then oThd.Abort()
                 Return False
             End If
 
