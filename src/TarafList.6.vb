@@ -35,7 +35,7 @@ Partial Public Class TarafList
                     ' Err is cleared right before the call, so the check after it reflects only
                     ' this call.
                     Err.Clear()
-                    Command.ExecuteNonQueryAsync()
+                    Command.ExecuteNonQuery()
                     If Err.Number = 0 Then
                         ListObject.SelectedRows(0).Cells("baba").Value = UpperText(ReplaceStr(txtField.Text, "baba adı", "", 1, -1, CompareMethod.Text), False).Trim
                         ReDraw(0, True)
@@ -53,7 +53,7 @@ Partial Public Class TarafList
                     Command.Parameters.AddWithValue("@dosyaId", tcme)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
-                    Command.ExecuteNonQueryAsync()
+                    Command.ExecuteNonQuery()
                     If Err.Number = 0 Then
                         ListObject.SelectedRows(0).Cells("ana").Value = UpperText(ReplaceStr(txtField.Text, "ana adı", "", 1, -1, CompareMethod.Text), False).Trim
                         ReDraw(0, True)
@@ -69,7 +69,7 @@ Partial Public Class TarafList
                     Command.Parameters.AddWithValue("@dosyaId", tcme)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
-                    Command.ExecuteNonQueryAsync()
+                    Command.ExecuteNonQuery()
                     If Err.Number = 0 Then
                         ListObject.SelectedRows(0).Cells("doğumyeri").Value = UpperText(ReplaceStr(txtField.Text, "doğum yeri", "", 1, -1, CompareMethod.Text), False).Trim
                         ReDraw(0, True)
@@ -85,7 +85,7 @@ Partial Public Class TarafList
                     Command.Parameters.AddWithValue("@dosyaId", tcme)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
-                    Command.ExecuteNonQueryAsync()
+                    Command.ExecuteNonQuery()
                     If Err.Number = 0 Then
                         ListObject.SelectedRows(0).Cells("doğumtarihi").Value = UpperText(ReplaceStr(txtField.Text, "doğum tarihi", "", 1, -1, CompareMethod.Text), False).Trim
                         ReDraw(0, True)
@@ -104,7 +104,7 @@ Partial Public Class TarafList
                     Command.Parameters.AddWithValue("@dosyaId", tcme)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
-                    Command.ExecuteNonQueryAsync()
+                    Command.ExecuteNonQuery()
                     If Err.Number = 0 Then
                         ' kolon is an Object, so CStr makes Cells pick the column-name overload
                         ' instead of an index.
