@@ -539,7 +539,7 @@ Partial Module MainModule
         startInfo = New ProcessStartInfo()
         startInfo.FileName = AppPath & "\curl\curl.exe"
         startInfo.WorkingDirectory = AppPath & "\curl"
-        startInfo.Arguments = "--connect-timeout 5 -H " & Chr(34) & "User-Agent: Mozilla/5.0 (Windows NT 10.0; WOW64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0.6099.217 Safari/537.36" & Chr(34) & " -sI " & Chr(34) & Replace(URL, Chr(34), "%22") & Chr(34) & " -o " & Chr(34) & AppPath & "\curl\" & zFile & Chr(34)
+        startInfo.Arguments = "--connect-timeout 5 --max-time 30 -H " & Chr(34) & "User-Agent: Mozilla/5.0 (Windows NT 10.0; WOW64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0.6099.217 Safari/537.36" & Chr(34) & " -sI " & Chr(34) & Replace(URL, Chr(34), "%22") & Chr(34) & " -o " & Chr(34) & AppPath & "\curl\" & zFile & Chr(34)
         startInfo.UseShellExecute = True
         startInfo.CreateNoWindow = False
         startInfo.WindowStyle = ProcessWindowStyle.Hidden
