@@ -42,4 +42,10 @@ Public Class PortalJobsTests
         Assert.Equal({"Ret", "Kabul"}, frm.PanelGelen.Controls.OfType(Of Button).Select(Function(b) b.Text).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub PortalLists_KeepEachValueUnderItsHeader_WhenTheFirstFieldIsEmptyOrMissing()
+        Dim rows As String = JSonToCSV("[{""dosyaId"":"""",""dosyaNo"":""2024/15""},{""dosyaNo"":""2024/16""},{""dosyaId"":102,""dosyaNo"":""2024/17""}]", "~")
+        Assert.Equal("dosyaId~dosyaNo" & vbCrLf & "~2024/15" & vbCrLf & "~2024/16" & vbCrLf & "102~2024/17", rows)
+    End Sub
+
 End Class
