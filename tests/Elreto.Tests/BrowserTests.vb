@@ -9,6 +9,15 @@ Imports OpenQA.Selenium.Chrome
 ''' </summary>
 Public Class BrowserTests
 
+    ''' <summary>The root address of a loopback port that nothing listens on yet.</summary>
+    Friend Shared Function FreeRoot() As String
+        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Dim root As String = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port & "/"
+        probe.Stop()
+        Return root
+    End Function
+
     Private Shared Sub Serve(listener As HttpListener)
         Do While listener.IsListening
             Dim ctx As HttpListenerContext
@@ -34,10 +43,7 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub LoadHTML_FetchesAnAddressWithinTheBrowsersSession()
-        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim root As String = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port & "/"
-        probe.Stop()
+        Dim root As String = FreeRoot()
         Dim profile As String = Path.Combine(Path.GetTempPath(), "elreto-chromium-" & Guid.NewGuid.ToString("N"))
         Using listener As New HttpListener
             listener.Prefixes.Add(root)

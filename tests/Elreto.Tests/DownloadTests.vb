@@ -9,10 +9,7 @@ Public Class DownloadTests
 
     <Fact>
     Public Sub Download_FollowsARedirect_AndSavesItsTarget()
-        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim site As String = "http://localhost:" & CType(free.LocalEndpoint, IPEndPoint).Port & "/"
-        free.Stop()
+        Dim site As String = BrowserTests.FreeRoot()
         Dim folder As String = Path.Combine(Path.GetTempPath(), "elreto-download-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(folder)
         Using listener As New HttpListener
