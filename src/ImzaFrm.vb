@@ -1078,7 +1078,7 @@ DevamEt2:
         Percent_ValueChanged(sender, e)
     End Sub
     Private Sub ImzaFrm_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
-        ' Each opening lays out the signature that BtnImza_Click (MainFrm.90.vb) hands in.
+        ' Each opening lays out the signature that BtnImza_Click (MainFrm.Bilgilerim.vb) hands in.
         If Visible Then CMD = "Resize"
     End Sub
     Private Sub ImzaFrm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing

@@ -2,8 +2,8 @@
 --
 -- The build (Elreto.vbproj, target "ElretoYedek") runs this file through sqlite3 into
 -- obj/ElretoYedek.db and embeds that file as the resource ElretoYedek. On first run
--- CreateSQLiteDatabase (MainFrm.8.vb) writes it out as Elreto.db, and at every start
--- CheckDataBase (MainFrm.11.vb) writes it out as ElretoEmpty.db and compares its columns with
+-- CreateSQLiteDatabase (MainFrm.CreateDatabase.vb) writes it out as Elreto.db, and at every start
+-- CheckDataBase (MainFrm.CheckDataBase.vb) writes it out as ElretoEmpty.db and compares its columns with
 -- those of the live Elreto.db, rebuilding the live file on any difference.
 --
 -- The seed holds tables only, no rows: no licence code (kod) and no user (TC).
@@ -38,8 +38,8 @@
 
 
 -- Users of the program (uzlaştırmacı), one row per identity number.
--- Read at start-up (MainFrm.13.vb), on user change (MainFrm.44.vb), when connecting
--- (MainFrm.20.vb); signature read by MainFrm.71.vb, written by ImzaFrm.vb.
+-- Read at start-up (MainFrm.Loading.vb), on user change (MainFrm.DosyaFields.vb), when connecting
+-- (MainFrm.ConnectPortal.vb); signature read by MainFrm.CreateTIF.vb, written by ImzaFrm.vb.
 CREATE TABLE TC (
     tcme        TEXT PRIMARY KEY,       -- identity number (T.C. kimlik no)
     isim        TEXT DEFAULT '',        -- name
@@ -59,7 +59,7 @@ CREATE TABLE TC (
 );
 
 -- Licence code of this installation (one row). Dates as "dd.MM.yyyy HH:mm:ss" text.
--- Read by InitLisansDurum (MainFrm.9.vb) and Loading (MainFrm.13.vb).
+-- Read by InitLisansDurum (MainFrm.InitLisansDurum.vb) and Loading (MainFrm.Loading.vb).
 CREATE TABLE kod (
     kod          TEXT PRIMARY KEY,      -- licence code
     ilkzaman     TEXT DEFAULT '',       -- first run
@@ -71,7 +71,7 @@ CREATE TABLE kod (
 );
 
 -- Prosecutors offered in the savcı combo box, per user.
--- Inserted by MainFrm.25.vb and MainFrm.40.vb, listed by MainFrm.13.vb.
+-- Inserted by MainFrm.GetSavciName.vb and MainFrm.CheckChanges.vb, listed by MainFrm.Loading.vb.
 CREATE TABLE Savcılar (
     tcme   TEXT DEFAULT '',
     savcı  TEXT DEFAULT '',
@@ -79,12 +79,12 @@ CREATE TABLE Savcılar (
 );
 
 -- Cases (dosya) of each user. The case list (DosyaList) is bound to "select * from Dosya"
--- (MainFrm.21.vb), so grid cell names are column names.
+-- (MainFrm.AddDosyaTarafData.vb), so grid cell names are column names.
 CREATE TABLE Dosya (
     tcme                        TEXT DEFAULT '',
     dosyaId                     TEXT DEFAULT '',   -- portal case id
     esasNo                      TEXT DEFAULT '',   -- conciliation number (portal "dosyaNo")
-    dosyaNo                     TEXT DEFAULT '',   -- looked up by the first refresh pass (MainFrm.28.vb); no code fills it
+    dosyaNo                     TEXT DEFAULT '',   -- looked up by the first refresh pass (MainFrm.GuncelleDosyalari.vb); no code fills it
     kayitNo                     TEXT DEFAULT '',
     birimAdi                    TEXT DEFAULT '',
     dosyaTurKod                 TEXT DEFAULT '',
@@ -93,7 +93,7 @@ CREATE TABLE Dosya (
     dosyaDurumu                 TEXT DEFAULT '',   -- "AÇIK" / "KAPALI"
     uzlastirmaciDosyaDurumu     TEXT DEFAULT '',
     uzlastirmaciDosyaDurumKod   TEXT DEFAULT '',
-    gorevlendirmeTarihi         TEXT DEFAULT '',   -- "dd.MM.yyyy HH:mm:ss"; sorted on in MainFrm.21.vb
+    gorevlendirmeTarihi         TEXT DEFAULT '',   -- "dd.MM.yyyy HH:mm:ss"; sorted on in MainFrm.AddDosyaTarafData.vb
     gorevOnayRedTarihi          TEXT DEFAULT '',
     gorevlendirmeSuresi         TEXT DEFAULT '',   -- days, as received (read with Val)
     ekSure                      TEXT DEFAULT '',   -- extra days, as received (read with Val)
@@ -123,7 +123,7 @@ CREATE TABLE Dosya (
 );
 
 -- Parties (taraf) of each case. The party list (TarafList) is bound to
--- "select * from Taraf" (MainFrm.21.vb). Lists inside a field are separated by "<~>",
+-- "select * from Taraf" (MainFrm.AddDosyaTarafData.vb). Lists inside a field are separated by "<~>",
 -- sub-fields by "<#>".
 CREATE TABLE Taraf (
     tcme               TEXT DEFAULT '',
@@ -155,7 +155,7 @@ CREATE TABLE Taraf (
 );
 
 -- Requests (talep) of each case; talepevrak holds "name=value" pairs joined by "<^>".
--- Written by GüncelleTalep (MainFrm.30.vb), read by MainFrm.23.vb.
+-- Written by GüncelleTalep (MainFrm.GuncelleTarafTalep.vb), read by MainFrm.AddOzetIstatistikDurumTalepData.vb.
 CREATE TABLE Talep (
     tcme        TEXT DEFAULT '',
     dosyaId     TEXT DEFAULT '',
@@ -165,7 +165,7 @@ CREATE TABLE Talep (
 );
 
 -- Fee payments (reddiyat) per user. Amounts are kept as the portal's text and summed with
--- CSng (MainFrm.22.vb). Written by GüncelleReddiyat (MainFrm.35.vb).
+-- CSng (MainFrm.AddReddiyatKomisyonData.vb). Written by GüncelleReddiyat (MainFrm.GuncelleReddiyatOzet.vb).
 CREATE TABLE Reddiyat (
     tcme             TEXT DEFAULT '',
     dosyaNo          TEXT DEFAULT '',
@@ -182,21 +182,21 @@ CREATE TABLE Reddiyat (
 );
 
 -- Assignment summary per user: lines of "Tc=Adsoyad=meslekok=TCkayit=Durum".
--- Written by GüncelleOzet (MainFrm.35.vb), read by AddOzetData (MainFrm.23.vb).
+-- Written by GüncelleOzet (MainFrm.GuncelleReddiyatOzet.vb), read by AddOzetData (MainFrm.AddOzetIstatistikDurumTalepData.vb).
 CREATE TABLE Ozet (
     tcme  TEXT PRIMARY KEY,
     veri  TEXT DEFAULT ''
 );
 
 -- Commission score per user: "puan=ortalama=adet=tarih".
--- Written by GüncelleDurum (MainFrm.29.vb), read by MainFrm.22.vb.
+-- Written by GüncelleDurum (MainFrm.GuncelleDurum.vb), read by MainFrm.AddReddiyatKomisyonData.vb.
 CREATE TABLE Komisyon (
     tcme  TEXT PRIMARY KEY,
     veri  TEXT DEFAULT ''
 );
 
 -- Case statistics per user and year: lines of "label=count".
--- Written by GüncelleIstatistik (MainFrm.36.vb), read by AddIstatistikData (MainFrm.23.vb).
+-- Written by GüncelleIstatistik (MainFrm.GuncelleIstatistik.vb), read by AddIstatistikData (MainFrm.AddOzetIstatistikDurumTalepData.vb).
 CREATE TABLE Istatistik (
     tcme  TEXT DEFAULT '',
     yıl   INTEGER,                         -- year, e.g. 2024 (compared as a number)
@@ -205,7 +205,7 @@ CREATE TABLE Istatistik (
 );
 
 -- PTT (post) tracking numbers found in downloaded documents, by document id.
--- Read and written by MainFrm.51.vb, .78.vb, .92.vb, .93.vb.
+-- Read and written by MainFrm.RowMouseEnter.vb, .EvrakTreeSelect.vb, .WhatsApp.vb, .PTT.vb.
 CREATE TABLE ptt (
     eid      TEXT PRIMARY KEY,             -- document (evrak) id
     takipno  TEXT DEFAULT ''               -- PTT tracking number
