@@ -75,10 +75,10 @@ Partial Public Class TarafList
         Else
             ' cmbField.Tag holds "dosyaId#guncelKisiKurumNo#tarafSifati", and all three parts must
             ' be non-empty to save.
-            Dim tkno = Split(cmbField.Tag, "#")(0).Trim
-            Dim gukinokno = Split(cmbField.Tag, "#")(1).Trim
+            Dim dosyaId = Split(cmbField.Tag, "#")(0).Trim
+            Dim guncelKisiKurumNo = Split(cmbField.Tag, "#")(1).Trim
             Dim tarafsifati = Split(cmbField.Tag, "#")(2).Trim
-            If tkno <> "" And gukinokno <> "" And tarafsifati <> "" Then
+            If dosyaId <> "" And guncelKisiKurumNo <> "" And tarafsifati <> "" Then
                 If MsgBox(ListObject.SelectedRows(0).Cells("kisiKurumAdi").Value & " taraf sıfatını değiştirmek istediğinizden emin misiniz?", MsgBoxStyle.YesNo + MsgBoxStyle.Information, "Elreto Uzlaştırmacı Yazılımı") = vbYes Then
                     Command = New SQLiteCommand
                     With Command
@@ -91,8 +91,8 @@ Partial Public Class TarafList
                     ' The text "tarafSifati" is removed, ignoring case, and the rest is
                     ' upper-cased and trimmed.
                     Command.Parameters.AddWithValue("@tarafSifati", UpperText(ReplaceStr(cmbField.Text, "tarafSifati", "", 1, -1, vbTextCompare), False).Trim)
-                    Command.Parameters.AddWithValue("@dosyaId", tkno)
-                    Command.Parameters.AddWithValue("@guncelKisiKurumNo", gukinokno)
+                    Command.Parameters.AddWithValue("@dosyaId", dosyaId)
+                    Command.Parameters.AddWithValue("@guncelKisiKurumNo", guncelKisiKurumNo)
 
                     Err.Clear()
                     Command.ExecuteNonQuery()

@@ -36,7 +36,7 @@ Partial Public Class TarafList
                 ListRow(R).BackColor = BackColor
             End If
             ListRow(R).Tag = ""
-            Dim adi, soyadi, baba, anne, telefon, telefonYeni, adresYeni, adres As String
+            Dim adi, soyadi, baba, anne, telefonYeni, telefon, adres, adresYeni As String
             adi = ListObject.Rows(R - 1).Cells.Item("adi").Value.ToString.Trim
             soyadi = ListObject.Rows(R - 1).Cells.Item("soyadi").Value.ToString.Trim
             ' In demo mode a name keeps its first letter and is padded with "-" to one less than
@@ -75,28 +75,28 @@ Partial Public Class TarafList
             FrTxH = TextRenderer.MeasureText("A", ListRow(R).Font).Height + 3
             RowHeight = 0
             If ListObject.Rows(R - 1).Cells.Item("telefon").Value.ToString.Trim <> "" Or ListObject.Rows(R - 1).Cells.Item("telefonyeni").Value.ToString.Trim <> "" Then
-                telefon = ""
-                telefon = ListObject.Rows(R - 1).Cells.Item("telefonyeni").Value.ToString.Trim
                 telefonYeni = ""
-                telefonYeni = ListObject.Rows(R - 1).Cells.Item("telefon").Value.ToString.Trim
+                telefonYeni = ListObject.Rows(R - 1).Cells.Item("telefonyeni").Value.ToString.Trim
+                telefon = ""
+                telefon = ListObject.Rows(R - 1).Cells.Item("telefon").Value.ToString.Trim
 
                 Dim XList() As String = Nothing
                 ' telefonyeni entries come before telefon entries, joined by "<~>". Blank entries
                 ' still count toward the row height, although they are not measured.
-                XList = Strings.Split(IIf(telefon <> "", telefon & "<~>", "") & telefonYeni, "<~>", -1)
+                XList = Strings.Split(IIf(telefonYeni <> "", telefonYeni & "<~>", "") & telefon, "<~>", -1)
                 If XList.Count * FrTxH > RowHeight Then RowHeight = XList.Count * FrTxH
 
                 For i As Integer = XList.GetLowerBound(0) To XList.GetUpperBound(0)
-                    If XList(i).ToString.Trim <> "" Then
+                    If XList(i).Trim <> "" Then
                         Dim Et1, Et2 As String
                         ' Text in "[...]" after a number is kept as its label, and the part before
                         ' "[" is the number.
                         If InStr(1, XList(i), "[") > 0 Then
                             Et1 = ReplaceStr(ReplaceStr(Strings.Split(XList(i), "[")(1), "]", "", 1, -1, CompareMethod.Text), "[", "", 1, -1, CompareMethod.Text).Trim
-                            Et2 = Strings.Split(XList(i), "[")(0).ToString.Trim
+                            Et2 = Strings.Split(XList(i), "[")(0).Trim
                         Else
                             Et1 = ""
-                            Et2 = XList(i).ToString.Trim
+                            Et2 = XList(i).Trim
                         End If
 
                         ParseText = ""
@@ -125,15 +125,15 @@ Partial Public Class TarafList
 
             End If
             If ListObject.Rows(R - 1).Cells.Item("adres").Value.ToString.Trim <> "" Or ListObject.Rows(R - 1).Cells.Item("adresyeni").Value.ToString.Trim <> "" Then
-                adres = ""
-                adres = ListObject.Rows(R - 1).Cells.Item("adresyeni").Value.ToString.Trim
                 adresYeni = ""
-                adresYeni = ListObject.Rows(R - 1).Cells.Item("adres").Value.ToString.Trim
+                adresYeni = ListObject.Rows(R - 1).Cells.Item("adresyeni").Value.ToString.Trim
+                adres = ""
+                adres = ListObject.Rows(R - 1).Cells.Item("adres").Value.ToString.Trim
 
                 Dim XList() As String = Nothing
                 ' Addresses follow the same order and "<~>" split as the phones. Each entry is
                 ' split on "<#>": part 0 is measured into W2 and part 1 into W3.
-                XList = Strings.Split(IIf(adres <> "", adres & "<~>", "") & (adresYeni), "<~>", -1)
+                XList = Strings.Split(IIf(adresYeni <> "", adresYeni & "<~>", "") & (adres), "<~>", -1)
                 If XList.Count * FrTxH > RowHeight Then RowHeight = XList.Count * FrTxH
 
                 For j As Integer = XList.GetLowerBound(0) To XList.GetUpperBound(0)

@@ -13,11 +13,11 @@ Partial Public Class TarafList
         ' The Tag holds three parts split on "#": the first part is bound to @dosyaId, the second
         ' to @kisiNo, and the third names the column. Nothing is written unless all three are
         ' non-empty.
-        Dim tcme As Object = Split(txtField.Tag, "#")(0).Trim
+        Dim dosyaId As Object = Split(txtField.Tag, "#")(0).Trim
         Dim guncelKisiKurumNo As Object = Split(txtField.Tag, "#")(1).Trim
         Dim kolon As Object = Split(txtField.Tag, "#")(2).Trim
 
-        If tcme <> "" And guncelKisiKurumNo <> "" And kolon <> "" Then
+        If dosyaId <> "" And guncelKisiKurumNo <> "" And kolon <> "" Then
             Command = New SQLiteCommand() With {.Connection = Connection, .CommandType = CommandType.Text}
             ' The text without apostrophes is written back into the field, so every branch, the
             ' grid and AccessibleDescription all see the cleaned value.
@@ -30,7 +30,7 @@ Partial Public Class TarafList
                     ' The same expression is written to the grid cell on the success branch. Keep
                     ' the two identical, or the grid and the database will disagree.
                     Command.Parameters.AddWithValue("@deger", UpperText(ReplaceStr(txtField.Text, "baba adı", "", 1, -1, CompareMethod.Text), False).Trim)
-                    Command.Parameters.AddWithValue("@dosyaId", tcme)
+                    Command.Parameters.AddWithValue("@dosyaId", dosyaId)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     ' Err is cleared right before the call, so the check after it reflects only
                     ' this call.
@@ -50,7 +50,7 @@ Partial Public Class TarafList
                 Case "ana"
                     Command.CommandText = "update Taraf set ana=@deger where dosyaId=@dosyaId and guncelKisiKurumNo=@kisiNo"
                     Command.Parameters.AddWithValue("@deger", UpperText(ReplaceStr(txtField.Text, "ana adı", "", 1, -1, CompareMethod.Text), False).Trim)
-                    Command.Parameters.AddWithValue("@dosyaId", tcme)
+                    Command.Parameters.AddWithValue("@dosyaId", dosyaId)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
                     Command.ExecuteNonQuery()
@@ -66,7 +66,7 @@ Partial Public Class TarafList
                 Case "doğumyeri"
                     Command.CommandText = "update Taraf set doğumyeri=@deger where dosyaId=@dosyaId and guncelKisiKurumNo=@kisiNo"
                     Command.Parameters.AddWithValue("@deger", UpperText(ReplaceStr(txtField.Text, "doğum yeri", "", 1, -1, CompareMethod.Text), False).Trim)
-                    Command.Parameters.AddWithValue("@dosyaId", tcme)
+                    Command.Parameters.AddWithValue("@dosyaId", dosyaId)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
                     Command.ExecuteNonQuery()
@@ -82,7 +82,7 @@ Partial Public Class TarafList
                 Case "doğumtarihi"
                     Command.CommandText = "update Taraf set doğumtarihi=@deger where dosyaId=@dosyaId and guncelKisiKurumNo=@kisiNo"
                     Command.Parameters.AddWithValue("@deger", UpperText(ReplaceStr(txtField.Text, "doğum tarihi", "", 1, -1, CompareMethod.Text), False).Trim)
-                    Command.Parameters.AddWithValue("@dosyaId", tcme)
+                    Command.Parameters.AddWithValue("@dosyaId", dosyaId)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
                     Command.ExecuteNonQuery()
@@ -101,7 +101,7 @@ Partial Public Class TarafList
                     ' of the named columns.
                     Command.CommandText = "update Taraf set " & kolon & "=@deger where dosyaId=@dosyaId and guncelKisiKurumNo=@kisiNo"
                     Command.Parameters.AddWithValue("@deger", txtField.Text)
-                    Command.Parameters.AddWithValue("@dosyaId", tcme)
+                    Command.Parameters.AddWithValue("@dosyaId", dosyaId)
                     Command.Parameters.AddWithValue("@kisiNo", guncelKisiKurumNo)
                     Err.Clear()
                     Command.ExecuteNonQuery()

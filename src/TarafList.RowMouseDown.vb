@@ -6,23 +6,23 @@ Partial Public Class TarafList
         Dim sData As Object
         With CType(sender, Panel)
             ' Panel index 0 is skipped, and ListRow(n) pairs with grid row n - 1, as the Tag built
-            ' below uses ListObject.Rows(m_Row - 1).
-            Dim m_Row As Integer = Array.IndexOf(ListRow, CType(sender, Panel))
-            If m_Row > 0 Then
+            ' below uses ListObject.Rows(Row - 1).
+            Dim Row As Integer = Array.IndexOf(ListRow, CType(sender, Panel))
+            If Row > 0 Then
                 ' The event is raised for every button, before the checks that limit editing to
                 ' the left button.
-                RaiseEvent RowMouseDown(e, m_Row)
+                RaiseEvent RowMouseDown(e, Row)
                 If e.Button <> Windows.Forms.MouseButtons.Left Then
                     Exit Sub
                 End If
                 ' An editor opens only when the clicked panel is already the selected row.
-                If m_SelectedRow <> m_Row Then
+                If m_SelectedRow <> Row Then
                     Exit Sub
                 End If
                 ' NoLoad is saved here and restored on both exits, at the hit and after the loop.
                 Dim m_OnceNoLoad As Object = NoLoad
                 NoLoad = True
-                ListRow(m_Row).Enabled = True
+                ListRow(Row).Enabled = True
                 ' Pending text goes to TxtField_LostFocus before the box is cleared below, so it
                 ' isn't lost.
                 If txtField.Visible And ActiveControl Is txtField Then
@@ -38,7 +38,7 @@ Partial Public Class TarafList
                 ' "left,top,right,bottom,size,bold,r-g-b,r-g-b,fieldName<TEXT>value". For example,
                 ' "10,4,120,20,0,0,0-0-0,255-255-255,baba<TEXT>X" is hit when X is 10..120 and Y
                 ' is 4..20.
-                sDatas = Split(ListRow(m_Row).Tag, "#")
+                sDatas = Split(ListRow(Row).Tag, "#")
                 For Each txt As Object In sDatas
                     sData = ""
                     sData = Split(txt, "<TEXT>")(0)
@@ -50,15 +50,15 @@ Partial Public Class TarafList
                     Dim ty As Object
                     ty = 0
                     ty = Val(Split(sData, ",")(1))
-                    Dim tw As Object
-                    tw = 0
-                    tw = Val(Split(sData, ",")(2))
-                    Dim th As Object
-                    th = 0
-                    th = Val(Split(sData, ",")(3))
+                    Dim tRight As Object
+                    tRight = 0
+                    tRight = Val(Split(sData, ",")(2))
+                    Dim tBottom As Object
+                    tBottom = 0
+                    tBottom = Val(Split(sData, ",")(3))
                     ' The third and fourth numbers are right and bottom edges, not width and
                     ' height. The first matching region wins.
-                    If e.X >= tx And e.X <= tw And e.Y >= ty And e.Y <= th Then
+                    If e.X >= tx And e.X <= tRight And e.Y >= ty And e.Y <= tBottom Then
                         Dim aSize As Object
                         aSize = 0
                         aSize = Val(Split(sData, ",")(4))
@@ -97,12 +97,12 @@ Partial Public Class TarafList
                                 cmbField.Visible = False
                             End If
                             cmbField.BringToFront()
-                            If isBold <= 0 Then cmbField.Font = New Font(ListRow(m_Row).Font.Name, ListRow(m_Row).Font.Size, FontStyle.Regular) Else cmbField.Font = New Font(ListRow(m_Row).Font.Name, ListRow(m_Row).Font.Size, FontStyle.Bold)
+                            If isBold <= 0 Then cmbField.Font = New Font(ListRow(Row).Font.Name, ListRow(Row).Font.Size, FontStyle.Regular) Else cmbField.Font = New Font(ListRow(Row).Font.Name, ListRow(Row).Font.Size, FontStyle.Bold)
                             ' Panel-relative coordinates become control coordinates by adding the
                             ' panel's Left and Top. The combo is also pulled back by its margin
                             ' and one pixel.
-                            cmbField.Left = tx + ListRow(m_Row).Left - cmbField.Margin.Left - 1
-                            cmbField.Top = ty + ListRow(m_Row).Top - cmbField.Margin.Top - 1
+                            cmbField.Left = tx + ListRow(Row).Left - cmbField.Margin.Left - 1
+                            cmbField.Top = ty + ListRow(Row).Top - cmbField.Margin.Top - 1
                             cmbField.Height = TextRenderer.MeasureText("A", cmbField.Font).Height
                             cmbField.DropDownWidth = 150
                             ' Both colour parts are read in red-green-blue order, which is the
@@ -113,7 +113,7 @@ Partial Public Class TarafList
                             cmbField.AccessibleDescription = cmbField.Text
                             ' "dosyaId#guncelKisiKurumNo#fieldName" identifies which record and
                             ' field the edit belongs to.
-                            cmbField.Tag = ListObject.Rows(m_Row - 1).Cells("dosyaId").Value.ToString() & "#" & ListObject.Rows(m_Row - 1).Cells("guncelKisiKurumNo").Value.ToString() & "#" & fieldName
+                            cmbField.Tag = ListObject.Rows(Row - 1).Cells("dosyaId").Value.ToString() & "#" & ListObject.Rows(Row - 1).Cells("guncelKisiKurumNo").Value.ToString() & "#" & fieldName
                             cmbField.Visible = True
                             cmbField.DroppedDown = True
                             cmbField.Focus()
@@ -127,12 +127,12 @@ Partial Public Class TarafList
                             ' bar.
                             txtField.Multiline = IIf(aSize <= 0, True, False)
                             txtField.ScrollBars = IIf(aSize <= 0, ScrollBars.Vertical, ScrollBars.None)
-                            If isBold <= 0 Then txtField.Font = New Font(ListRow(m_Row).Font.Name, ListRow(m_Row).Font.Size, FontStyle.Regular) Else txtField.Font = New Font(ListRow(m_Row).Font.Name, ListRow(m_Row).Font.Size, FontStyle.Bold)
+                            If isBold <= 0 Then txtField.Font = New Font(ListRow(Row).Font.Name, ListRow(Row).Font.Size, FontStyle.Regular) Else txtField.Font = New Font(ListRow(Row).Font.Name, ListRow(Row).Font.Size, FontStyle.Bold)
                             ' Only these five fields can be edited. Every other field opens
                             ' read-only.
                             txtField.ReadOnly = IIf(fieldName = "tcNo" Or fieldName = "baba" Or fieldName = "ana" Or fieldName = "doğumyeri" Or fieldName = "doğumtarihi", False, True)
-                            txtField.Left = tx + ListRow(m_Row).Left
-                            txtField.Top = ty + ListRow(m_Row).Top
+                            txtField.Left = tx + ListRow(Row).Left
+                            txtField.Top = ty + ListRow(Row).Top
                             txtField.Height = TextRenderer.MeasureText("A", txtField.Font).Height
                             txtField.BorderStyle = BorderStyle.None
                             txtField.BackColor = ColorTranslator.FromWin32(RGB(bared, bagreen, bablue))
@@ -141,14 +141,14 @@ Partial Public Class TarafList
                             ' removed before the text is shown for editing.
                             txtField.Text = IIf(Strings.Right(Field, 10) = " [Dosyada]", ReplaceStr(Field, " [Dosyada]", "", 1, -1, CompareMethod.Text), IIf(Strings.Right(Field, 10) = " [Eklenen]", ReplaceStr(Field, " [Eklenen]", "", 1, -1, CompareMethod.Text), Field))
                             txtField.AccessibleDescription = txtField.Text
-                            txtField.Tag = ListObject.Rows(m_Row - 1).Cells("dosyaId").Value.ToString() & "#" & ListObject.Rows(m_Row - 1).Cells("guncelKisiKurumNo").Value.ToString() & "#" & fieldName
+                            txtField.Tag = ListObject.Rows(Row - 1).Cells("dosyaId").Value.ToString() & "#" & ListObject.Rows(Row - 1).Cells("guncelKisiKurumNo").Value.ToString() & "#" & fieldName
                             ' These four fields open without their text preselected.
                             If fieldName <> "vasi" And fieldName <> "cezaevi" And fieldName <> "temsilci" And fieldName <> "vekil" Then txtField.SelectAll()
                             txtField.Visible = True
                             txtField.Focus()
                         End If
                         NoLoad = m_OnceNoLoad
-                        ListRow(m_Row).Refresh()
+                        ListRow(Row).Refresh()
                         Exit Sub
                     End If
                 Next
@@ -157,11 +157,11 @@ Partial Public Class TarafList
                 txtField.Visible = False
                 txtField.Text = ""
                 txtField.AccessibleDescription = txtField.Text
-                ListRow(m_Row).Enabled = True
+                ListRow(Row).Enabled = True
                 cmbField.Visible = False
                 cmbField.Text = ""
                 cmbField.AccessibleDescription = cmbField.Text
-                ListRow(m_Row).Enabled = True
+                ListRow(Row).Enabled = True
                 NoLoad = m_OnceNoLoad
             End If
         End With

@@ -49,7 +49,7 @@ Partial Class TarafList
             ' Collects one record per drawn text, joined by "#". Each record is
             ' "left+3,top,left+width-6,bottom,1,flag,text r-g-b,background
             ' r-g-b,fieldname<TEXT>text". The text always comes last, after "<TEXT>".
-            Dim thisOrdinary As Object = ""
+            Dim fieldAreas As Object = ""
 
             'sira Numarası
 
@@ -92,7 +92,7 @@ Partial Class TarafList
             Font1 = New Font(ListRow(i1).Font.Name, ListRow(i1).Font.Size, FontStyle.Bold)
             MyFont = New Font(ListRow(i1).Font.Name, ListRow(i1).Font.Size, FontStyle.Regular)
             Dim X As Object, adi As Object, soyadi As Object, xx1 As Object
-            Dim y1 As Object, t As Object, j As Object, taZe As Object
+            Dim y1 As Object, t As Object, j As Object, yeniDeger As Object
             Dim phoneNote As Object, phoneNumber As Object
             Flags = TextFormatFlags.SingleLine Or TextFormatFlags.EndEllipsis
             adi = ListObject.Rows(i1 - 1).Cells("adi").Value.ToString.Trim
@@ -112,8 +112,8 @@ Partial Class TarafList
                 TextRenderer.DrawText(g1, stInfo, Font1, xx1, IIf(ForPrint, Color.Black, Color.DarkRed), Flags)
                 ' The sixth field is 1 only for this bold name entry and 0 for all the others. The
                 ' recorded text colour is DarkRed even when ForPrint draws black.
-                thisOrdinary = _
-                 thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                 fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, Font1).Width - 6) & "," & _
@@ -127,8 +127,8 @@ Partial Class TarafList
                 xx1 = New Rectangle(W1 + 35 + 0, 6, W2, TextRenderer.MeasureText("A", MyFont).Height)
                 y1 = ColorTranslator.FromOle(GetPixel(ConDC, W1 + 35 + 10, 6))
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, Color.DarkRed), Flags)
-                thisOrdinary = _
-                  thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                  fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & _
@@ -143,8 +143,8 @@ Partial Class TarafList
                 xx1 = New Rectangle(W1 + 35 + 0 + W2 + 0, 6, W3, TextRenderer.MeasureText("A", MyFont).Height)
                 y1 = ColorTranslator.FromOle(GetPixel(ConDC, W1 + 35 + 10 + W2 + 10, 6))
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, Color.DarkRed), Flags)
-                thisOrdinary = _
-                  thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                  fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & _
@@ -152,14 +152,14 @@ Partial Class TarafList
                 Color.DarkRed.R & "-" & Color.DarkRed.G & "-" & Color.DarkRed.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "tcNo" & "<TEXT>" & stInfo
             End If
             ' TC kısmı bitiş.
-            Dim huKook As Object
+            Dim lineTop As Object
             X = 35
 
-            Dim hz As Object = MainModule.ReplaceStr(ListObject.Rows(i1 - 1).Cells("baba").Value.ToString, "baba adı", "", 1, -1, CompareMethod.Text).Trim
+            Dim babaAdi As Object = MainModule.ReplaceStr(ListObject.Rows(i1 - 1).Cells("baba").Value.ToString, "baba adı", "", 1, -1, CompareMethod.Text).Trim
 
             stInfo = ""
 
-            stInfo = IIf(ModeDemo, Strings.Left(hz, 1).PadRight(Len(hz), "-"c), hz)
+            stInfo = IIf(ModeDemo, Strings.Left(babaAdi, 1).PadRight(Len(babaAdi), "-"c), babaAdi)
             ' An empty value draws the label as a placeholder, so the dash and the next name still
             ' get a position.
             If stInfo = "" Then
@@ -169,8 +169,8 @@ Partial Class TarafList
                 xx1 = New Rectangle(X, 23, W1, TextRenderer.MeasureText("A", MyFont).Height)
                 y1 = ColorTranslator.FromOle(GetPixel(ConDC, X, 6))
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, Color.DimGray), Flags)
-                thisOrdinary = _
-                  thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                  fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & _
@@ -195,8 +195,8 @@ Partial Class TarafList
                 xx1 = New Rectangle(X, 23, W1, TextRenderer.MeasureText("A", MyFont).Height)
                 y1 = ColorTranslator.FromOle(GetPixel(ConDC, X, 6))
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, Color.DimGray), Flags)
-                thisOrdinary = _
-                  thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                  fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & _
@@ -217,8 +217,8 @@ Partial Class TarafList
                 xx1 = New Rectangle(X, 23, W2, TextRenderer.MeasureText("A", MyFont).Height)
                 y1 = ColorTranslator.FromOle(GetPixel(ConDC, X, 6))
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, Color.DimGray), Flags)
-                thisOrdinary = _
-                  thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                  fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & _
@@ -239,8 +239,8 @@ Partial Class TarafList
                 xx1 = New Rectangle(X, 23, W2, TextRenderer.MeasureText("A", MyFont).Height)
                 y1 = ColorTranslator.FromOle(GetPixel(ConDC, X, 6))
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, Color.DimGray), Flags)
-                thisOrdinary = _
-                  thisOrdinary & IIf(thisOrdinary <> "", "#", "") & _
+                fieldAreas = _
+                  fieldAreas & IIf(fieldAreas <> "", "#", "") & _
                 (xx1.Left + 3) & "," & _
                 xx1.Top & "," & _
                 (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & _
@@ -252,11 +252,11 @@ Partial Class TarafList
             leftBottom = 0 : rightBottom = 0
 
             If ListObject.Rows(i1 - 1).Cells("telefon").Value.ToString.Trim <> "" Or ListObject.Rows(i1 - 1).Cells("telefonyeni").Value.ToString.Trim <> "" Then
-                huKook = 45
+                lineTop = 45
 
 
-                taZe = ""
-                taZe = ListObject.Rows(i1 - 1).Cells("telefonyeni").Value.ToString.Trim
+                yeniDeger = ""
+                yeniDeger = ListObject.Rows(i1 - 1).Cells("telefonyeni").Value.ToString.Trim
 
 
                 t = ""
@@ -265,19 +265,19 @@ Partial Class TarafList
                 xx = Nothing
                 ' The new value comes first, then the old one, with "<~>" separating entries.
                 ' Empty entries are skipped below but still count for the colour parity.
-                xx = Split((IIf(taZe <> "", taZe & "<~>", "") & t).ToString, "<~>")
+                xx = Split(IIf(yeniDeger <> "", yeniDeger & "<~>", "") & t, "<~>")
 
                 For I As Integer = xx.GetLowerBound(0) To xx.GetUpperBound(0)
-                    If Not xx(I).ToString.Trim = "" Then
+                    If Not xx(I).Trim = "" Then
                         If InStr(1, xx(I), "[") > 0 Then
                             ' The note is the text after the first "[", with brackets removed. For
                             ' example, "0532 1234567 [ev]" gives the number "0532 1234567" and the
                             ' note "ev".
                             phoneNote = MainModule.ReplaceStr(MainModule.ReplaceStr(Split(xx(I), "[")(1), "]", "", 1, -1, CompareMethod.Text), "[", "", 1, -1, CompareMethod.Text).Trim
-                            phoneNumber = Split(xx(I), "[")(0).ToString.Trim
+                            phoneNumber = Split(xx(I), "[")(0).Trim
                         Else
                             phoneNote = ""
-                            phoneNumber = xx(I).ToString.Trim
+                            phoneNumber = xx(I).Trim
                         End If
 
                         stInfo = ""
@@ -303,19 +303,19 @@ Partial Class TarafList
                         ' Demo mode hides the whole line, note included.
                         stInfo = IIf(ModeDemo, "Gizli Telefon Bilgisi", stInfo & IIf(phoneNote <> "", " [" & phoneNote & "]", ""))
 
-                        xx1 = New Rectangle(35, huKook, W1, TextRenderer.MeasureText("A", MyFont).Height)
-                        y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35, huKook))
+                        xx1 = New Rectangle(35, lineTop, W1, TextRenderer.MeasureText("A", MyFont).Height)
+                        y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35, lineTop))
                         ' Entries alternate colour by their index in the split array: even indexes
                         ' are DarkBlue, odd ones DarkSlateBlue.
                         j = IIf(I Mod 2 = 0, Color.DarkBlue, Color.DarkSlateBlue)
                         TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                        thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "telefon" & "<TEXT>" & stInfo
+                        fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "telefon" & "<TEXT>" & stInfo
                         ' Each line steps down by the height of one "A" plus 3 px. The lower
                         ' sections use plus 2 px.
-                        huKook = huKook + TextRenderer.MeasureText("A", MyFont).Height + 3
+                        lineTop = lineTop + TextRenderer.MeasureText("A", MyFont).Height + 3
                     End If
                 Next I
-                leftBottom = huKook
+                leftBottom = lineTop
             End If
 
             'adres kutucuğu olduğu yerden başlıyo
@@ -323,83 +323,83 @@ Partial Class TarafList
             If ListObject.Rows(i1 - 1).Cells("adres").Value.ToString.Trim <> "" Or ListObject.Rows(i1 - 1).Cells("adresyeni").Value.ToString.Trim <> "" Then
                 ' Addresses restart at y=45 beside the phones. The two columns grow independently,
                 ' and leftBottom/rightBottom record where each one ended.
-                huKook = 45
-                taZe = ""
-                taZe = ListObject.Rows(i1 - 1).Cells("adresyeni").Value.ToString.Trim
+                lineTop = 45
+                yeniDeger = ""
+                yeniDeger = ListObject.Rows(i1 - 1).Cells("adresyeni").Value.ToString.Trim
                 t = ""
                 t = ListObject.Rows(i1 - 1).Cells("adres").Value.ToString.Trim
 
                 xx = Nothing
-                xx = Split((IIf(taZe <> "", taZe & "<~>", "") & t).ToString, "<~>")
+                xx = Split(IIf(yeniDeger <> "", yeniDeger & "<~>", "") & t, "<~>")
 
                 For I As Integer = xx.GetLowerBound(0) To xx.GetUpperBound(0)
-                    If xx(I).ToString <> "" Then
+                    If xx(I) <> "" Then
 
                         ' Each address entry is "type<#>text". The type goes in the column at
                         ' W1+35 and the text in the column at W1+W2+35.
                         stInfo = "" : stInfo = Split(xx(I), "<#>")(0)
 
-                        xx1 = New Rectangle(W1 + 35 + 0, huKook, W2, TextRenderer.MeasureText("A", MyFont).Height)
-                        y1 = ColorTranslator.FromOle(GetPixel(ConDC, W1 + 35 + 10, huKook))
+                        xx1 = New Rectangle(W1 + 35 + 0, lineTop, W2, TextRenderer.MeasureText("A", MyFont).Height)
+                        y1 = ColorTranslator.FromOle(GetPixel(ConDC, W1 + 35 + 10, lineTop))
                         j = IIf(I Mod 2 = 0, Color.DarkBlue, Color.DarkSlateBlue)
                         TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                        thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "adresTuru" & "<TEXT>" & stInfo
+                        fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "adresTuru" & "<TEXT>" & stInfo
                         stInfo = ""
 
                         ' An entry without "<#>" makes index 1 fail. stInfo then stays "" from the
                         ' line above, and an empty text is drawn.
                         stInfo = IIf(ModeDemo, "Gizli Adres Bilgisi", Split(xx(I), "<#>")(1))
 
-                        xx1 = New Rectangle(W1 + 35 + 0 + W2 + 0, huKook, W3, TextRenderer.MeasureText("A", MyFont).Height)
-                        y1 = ColorTranslator.FromOle(GetPixel(ConDC, W1 + 35 + 10 + W2 + 10, huKook))
+                        xx1 = New Rectangle(W1 + 35 + 0 + W2 + 0, lineTop, W3, TextRenderer.MeasureText("A", MyFont).Height)
+                        y1 = ColorTranslator.FromOle(GetPixel(ConDC, W1 + 35 + 10 + W2 + 10, lineTop))
                         j = IIf(I Mod 2 = 0, Color.DarkBlue, Color.DarkSlateBlue)
                         TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                        thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "adres" & "<TEXT>" & stInfo
-                        huKook = huKook + TextRenderer.MeasureText("A", MyFont).Height + 3
+                        fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "adres" & "<TEXT>" & stInfo
+                        lineTop = lineTop + TextRenderer.MeasureText("A", MyFont).Height + 3
                     End If
                 Next I
-                rightBottom = huKook
+                rightBottom = lineTop
             End If
 
             'adres kutucuşu bitti
             If Not ListObject.Rows(i1 - 1).Cells("cezaevi").Value.ToString.Trim = "" Then
                 ' Lower sections start 4 px below the deeper of the phone and address columns. For
                 ' example, phones ending at 90 and addresses at 120 give 124.
-                huKook = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
+                lineTop = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
 
 
                 stInfo = ListObject.Rows(i1 - 1).Cells("cezaevi").Value.ToString.Trim
                 ' "A<#>B<#>C" gives "CEZAEVİ : A, Giriş: B, Durumu: C". With fewer than three
                 ' parts this line fails, and the raw cell text from the line above is drawn
                 ' instead.
-                stInfo = "CEZAEVİ : " & Split(stInfo.ToString, "<#>")(0) & ", Giriş: " & Split(stInfo.ToString, "<#>")(1) & ", Durumu: " & Split(stInfo.ToString, "<#>")(2)
-                xx1 = New Rectangle(35, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, huKook))
+                stInfo = "CEZAEVİ : " & Split(stInfo, "<#>")(0) & ", Giriş: " & Split(stInfo, "<#>")(1) & ", Durumu: " & Split(stInfo, "<#>")(2)
+                xx1 = New Rectangle(35, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, lineTop))
                 j = Color.DarkOrange
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "cezaevi" & "<TEXT>" & stInfo
-                huKook = huKook + TextRenderer.MeasureText("A", MyFont).Height + 2
+                fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "cezaevi" & "<TEXT>" & stInfo
+                lineTop = lineTop + TextRenderer.MeasureText("A", MyFont).Height + 2
 
 
                 ' Only leftBottom moves here. The max taken by the next section still keeps it
                 ' below the address column.
-                leftBottom = huKook
+                leftBottom = lineTop
             End If
 
 
             If Not ListObject.Rows(i1 - 1).Cells("vasi").Value.ToString.Trim = "" Then
-                huKook = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
+                lineTop = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
                 stInfo = "VASİ"
-                xx1 = New Rectangle(35, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, huKook))
+                xx1 = New Rectangle(35, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, lineTop))
                 j = Color.Black
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
 
                 stInfo = ":"
                 ' Label at x=35, colon at 92 (35+57), value at 98 (35+63) with width Right-98. The
                 ' representative and attorney rows use the same offsets.
-                xx1 = New Rectangle(35 + 57, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 67, huKook))
+                xx1 = New Rectangle(35 + 57, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 67, lineTop))
                 j = Color.Black
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
                 stInfo = IIf(ModeDemo, "Gizli", ListObject.Rows(i1 - 1).Cells("vasi").Value.ToString.Trim)
@@ -407,85 +407,85 @@ Partial Class TarafList
                 ' Needs at least nine "<#>" parts and shows parts 2 to 8 only. In demo mode
                 ' "Gizli" splits into one part, so this line fails and "Gizli" is drawn as it
                 ' stands.
-                stInfo = Split(stInfo.ToString, "<#>")(4) & " (" & Split(stInfo.ToString, "<#>")(5) & "), Mahkeme: " & Split(stInfo.ToString, "<#>")(2) & " " & Split(stInfo.ToString, "<#>")(3) & " Esas, Karar No/Tarih: " & Split(stInfo.ToString, "<#>")(6) & " / " & Split(stInfo.ToString, "<#>")(7) & ", Vesayet Tarihi: " & Split(stInfo.ToString, "<#>")(8)
+                stInfo = Split(stInfo, "<#>")(4) & " (" & Split(stInfo, "<#>")(5) & "), Mahkeme: " & Split(stInfo, "<#>")(2) & " " & Split(stInfo, "<#>")(3) & " Esas, Karar No/Tarih: " & Split(stInfo, "<#>")(6) & " / " & Split(stInfo, "<#>")(7) & ", Vesayet Tarihi: " & Split(stInfo, "<#>")(8)
 
-                xx1 = New Rectangle(35 + 63, huKook, ListRow(i1).ClientRectangle.Right - 98, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 73, huKook))
+                xx1 = New Rectangle(35 + 63, lineTop, ListRow(i1).ClientRectangle.Right - 98, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 73, lineTop))
                 j = Color.DarkRed
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "vasi" & "<TEXT>" & stInfo
+                fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "vasi" & "<TEXT>" & stInfo
 
-                huKook = huKook + TextRenderer.MeasureText("A", MyFont).Height + 2
-                leftBottom = huKook
+                lineTop = lineTop + TextRenderer.MeasureText("A", MyFont).Height + 2
+                leftBottom = lineTop
             End If
 
 
             'temsilci
             If Not ListObject.Rows(i1 - 1).Cells("temsilci").Value.ToString.Trim = "" Then
-                huKook = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
+                lineTop = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
                 stInfo = "K.TEMSİLCİ"
-                xx1 = New Rectangle(35, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                xx1 = New Rectangle(35, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
 
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, huKook))
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, lineTop))
                 j = Color.Black
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
                 stInfo = ":"
-                xx1 = New Rectangle(35 + 57, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                xx1 = New Rectangle(35 + 57, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
 
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 67, huKook))
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 67, lineTop))
                 j = Color.Black
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
                 stInfo = IIf(ModeDemo, "Gizli", ListObject.Rows(i1 - 1).Cells("temsilci").Value.ToString.Trim)
 
                 ' Needs four "<#>" parts: name, the bracketed part, address and phone. In demo
                 ' mode the split fails and "Gizli" stays as the drawn text.
-                stInfo = Split(stInfo.ToString, "<#>")(0) & " (" & Split(stInfo.ToString, "<#>")(1) & ") Adres: " & Split(stInfo.ToString, "<#>")(2) & " Tel: " & Split(stInfo.ToString, "<#>")(3)
+                stInfo = Split(stInfo, "<#>")(0) & " (" & Split(stInfo, "<#>")(1) & ") Adres: " & Split(stInfo, "<#>")(2) & " Tel: " & Split(stInfo, "<#>")(3)
 
-                xx1 = New Rectangle(35 + 63, huKook, ListRow(i1).ClientRectangle.Right - 98, TextRenderer.MeasureText("A", MyFont).Height)
+                xx1 = New Rectangle(35 + 63, lineTop, ListRow(i1).ClientRectangle.Right - 98, TextRenderer.MeasureText("A", MyFont).Height)
 
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 73, huKook))
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 73, lineTop))
                 j = Color.DarkGreen
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "temsilci" & "<TEXT>" & stInfo
+                fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "temsilci" & "<TEXT>" & stInfo
 
-                huKook = huKook + TextRenderer.MeasureText("A", MyFont).Height + 2
-                leftBottom = huKook
+                lineTop = lineTop + TextRenderer.MeasureText("A", MyFont).Height + 2
+                leftBottom = lineTop
 
             End If
 
 
             'vekil
             If Not ListObject.Rows(i1 - 1).Cells("vekil").Value.ToString.Trim = "" Then
-                huKook = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
+                lineTop = IIf(leftBottom > 0 Or rightBottom > 0, IIf(leftBottom > rightBottom, leftBottom, rightBottom), 0) + 4
                 stInfo = "VEKİL"
-                xx1 = New Rectangle(35, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, huKook))
+                xx1 = New Rectangle(35, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 10, lineTop))
                 j = Color.Black
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
                 stInfo = ":"
-                xx1 = New Rectangle(35 + 57, huKook, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 67, huKook))
+                xx1 = New Rectangle(35 + 57, lineTop, ListRow(i1).ClientRectangle.Right - 35, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 67, lineTop))
                 j = Color.Black
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
                 stInfo = IIf(ModeDemo, "Gizli", ListObject.Rows(i1 - 1).Cells("vekil").Value.ToString.Trim)
 
                 ' Same four-part layout as the representative. In demo mode "Gizli" is drawn
                 ' unchanged.
-                stInfo = Split(stInfo.ToString, "<#>")(0) & " (" & Split(stInfo.ToString, "<#>")(1) & ") Adres: " & Split(stInfo.ToString, "<#>")(2) & " Tel: " & Split(stInfo.ToString, "<#>")(3)
+                stInfo = Split(stInfo, "<#>")(0) & " (" & Split(stInfo, "<#>")(1) & ") Adres: " & Split(stInfo, "<#>")(2) & " Tel: " & Split(stInfo, "<#>")(3)
 
-                xx1 = New Rectangle(35 + 63, huKook, ListRow(i1).ClientRectangle.Right - 98, TextRenderer.MeasureText("A", MyFont).Height)
-                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 73, huKook))
+                xx1 = New Rectangle(35 + 63, lineTop, ListRow(i1).ClientRectangle.Right - 98, TextRenderer.MeasureText("A", MyFont).Height)
+                y1 = ColorTranslator.FromOle(GetPixel(ConDC, 35 + 73, lineTop))
                 j = Color.DarkOrchid
                 TextRenderer.DrawText(g1, stInfo, MyFont, xx1, IIf(ForPrint, Color.Black, j), Flags)
-                thisOrdinary = thisOrdinary & IIf(thisOrdinary <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "vekil" & "<TEXT>" & stInfo
+                fieldAreas = fieldAreas & IIf(fieldAreas <> "", "#", "") & (xx1.Left + 3) & "," & xx1.Top & "," & (xx1.Left + TextRenderer.MeasureText(stInfo, MyFont).Width - 6) & "," & xx1.Bottom & ",1,0," & j.R & "-" & j.G & "-" & j.B & "," & y1.R & "-" & y1.G & "-" & y1.B & "," & "vekil" & "<TEXT>" & stInfo
 
-                huKook = huKook + TextRenderer.MeasureText("A", MyFont).Height + 2
-                leftBottom = huKook
+                lineTop = lineTop + TextRenderer.MeasureText("A", MyFont).Height + 2
+                leftBottom = lineTop
             End If
 
             ' The Tag keeps every record built above, so each field's text, box and colours can be
             ' laid out again when printing.
-            ListRow(i1).Tag = thisOrdinary
+            ListRow(i1).Tag = fieldAreas
 
             ' Both fonts were created for this paint only and are released here.
             Flags = TextFormatFlags.Default
