@@ -153,17 +153,17 @@ Public Class DosyaList
             On Error Resume Next
             Hover.Visible = False
 
-            Dim bKeepValue As Object = False
-            Dim varSelect As Object = m_SelectedRow
+            Dim MustRePost As Object = False
+            Dim PrevSelectedValue As Object = m_SelectedRow
 
-            ' Clamps the selection into 1..vNewValue; bKeepValue makes the setter raise
+            ' Clamps the selection into 1..vNewValue; MustRePost makes the setter raise
             ' SelectionChange afterwards, because the selection moved without going through
             ' SelectedRow.
             If m_SelectedRow <= 0 Then
-                bKeepValue = True
+                MustRePost = True
                 m_SelectedRow = 1
             ElseIf m_SelectedRow > vNewValue Then
-                bKeepValue = True
+                MustRePost = True
                 m_SelectedRow = vNewValue
             End If
 
@@ -235,9 +235,9 @@ Public Class DosyaList
             If m_Rows > 0 Then
                 ReDraw()
 
-                If bKeepValue = True Then
+                If MustRePost = True Then
                     ListObject.DataSource.Position = m_SelectedRow - 1
-                    RaiseEvent SelectionChange(varSelect, m_SelectedRow)
+                    RaiseEvent SelectionChange(PrevSelectedValue, m_SelectedRow)
                 End If
 
                 ' One scroll step moves one card plus its gap (99 + 2 = 101 pixels); a page step
@@ -257,14 +257,14 @@ Public Class DosyaList
             Dim iValue As Object
             ' Margin kept below a card: the horizontal scrollbar height when that bar is showing,
             ' plus 3 pixels.
-            Dim Scroll = IIf(HorizontalScroll.Visible, SystemInformation.HorizontalScrollBarHeight, 0) + 3
+            Dim lBorder = IIf(HorizontalScroll.Visible, SystemInformation.HorizontalScrollBarHeight, 0) + 3
             ' A card above the view is scrolled up by its negative Top: Value 300 with Top -50
             ' gives 250, clamped at Minimum.
             If ListRow(lRow).Top < 0 Then
                 iValue = VerticalScroll.Value + ListRow(lRow).Top
                 VerticalScroll.Value = IIf(iValue < VerticalScroll.Minimum, VerticalScroll.Minimum, iValue)
-            ElseIf ListRow(lRow).Bottom > Height - Scroll Then
-                iValue = VerticalScroll.Value + (ListRow(lRow).Top - Height) + ListRow(lRow).Height + Scroll
+            ElseIf ListRow(lRow).Bottom > Height - lBorder Then
+                iValue = VerticalScroll.Value + (ListRow(lRow).Top - Height) + ListRow(lRow).Height + lBorder
                 VerticalScroll.Value = IIf(iValue > VerticalScroll.Maximum, VerticalScroll.Maximum, iValue)
             End If
             AdjustFormScrollbars(True)
@@ -334,9 +334,9 @@ Public Class DosyaList
     Private Sub Row_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
         ' The card index found here is 1-based; the matching grid row is Row - 1.
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             With e.Graphics
                 Dim gFontN, gFont As Object
@@ -486,20 +486,20 @@ Public Class DosyaList
                 ' first two are drawn together and the third in parentheses.
                 varVal = ListObject.Rows(Row - 1).Cells("taraflar").Value.ToString()
                 If varVal.ToString().Trim() <> "" Then
-                    Dim varIDDemo As Object = ""
+                    Dim taraflarText As Object = ""
                     If InStr(1, varVal, vbCrLf) > 0 Then
                         Dim varVal1D As String() = Nothing
                         varVal1D = Split(varVal, vbCrLf)
                         For Each Part As String In varVal1D
                             ' In ModeDemo each name on a multi-line value is drawn as one letter
                             ' padded with dashes to the field's length.
-                            varIDDemo = varIDDemo & IIf(varIDDemo <> "", vbCrLf, "") & IIf(ModeDemo, (Strings.Left(Split(Part, ",")(0), 1).PadRight(Len(Split(Part, ",")(0)), "-"c) & " " & Strings.Left(Split(Part, ",")(1), 1).PadRight(Len(Split(Part, ",")(1)), "-"c)),
+                            taraflarText = taraflarText & IIf(taraflarText <> "", vbCrLf, "") & IIf(ModeDemo, (Strings.Left(Split(Part, ",")(0), 1).PadRight(Len(Split(Part, ",")(0)), "-"c) & " " & Strings.Left(Split(Part, ",")(1), 1).PadRight(Len(Split(Part, ",")(1)), "-"c)),
                                Split(Part, ",")(0) & " " & Split(Part, ",")(1)) & " (" & Split(Part, ",")(2) & ")"
                         Next
                     Else
-                        varIDDemo = varIDDemo & IIf(varIDDemo <> "", vbCrLf, "") & IIf(ModeDemo, Strings.Left(Split(varVal, ",")(0), 1).PadRight(Len(Split(varVal, ",")(0)), "-"c) & " " & Strings.Left(Split(varVal, ",")(1), 1).PadRight(Len(Split(varVal, ",")(1)), "-"c), Split(varVal, ",")(0) & " " & Split(varVal, ",")(1)) & " (" & Split(varVal, ",")(2) & ")"
+                        taraflarText = taraflarText & IIf(taraflarText <> "", vbCrLf, "") & IIf(ModeDemo, Strings.Left(Split(varVal, ",")(0), 1).PadRight(Len(Split(varVal, ",")(0)), "-"c) & " " & Strings.Left(Split(varVal, ",")(1), 1).PadRight(Len(Split(varVal, ",")(1)), "-"c), Split(varVal, ",")(0) & " " & Split(varVal, ",")(1)) & " (" & Split(varVal, ",")(2) & ")"
                     End If
-                    varVal = varIDDemo
+                    varVal = taraflarText
                     TextRenderer.DrawText(e.Graphics, varVal, gFont, New Rectangle(914, 9, 232, ListRow(Row).Height - 6), Color.Black, sFormat)
                 End If
 
@@ -522,8 +522,8 @@ Public Class DosyaList
     Private Sub Row_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             RaiseEvent RowMouseMove(e, Row)
         End If
@@ -532,8 +532,8 @@ Public Class DosyaList
     Private Sub Row_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             ' Mouse-up selects the card before RowMouseUp is raised, so handlers already see the
             ' new SelectedRow.
@@ -548,8 +548,8 @@ Public Class DosyaList
 ByVal e As System.EventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             SelectedRow = Row
             RaiseEvent RowClick(SelectedRow)
@@ -563,8 +563,8 @@ ByVal e As System.EventArgs)
 ByVal e As System.EventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             SelectedRow = Row
             RaiseEvent RowDoubleClick(SelectedRow)
@@ -577,8 +577,8 @@ ByVal e As System.EventArgs)
 ByVal e As System.EventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             ' Moving within the same card raises no further events and does no redraw.
             If m_HoverRow = Row Then Exit Sub
@@ -603,8 +603,8 @@ ByVal e As System.EventArgs)
 ByVal e As System.EventArgs)
         On Error Resume Next
         If m_Suspend Then Exit Sub
-        Dim lRow As Panel = DirectCast(sender, Panel)
-        Dim Row As Integer = Array.IndexOf(ListRow, lRow)
+        Dim Pnl As Panel = DirectCast(sender, Panel)
+        Dim Row As Integer = Array.IndexOf(ListRow, Pnl)
         If Row > 0 Then
             Hover.Visible = False
             ' RowMouseLeave gets the row that was hovered, before the hover state is reset to 0.
