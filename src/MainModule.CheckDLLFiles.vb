@@ -87,7 +87,7 @@ Partial Module MainModule
             If File.Exists(Environ("TEMP") & "\" & dFile) Then
                 Do While FileInUse(Environ("TEMP") & "\" & dFile)
                 Loop
-                If New FileInfo(Environ("TEMP") & "\" & dFile).Length > CLng(100) Then
+                If New FileInfo(Environ("TEMP") & "\" & dFile).Length > 100 Then
                     If File.Exists(dFolder & "\" & dFile) Then
                         File.Delete(dFolder & "\" & dFile)
                     End If
@@ -106,7 +106,7 @@ Partial Module MainModule
             CheckDLLIOFile = True
 
         Catch ex As Exception
-            MsgBox(dFile & vbCrLf & vbCrLf & ex.Message.ToString)
+            MsgBox(dFile & vbCrLf & vbCrLf & ex.Message)
             CheckDLLIOFile = False
         End Try
 
@@ -179,10 +179,7 @@ Partial Module MainModule
                 End If
 
 
-                Dim r_Comm = r_ZipPath
-
-
-                File.WriteAllBytes(r_Comm, r_Byte)
+                File.WriteAllBytes(r_ZipPath, r_Byte)
                 r_Byte = Nothing
 
                 r_Byte = Nothing
@@ -199,9 +196,7 @@ Partial Module MainModule
                     Exit Function
                 End If
 
-                Dim r_Comm = r_ZipPath
-
-                File.WriteAllBytes(r_Comm, r_Byte)
+                File.WriteAllBytes(r_ZipPath, r_Byte)
                 r_Byte = Nothing
 
                 r_Byte = Nothing
@@ -234,14 +229,14 @@ Partial Module MainModule
                 Using r_Zip = ZipFile.OpenRead(r_ZipPath)
                     Dim ze = r_Zip.GetEntry(IIf(rFName <> "", rFName & "/", "") & rFExt)
                     Using br = New IO.BinaryReader(ze.Open())
-                        Using png = New MemoryStream()
+                        Using entryData = New MemoryStream()
                             Const arrSz As Integer = 4096
                             Dim byteArray(arrSz) As Byte
                             Dim readCount As Integer
                             Do
                                 readCount = br.Read(byteArray, 0, byteArray.Length)
                                 If readCount > 0 Then
-                                    png.Write(byteArray, 0, readCount)
+                                    entryData.Write(byteArray, 0, readCount)
                                 End If
                             Loop While readCount <> 0
                             Err.Clear()
@@ -250,13 +245,13 @@ Partial Module MainModule
                                 File.Delete(Environ("TEMP") & "\" & dFile)
                             End If
 
-                            File.WriteAllBytes(Environ("TEMP") & "\" & dFile, png.ToArray())
+                            File.WriteAllBytes(Environ("TEMP") & "\" & dFile, entryData.ToArray())
                             Thread.Sleep(200)
 
                             If File.Exists(Environ("TEMP") & "\" & dFile) Then
                                 Do While FileInUse(Environ("TEMP") & "\" & dFile)
                                 Loop
-                                If New FileInfo(Environ("TEMP") & "\" & dFile).Length > CLng(100) Then
+                                If New FileInfo(Environ("TEMP") & "\" & dFile).Length > 100 Then
                                     If File.Exists(dFolder & "\" & dFile) Then
                                         File.Delete(dFolder & "\" & dFile)
                                     End If
@@ -282,7 +277,7 @@ Partial Module MainModule
             CheckDLLINFile = False
 
         Catch ex As Exception
-            MsgBox(dFile & vbCrLf & vbCrLf & ex.Message.ToString)
+            MsgBox(dFile & vbCrLf & vbCrLf & ex.Message)
             CheckDLLINFile = False
         End Try
 
@@ -399,13 +394,13 @@ Partial Module MainModule
     Public Function DownloadFileWithChrome(dlUrl As String, dlLocalFile As String) As Boolean
         On Error Resume Next
 
-        Dim r_DownloadPath As Object
+        Dim chromeFolder As Object
 
-        r_DownloadPath = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\chrome.exe", "Path", Nothing)
-        r_DownloadPath = r_DownloadPath.ToString.Trim
+        chromeFolder = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\chrome.exe", "Path", Nothing)
+        chromeFolder = chromeFolder.ToString.Trim
 
         DownloadPath = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "{374DE290-123F-4565-9164-39C4925E467B}", String.Empty).ToString.Trim
-        If DownloadPath.Trim = "" OrElse r_DownloadPath = "" Then
+        If DownloadPath.Trim = "" OrElse chromeFolder = "" Then
             Return (False)
         End If
 
@@ -431,7 +426,7 @@ Partial Module MainModule
         Dim bProcess As System.Diagnostics.Process
         Dim bProcessInfo As ProcessStartInfo
         bProcessInfo = New ProcessStartInfo()
-        bProcessInfo.FileName = r_DownloadPath & "\chrome.exe"
+        bProcessInfo.FileName = chromeFolder & "\chrome.exe"
         bProcessInfo.Arguments = """" & Replace(dlUrl, """", "%22") & """" +
                                  " --disable-gpu" +
                                  " --no-default-browser-check" +
@@ -522,7 +517,7 @@ Partial Module MainModule
 
         Dim xSize, wSize As Object
         Dim startInfo As System.Diagnostics.ProcessStartInfo = Nothing
-        Dim MehProc As Process = Nothing
+        Dim curlProcess As Process = Nothing
         Dim sGetURLSize As Long = 0
 
         Dim zFile As String = Path.GetFileName(URL)
@@ -544,15 +539,15 @@ Partial Module MainModule
         startInfo.CreateNoWindow = False
         startInfo.WindowStyle = ProcessWindowStyle.Hidden
 
-        MehProc.Dispose()
-        MehProc = Nothing
+        curlProcess.Dispose()
+        curlProcess = Nothing
 
-        MehProc = New Process
-        MehProc.StartInfo = startInfo
-        MehProc.Start()
-        MehProc.WaitForExit()
-        MehProc.Dispose()
-        MehProc = Nothing
+        curlProcess = New Process
+        curlProcess.StartInfo = startInfo
+        curlProcess.Start()
+        curlProcess.WaitForExit()
+        curlProcess.Dispose()
+        curlProcess = Nothing
 
         If File.Exists(AppPath & "\curl\" & zFile) Then
             Dim zURL As String = File.ReadAllText(AppPath & "\curl\" & zFile).Trim

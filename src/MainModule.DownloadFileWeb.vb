@@ -190,12 +190,10 @@ Partial Module MainModule
         Catch ex As Exception
         End Try
         Try
-            Dim username = CredentialCache.DefaultCredentials
             Err.Clear()
             ' This passes no UI, a 10-second connection timeout (1000 * 10 ms) and overwrite True.
             ' The Windows credentials go to the server, not to a proxy.
-            My.Computer.Network.DownloadFile(New System.Uri(remoteUri), destFile, username, False, 1000 * 10, True)
-            Dim sDescr = Err.Description
+            My.Computer.Network.DownloadFile(New System.Uri(remoteUri), destFile, CredentialCache.DefaultCredentials, False, 1000 * 10, True)
             If IO.File.Exists(destFile) = True Then
                 Return True
             Else
@@ -203,7 +201,6 @@ Partial Module MainModule
                 Return False
             End If
         Catch ex As Exception
-            Dim sMesaj = ex.Message.ToString
             ' Any failure removes a partly written file, so a False result never leaves a file
             ' behind.
             If IO.File.Exists(destFile) = True Then IO.File.Delete(destFile)

@@ -123,7 +123,7 @@ Partial Module MainModule
                 MainFrm.Refresh()
                 pBar.visible = True
                 ' Width is measured with a two-digit "(99)" placeholder, so the label doesn't
-                ' resize as the attempt counter grows. The minimum is 65, the same width GotoCcc
+                ' resize as the attempt counter grows. The minimum is 65, the same width Finish
                 ' restores.
                 MainFrm.StatusLabel4.Width = IIf(TextRenderer.MeasureText(dText & DownloadedFileSizeText & " (99)", MainFrm.StatusLabel4.Font).Width + 2 < 65, 65, TextRenderer.MeasureText(dText & DownloadedFileSizeText & " (99)", MainFrm.StatusLabel4.Font).Width + 2)
                 ' The attempt number is zero-padded to two digits, so 1 shows as "(01)".
@@ -154,7 +154,7 @@ Partial Module MainModule
                             ' Credentials are read only when either one is blank. Row 0 of the CSV
                             ' result is the header, so data starts at index 1. If a cancel flag is
                             ' seen, the function returns at once and skips the status-bar reset at
-                            ' GotoCcc.
+                            ' Finish.
                             If (dAdminUsername.Trim = "") Or (dAdminPassword.Trim = "") Then
                                 Dim rsElreto As Boolean = False
                                 Dim rsElretoStruct As New RESULTAREO
@@ -204,13 +204,13 @@ Partial Module MainModule
                         If isAdalet Then
                             dAdminUsername = ""
                             dAdminUsername = InputBox(URL & vbCrLf & vbCrLf & " notkasına erişim için sistem kullanıcı adınızı giriniz. Vazgeçmek için boş geçebilirsiniz.", "Kullanıcı Adı")
-                            ' A blank entry ends all attempts here. It jumps to GotoCcc and skips
+                            ' A blank entry ends all attempts here. It jumps to Finish and skips
                             ' the web request and the other fallbacks.
-                            If dAdminUsername.Trim = "" Then GoTo GotoCcc
+                            If dAdminUsername.Trim = "" Then GoTo Finish
 
                             dAdminPassword = ""
                             dAdminPassword = InputBox(URL & vbCrLf & vbCrLf & " notkasına erişim için sistem parolanızı giriniz. Vazgeçmek için boş geçebilirsiniz.", "Parola")
-                            If dAdminPassword.Trim = "" Then GoTo GotoCcc
+                            If dAdminPassword.Trim = "" Then GoTo Finish
                             bpi.Arguments = "--connect-timeout 5 -H ""User-Agent: Mozilla/5.0 (Windows NT 10.0; WOW64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0.6099.217 Safari/537.36"" --proxy ""http://10.201.61.60:80"" --proxy-user " & QuoteArgument(dAdminUsername & ":" & dAdminPassword) & " -o """ & Local & """ " & QuoteArgument(URL)
                         Else
                             Exit For
@@ -261,7 +261,7 @@ Partial Module MainModule
                     bpi = Nothing
                     pc.Dispose()
                     pc = Nothing
-                    If bCancel Then GoTo GotoCcc
+                    If bCancel Then GoTo Finish
                     ' The bar is set to full using the last length seen. If no size was known,
                     ' that length may be 0 or left over from an earlier attempt.
                     pBar.Maximum = DownloadedFileLength
@@ -275,14 +275,14 @@ Partial Module MainModule
             ' is left False here and is set at the end from File.Exists.
             If Not File.Exists(Local) Then
             Else
-                GoTo GotoCcc
+                GoTo Finish
             End If
 
         End If
 
         Dim sfs As FileStream = Nothing
         Dim CredentialsNC As ICredentials = Nothing
-        Dim FileDownloaded As Boolean = False, myAdminUsernameAdminPassword As Boolean = False
+        Dim FileDownloaded As Boolean = False, credentialsAsked As Boolean = False
         Dim HttpWebRequestX As HttpWebRequest
         Dim HttpWebResponseX As HttpWebResponse
         Dim HttpRequestCachePolicyX1 As System.Net.Cache.HttpRequestCachePolicy
@@ -302,7 +302,7 @@ Partial Module MainModule
         End If
 ' This is the retry point for the direct web request. It is re-entered after stored or entered
 ' credentials are loaded. Each pass removes any partial file and advances the counter.
-GotoBbb:
+RetryWebRequest:
         If System.IO.File.Exists(Local) Then System.IO.File.Delete(Local)
         WTry = WTry + 1
         If dShow Then
@@ -410,10 +410,10 @@ GotoBbb:
             HttpWebResponseX = Nothing
             If Not HttpWebRequestX Is Nothing Then HttpWebRequestX.Abort()
             HttpWebRequestX = Nothing
-            ' This is the only path that sets Result before GotoCcc. The final value is still
+            ' This is the only path that sets Result before Finish. The final value is still
             ' taken from File.Exists.
-            If bCancel Or bCancelDownload Then File.Delete(Local) : GoTo GotoCcc
-            If FileDownloaded And File.Exists(Local) Then Result = True : GoTo GotoCcc
+            If bCancel Or bCancelDownload Then File.Delete(Local) : GoTo Finish
+            If FileDownloaded And File.Exists(Local) Then Result = True : GoTo Finish
         End If
 
         ' Runs once, when the first request fails behind the office proxy with no credentials.
@@ -460,7 +460,7 @@ GotoBbb:
                 AdminUsername = dAdminUsername
                 AdminPassword = dAdminPassword
                 CredentialsNC = New System.Net.NetworkCredential(AdminUsername, AdminPassword)
-                GoTo GotoBbb
+                GoTo RetryWebRequest
             End If
         End If
         ' A zero-length file left by a failed request is removed, so the later checks treat it as
@@ -472,14 +472,14 @@ GotoBbb:
                 System.IO.File.Delete(Local)
             End If
         End If
-        ' myAdminUsernameAdminPassword is declared before GotoBbb and keeps its value across
+        ' credentialsAsked is declared before RetryWebRequest and keeps its value across
         ' retries, so the user is asked only once.
-        If (Not System.IO.File.Exists(Local) And Not myAdminUsernameAdminPassword) Then
-            myAdminUsernameAdminPassword = True
+        If (Not System.IO.File.Exists(Local) And Not credentialsAsked) Then
+            credentialsAsked = True
             AdminUsername = InputBox(URL & vbCrLf & vbCrLf & " notkasına erişim için sistem kullanıcı adınızı giriniz. Vazgeçmek için boş geçebilirsiniz.", "Kullanıcı Adı")
             If Not AdminUsername.Trim = "" Then
                 AdminPassword = InputBox(URL & vbCrLf & vbCrLf & " notkasına erişim için sistem parolanızı giriniz. Vazgeçmek için boş geçebilirsiniz.", "Parola")
-                If Not AdminPassword.Trim = "" Then CredentialsNC = New System.Net.NetworkCredential(AdminUsername, AdminPassword) : GoTo GotoBbb
+                If Not AdminPassword.Trim = "" Then CredentialsNC = New System.Net.NetworkCredential(AdminUsername, AdminPassword) : GoTo RetryWebRequest
             End If
         End If
         ' The remaining methods each run only while Local is still missing. The counter advances
@@ -517,7 +517,7 @@ GotoBbb:
 
 ' Common exit point: hides the bar, restores the label and reports any collected ErrDesc if the
 ' file is missing.
-GotoCcc:
+Finish:
         If dShow Then
             pBar.visible = False
             MainFrm.StatusLabel4.Width = 65

@@ -212,8 +212,7 @@ Partial Module MainModule
         Return Ret
     End Function
     Friend Function SyncDBAwaitIn(Optional ByVal JustME As Boolean = True) As String
-        Dim Ret As String = ""
-        Return Ret
+        Return ""
     End Function
 
     Friend Function GetResultFromElreto1(Optional ByVal CommandType As String = "get", Optional ByVal RunCommand As String = "", Optional ByVal ResponseType As String = "csv", Optional ByVal WithRowNumber As String = "false") As RESULTAREO

@@ -155,7 +155,7 @@ Partial Module MainModule
     Public Function CheckDLL(Optional dFolder As String = "") As Boolean
         On Error Resume Next
         If dFolder.Trim = "" Then dFolder = AppPath
-        Dim Dll_Contents As Object
+        Dim waitStart As Object
         Dim result As Boolean = False
         AllVersions = ""
         ' The AllVersions resource holds one "file=version" line per library and is read by
@@ -364,8 +364,8 @@ Partial Module MainModule
             If Diagnostics.Debugger.IsAttached And AllVersions.Trim <> "" Then
                 IO.File.Delete(AppPath & "\AllVersions.txt")
                 ' This waits until the old file is gone, or at most 5 seconds, before writing the
-                ' new one. Dll_Contents only holds the start time.
-                Dll_Contents = Now : Do : Application.DoEvents() : Loop Until Not File.Exists(AppPath & "\AllVersions.txt") Or DateDiff(DateInterval.Second, Dll_Contents, Now) >= 5
+                ' new one.
+                waitStart = Now : Do : Application.DoEvents() : Loop Until Not File.Exists(AppPath & "\AllVersions.txt") Or DateDiff(DateInterval.Second, waitStart, Now) >= 5
                 IO.File.WriteAllText(AppPath & "\AllVersions.txt", AllVersions)
             End If
         End If

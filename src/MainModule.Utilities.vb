@@ -207,7 +207,7 @@ Partial Module MainModule
         rVal = Replace(rStr, rFind, rRep, rStart, rCount, rCompareMethod)
 
         If rVal Is Nothing Or rVal Is String.Empty Then
-            retVal = "".ToString
+            retVal = ""
         Else
             retVal = rVal.ToString
         End If
