@@ -464,7 +464,7 @@ Public Class ImgFrm
   ''' FrameDimensionPage, and Flush finishes the file.
   ''' </summary>
   Public Function CreateMultipageTIF(ByVal Filename As String) As String 'Tif olarak birkaç sayfalı resim kaydediyor.
-    On Error GoTo err_Renamed
+    On Error GoTo SaveFailed
     Err.Clear()
     ' GDI+ opens the file itself, where MONO_IOMAP does not reach: the "\" separators of the
     ' program's paths are made the platform's own.
@@ -548,7 +548,7 @@ Public Class ImgFrm
     Me.Tag = oChange
     CreateMultipageTIF = ""
     Exit Function
-err_Renamed:
+SaveFailed:
     ClassModule = ""
     WriteLog(Err, ClassModule & IIf(ClassModule <> "", "(", "") & System.Reflection.MethodInfo.GetCurrentMethod().Name & IIf(ClassModule <> "", ")", ""), "")
     If FirstBmp IsNot Nothing Then FirstBmp.Dispose()
@@ -611,6 +611,6 @@ err_Renamed:
   Private Sub ToolStrip2_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStrip2.Resize
     TxtPath.Width = Me.ClientSize.Width - TxtPath.Left - 10
     BtnPath.Left = TxtPath.Left + TxtPath.Width - BtnPath.Width - 1
-    BtnPath.Top = TxtPath.Top + CInt(1)
+    BtnPath.Top = TxtPath.Top + 1
   End Sub
 End Class

@@ -439,9 +439,8 @@ Public Class ImzaFrm
             End If
         Next
         If UndoRedo > MaxUndo Then
-            ' This shifts slots 2..20 down to 1..19. The bound 19 is MaxUndo - 1 and has to follow
-            ' it if MaxUndo changes.
-            For i As Integer = 1 To 19
+            ' This shifts slots 2..MaxUndo down to 1..MaxUndo - 1.
+            For i As Integer = 1 To MaxUndo - 1
                 If Undo(i) IsNot Nothing Then
                     Undo(i).Dispose()
                     If Undo(i) IsNot Nothing Then Undo(i) = Nothing
@@ -510,11 +509,11 @@ Public Class ImzaFrm
                 iClone = Nothing
                 ' Zoom goes back to 100 before a new image is loaded.
                 Percent.Value = 100
-                Dim yenim As New OpenFileDialog With {.Filter = "Görsel dosyaları|*.bmp;*.jpg;*.jpeg;*.png;*.tif;*.tiff;*.gif", .Multiselect = False, .Title = "İmzanıza ait görsel dosyasını seçiniz.", .InitialDirectory = ImzaDirectory}
-                yenim.ShowDialog()
-                ImzaLastDirectory = IO.Path.GetDirectoryName(yenim.FileName)
+                Dim dlg As New OpenFileDialog With {.Filter = "Görsel dosyaları|*.bmp;*.jpg;*.jpeg;*.png;*.tif;*.tiff;*.gif", .Multiselect = False, .Title = "İmzanıza ait görsel dosyasını seçiniz.", .InitialDirectory = ImzaDirectory}
+                dlg.ShowDialog()
+                ImzaLastDirectory = IO.Path.GetDirectoryName(dlg.FileName)
                 BtnToolGeneral_Click(Nothing, Nothing)
-                ImzamOriginal.Image = Image.FromFile(yenim.FileName)
+                ImzamOriginal.Image = Image.FromFile(dlg.FileName)
                 ' ImzamOriginal keeps the loaded image for Reset, and iClone starts as that same
                 ' object. Every edit builds a new bitmap instead of drawing on iClone, which keeps
                 ' the original unchanged.
