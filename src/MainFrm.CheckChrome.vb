@@ -49,10 +49,10 @@ Partial Public Class MainFrm
             Dim vRenew As Boolean = False
             If File.Exists(AppPath & "\curl\curl.exe") Then
                 Dim vLen = New FileInfo(AppPath & "\curl\curl.exe").Length
-                ' On a 64-bit OS, a curl.exe smaller than 3303240 bytes is replaced together with
+                ' On a 64-bit OS, a curl.exe smaller than curl3264LengthLimit bytes is replaced together with
                 ' all its companion files. The 32-bit branch below uses the opposite test against
                 ' the same size.
-                If vLen < 3303240 Then
+                If vLen < curl3264LengthLimit Then
                     vRenew = True
                 End If
             End If
@@ -72,7 +72,7 @@ Partial Public Class MainFrm
             Dim vRenew As Boolean = False
             If File.Exists(AppPath & "\curl\curl.exe") Then
                 Dim vLen = New FileInfo(AppPath & "\curl\curl.exe").Length
-                If vLen > 3303240 Then
+                If vLen > curl3264LengthLimit Then
                     vRenew = True
                 End If
             End If

@@ -12,10 +12,10 @@ Partial Public Class MainFrm
 
     Private Sub CheckDriver()
         On Error Resume Next
-        Dim StartTimer = StopTimers()
+        Dim timerState = StopTimers()
         IsI = IsInternet("uzlastirmaci.uyap.gov.tr")
         If IsI = False Then
-            StartTimers(StartTimer)
+            StartTimers(timerState)
             Exit Sub
         End If
         Dim G, I, n, TempI As Object
@@ -246,22 +246,22 @@ Partial Public Class MainFrm
         Next
         If UygunDriver = "" Then
             For k As Integer = ChromeDriver.GetUpperBound(0) To ChromeDriver.GetLowerBound(0) Step -1
-                If Strings.Left(chVersion, 12) = Strings.Left(CStr(ChromeDriver(k)), 12) Then UygunDriver = ChromeDriver(k) : UygunLink = ChromeDriverLink(k) : Exit For
+                If Strings.Left(chVersion, 12) = Strings.Left(ChromeDriver(k), 12) Then UygunDriver = ChromeDriver(k) : UygunLink = ChromeDriverLink(k) : Exit For
             Next
         End If
         If UygunDriver = "" Then
             For k As Integer = ChromeDriver.GetUpperBound(0) To ChromeDriver.GetLowerBound(0) Step -1
-                If Strings.Left(chVersion, 8) = Strings.Left(CStr(ChromeDriver(k)), 8) Then UygunDriver = ChromeDriver(k) : UygunLink = ChromeDriverLink(k) : Exit For
+                If Strings.Left(chVersion, 8) = Strings.Left(ChromeDriver(k), 8) Then UygunDriver = ChromeDriver(k) : UygunLink = ChromeDriverLink(k) : Exit For
             Next
         End If
         If UygunDriver = "" Then
             For k As Integer = ChromeDriver.GetUpperBound(0) To ChromeDriver.GetLowerBound(0) Step -1
-                If Strings.Left(chVersion, 4) = Strings.Left(CStr(ChromeDriver(k)), 4) Then UygunDriver = ChromeDriver(k) : UygunLink = ChromeDriverLink(k) : Exit For
+                If Strings.Left(chVersion, 4) = Strings.Left(ChromeDriver(k), 4) Then UygunDriver = ChromeDriver(k) : UygunLink = ChromeDriverLink(k) : Exit For
             Next
         End If
         If UygunDriver = "" Then UygunDriver = ChromeDriver(ChromeDriver.GetUpperBound(0)) : UygunLink = ChromeDriverLink(ChromeDriver.GetUpperBound(0))
         If UygunDriver = "" Then
-            StartTimers(StartTimer)
+            StartTimers(timerState)
             Exit Sub
         End If
 
@@ -324,6 +324,6 @@ Partial Public Class MainFrm
                 System.Diagnostics.Process.Start(f_Start)
             End If
         End If
-        StartTimers(StartTimer)
+        StartTimers(timerState)
     End Sub
 End Class

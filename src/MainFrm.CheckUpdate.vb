@@ -26,7 +26,7 @@ Partial Public Class MainFrm
         Dim FVC As String = ""
         Dim FVCurrent As String = System.Diagnostics.FileVersionInfo.GetVersionInfo(My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe").FileVersion
         Dim FVCurrent1 As Object = FVCurrent
-        FVCurrent = CStr(Split(FVCurrent, ".", , CompareMethod.Binary)(0).Trim.PadLeft(4, "0"c)) & CStr(Split(FVCurrent, ".", , CompareMethod.Binary)(1).Trim.PadLeft(4, "0"c)) & CStr(Split(FVCurrent, ".", , CompareMethod.Binary)(2).Trim.PadLeft(4, "0"c)) & CStr(Split(FVCurrent, ".", , CompareMethod.Binary)(3).Trim.PadLeft(4, "0"c))
+        FVCurrent = Split(FVCurrent, ".", , CompareMethod.Binary)(0).Trim.PadLeft(4, "0"c) & Split(FVCurrent, ".", , CompareMethod.Binary)(1).Trim.PadLeft(4, "0"c) & Split(FVCurrent, ".", , CompareMethod.Binary)(2).Trim.PadLeft(4, "0"c) & Split(FVCurrent, ".", , CompareMethod.Binary)(3).Trim.PadLeft(4, "0"c)
 
         Dim ClickOnceUpdateOffice As String = ""
         Dim ClickOnceUpdatePage As String = ""
@@ -58,7 +58,7 @@ Partial Public Class MainFrm
                 If ClickOnceUpdateOffice.ToString.Trim <> "" Then
                     FVC = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(FVC, vbCrLf, ""), vbCr & vbLf, ""), vbCr, ""), vbLf, "")
                     Dim FVC1 As Object = FVC
-                    FVC = CStr(Split(FVC, ".", , CompareMethod.Binary)(0).Trim.PadLeft(4, "0"c)) & CStr(Split(FVC, ".", , CompareMethod.Binary)(1).Trim.PadLeft(4, "0"c)) & CStr(Split(FVC, ".", , CompareMethod.Binary)(2).Trim.PadLeft(4, "0"c)) & CStr(Split(FVC, ".", , CompareMethod.Binary)(3).Trim.PadLeft(4, "0"c))
+                    FVC = Split(FVC, ".", , CompareMethod.Binary)(0).Trim.PadLeft(4, "0"c) & Split(FVC, ".", , CompareMethod.Binary)(1).Trim.PadLeft(4, "0"c) & Split(FVC, ".", , CompareMethod.Binary)(2).Trim.PadLeft(4, "0"c) & Split(FVC, ".", , CompareMethod.Binary)(3).Trim.PadLeft(4, "0"c)
                     If Val(FVC) <= Val(FVCurrent) Then
                         Me.Text = "Elreto Uzlaştırmacı Uygulaması... (Sürüm: " & My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.Minor.ToString & "." & My.Application.Info.Version.Build.ToString & "." & My.Application.Info.Version.Revision.ToString & ")"
                         GoTo Final1
@@ -129,7 +129,7 @@ Devam:              On Error Resume Next
                     If bCancel = True Then GoTo Final1
                     If My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto.exe") = False Then GoTo Final1
                     Dim FVNew As Object = System.Diagnostics.FileVersionInfo.GetVersionInfo(AppPath & "\Update\Elreto.exe").FileVersion
-                    FVNew = CStr(Split(FVNew, ".", , CompareMethod.Binary)(0).Trim.PadLeft(4, "0"c)) & CStr(Split(FVNew, ".", , CompareMethod.Binary)(1).Trim.PadLeft(4, "0"c)) & CStr(Split(FVNew, ".", , CompareMethod.Binary)(2).Trim.PadLeft(4, "0"c)) & CStr(Split(FVNew, ".", , CompareMethod.Binary)(3).Trim.PadLeft(4, "0"c))
+                    FVNew = Split(FVNew, ".", , CompareMethod.Binary)(0).Trim.PadLeft(4, "0"c) & Split(FVNew, ".", , CompareMethod.Binary)(1).Trim.PadLeft(4, "0"c) & Split(FVNew, ".", , CompareMethod.Binary)(2).Trim.PadLeft(4, "0"c) & Split(FVNew, ".", , CompareMethod.Binary)(3).Trim.PadLeft(4, "0"c)
                     If Val(FVNew) <> Val(FVC) Then
                         GoTo Final1
                     End If

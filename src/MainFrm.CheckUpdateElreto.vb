@@ -90,7 +90,7 @@ Partial Public Class MainFrm
                     Me.Text = Mid(Me.Text, 1, InStr(1, Me.Text, " - Güncel sürüm kontrolü", CompareMethod.Text) - 1).Trim
                 End If
                 Me.Text = Me.Text & " - Güncel sürüm kontrolü [Güncelleniyor]..."
-                Dim timerA = CDate(Now)
+                Dim timerA = Now
                 Do
                     Application.DoEvents()
                 Loop Until bCancel = True Or My.Computer.FileSystem.FileExists(AppPath & "\Update\Elreto.exe") = True Or Math.Abs(DateDiff(DateInterval.Second, timerA, Now)) >= 45
@@ -132,7 +132,7 @@ Partial Public Class MainFrm
 
                 buZaman = ""
                 buZaman = (New SqlCommand With {.Connection = ConnectionWeb, .CommandType = CommandType.Text, .CommandText = "select CONVERT(varchar,GETDATE(),104)+' '+CONVERT(varchar,GETDATE(),108) as buzaman"}).ExecuteScalar
-                If buZaman = "" Then buZaman = CDate(Now).Day.ToString.PadLeft(2, "0") & "." & CDate(Now).Month.ToString.PadLeft(2, "0") & "." & CDate(Now).Year.ToString & " " & CDate(Now).Hour.ToString.PadLeft(2, "0") & ":" & CDate(Now).Minute.ToString.PadLeft(2, "0") & ":" & CDate(Now).Second.ToString.PadLeft(2, "0")
+                If buZaman = "" Then buZaman = Now.Day.ToString.PadLeft(2, "0") & "." & Now.Month.ToString.PadLeft(2, "0") & "." & Now.Year.ToString & " " & Now.Hour.ToString.PadLeft(2, "0") & ":" & Now.Minute.ToString.PadLeft(2, "0") & ":" & Now.Second.ToString.PadLeft(2, "0")
 
                 Err.Clear()
                 Dim cmdOlay As New SqlCommand With {.Connection = ConnectionWeb, .CommandType = CommandType.Text,

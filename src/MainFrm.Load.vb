@@ -294,7 +294,7 @@ Partial Public Class MainFrm
             If BtnPortal.Text = "Portalı Uygulamaya Ekle" Then
                 BtnPortal.Text = "Portalı Uygulamadan Ayır"
                 ' ShowWindow 1 shows the window normally before it is reparented into the panel.
-                ShowWindow(MeHWND(0), 1)
+                ShowWindow(MeHWND(0), SW_SHOWNORMAL)
                 SetParent(MeHWND(0), PanelChrome.Handle.ToInt32)
                 ' Called directly so the docked window is sized to the panel right away.
                 PanelChrome_ClientSizeChanged(Nothing, Nothing)
@@ -302,7 +302,7 @@ Partial Public Class MainFrm
                 BtnPortal.Text = "Portalı Uygulamaya Ekle"
                 SetParent(MeHWND(0), GetDesktopWindow().ToInt32)
                 ' ShowWindow 3 maximizes the window once it is back on the desktop.
-                ShowWindow(MeHWND(0), 3)
+                ShowWindow(MeHWND(0), SW_SHOWMAXIMIZED)
             End If
         End If
 
