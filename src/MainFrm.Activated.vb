@@ -367,12 +367,12 @@ uzlaştırmacıların puanları ile oluşan ortalama komisyon puanına göre oto
 
         driver = Nothing
         Dim IsCreate As Boolean = False
-        Dim Wait2 As RESULTAREO
-        Wait2 = Nothing
-        Wait2 = GetResultFromElreto("get", "select top 1 adminusername from ugeneral", "csv", False)
-        If Wait2.Status And Wait2.RowNumber > 0 Then
+        Dim adminResult As RESULTAREO
+        adminResult = Nothing
+        adminResult = GetResultFromElreto("get", "select top 1 adminusername from ugeneral", "csv", False)
+        If adminResult.Status And adminResult.RowNumber > 0 Then
             ReDim m_rdRows(-1)
-            m_rdRows = Split(Wait2.Result, vbNewLine)
+            m_rdRows = Split(adminResult.Result, vbNewLine)
             If m_rdRows.GetUpperBound(0) > 0 Then
                 IsCreate = True
                 For i As Integer = 1 To m_rdRows.GetUpperBound(0)
@@ -383,11 +383,11 @@ uzlaştırmacıların puanları ile oluşan ortalama komisyon puanına göre oto
             End If
         End If
         IsCreate = False
-        Wait2 = Nothing
-        Wait2 = GetResultFromElreto("get", "select top 1 adminpassword from ugeneral", "csv", False)
-        If Wait2.Status And Wait2.RowNumber > 0 Then
+        adminResult = Nothing
+        adminResult = GetResultFromElreto("get", "select top 1 adminpassword from ugeneral", "csv", False)
+        If adminResult.Status And adminResult.RowNumber > 0 Then
             ReDim m_rdRows(-1)
-            m_rdRows = Split(Wait2.Result, vbNewLine)
+            m_rdRows = Split(adminResult.Result, vbNewLine)
             If m_rdRows.GetUpperBound(0) > 0 Then
                 IsCreate = True
                 For i As Integer = 1 To m_rdRows.GetUpperBound(0)
@@ -409,12 +409,12 @@ uzlaştırmacıların puanları ile oluşan ortalama komisyon puanına göre oto
         StatusLabel2.ToolTipText = StatusLabel2.Text & " (" & Int(gecen.TotalMinutes).ToString.PadLeft(2, "0") & ":" & gecen.Seconds.ToString.PadLeft(2, "0") & ")"
     End Sub
 
-    Private Shared Function encode(ByVal str As String) As String
+    Private Shared Function To83IfTurkish(ByVal str As String) As String
         If InStr(1, str, "Ç") > 0 Or InStr(1, str, "ç") > 0 Or InStr(1, str, "Ğ") > 0 Or InStr(1, str, "ğ") > 0 Or InStr(1, str, "İ") > 0 _
             Or InStr(1, str, "ı") > 0 Or InStr(1, str, "Ö") > 0 Or InStr(1, str, "ö") > 0 Or InStr(1, str, "Ş") > 0 Or InStr(1, str, "ş") > 0 Or InStr(1, str, "Ü") > 0 Or InStr(1, str, "ü") > 0 Then
-            encode = To83(str)
+            To83IfTurkish = To83(str)
         Else
-            encode = str
+            To83IfTurkish = str
         End If
     End Function
 

@@ -67,14 +67,14 @@ Partial Public Class MainFrm
 
         ' Timers are stopped for the whole load and restored from the returned state at the end.
         Dim st As Object = StopTimers() : Dim gSQLText As String
-        Dim deleteCommand As New SQLite.SQLiteCommand
-        deleteCommand.Connection = Connection
-        deleteCommand.CommandType = CommandType.Text
+        Dim duplicatesQuery As New SQLite.SQLiteCommand
+        duplicatesQuery.Connection = Connection
+        duplicatesQuery.CommandType = CommandType.Text
         ' SQLite fills the non-aggregated dosyaId from an arbitrary row of each group, so one
         ' statement yields one (esasNo, dosyaId) pair per duplicated esasNo. A group of three
         ' copies still has two after one pass.
-        deleteCommand.CommandText = "SELECT esasNo, dosyaId FROM Dosya GROUP BY esasNo HAVING COUNT(esasNo) > 1 ORDER BY esasNo"
-        Dim dr = deleteCommand.ExecuteReader
+        duplicatesQuery.CommandText = "SELECT esasNo, dosyaId FROM Dosya GROUP BY esasNo HAVING COUNT(esasNo) > 1 ORDER BY esasNo"
+        Dim dr = duplicatesQuery.ExecuteReader
         If dr.HasRows Then
             gSQLText = ""
             Do While dr.Read

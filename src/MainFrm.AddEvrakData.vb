@@ -15,9 +15,9 @@ Partial Public Class MainFrm
         Label30.Text = "Evrak listesi yükleniyor..."
         Label30.Visible = True
         ' The returned object is needed to restart the same timers.
-        Dim myControl As Object = StopTimers()
+        Dim timerState As Object = StopTimers()
         OnSelectedLoadEvrak = True
-        Dim xRowsLoad, MyRow As Object
+        Dim xRowsLoad, dosyaDurumu As Object
         Dim myHTTPStr As String = ""
         txtGönderenSavcı.Visible = True
         xRowsLoad = -1
@@ -53,13 +53,13 @@ Partial Public Class MainFrm
                     Exit For
                 End If
                 If bCancelLoad = False And DosyaList.ListObject.Rows(I).Cells("tcme").Value.ToString = gTC And DosyaList.ListObject.Rows(I).Cells("dosyaId").Value.ToString = gDosyaID Then
-                    MyRow = UCase(DosyaList.ListObject.Rows(I).Cells("dosyaDurumu").Value.ToString())
+                    dosyaDurumu = UCase(DosyaList.ListObject.Rows(I).Cells("dosyaDurumu").Value.ToString())
                     ' An open case with no stored data restores the tree, timers and flags before
                     ' starting the refresh, because the method returns here.
-                    If MyRow.ToString.Trim = "AÇIK" Then
+                    If dosyaDurumu.ToString.Trim = "AÇIK" Then
                         FreezeWindow(EvrakTree.Handle, False)
                         EvrakTree.Refresh()
-                        StartTimers(myControl)
+                        StartTimers(timerState)
                         OnSelectedLoadEvrak = False
                         Label30.Text = ""
                         If IsI = True And isConnected = True Then BtnEvrakGüncelle_Click(Nothing, Nothing)
@@ -71,7 +71,7 @@ Partial Public Class MainFrm
 FinishLoad:
         FreezeWindow(EvrakTree.Handle, False)
         EvrakTree.Refresh()
-        StartTimers(myControl)
+        StartTimers(timerState)
         OnSelectedLoadEvrak = False
         Label30.Text = ""
     End Sub

@@ -207,7 +207,7 @@ Partial Public Class MainFrm
         Dim DamgaVergisi As Single = 0
         Dim row As DataGridViewRow = Nothing
 
-        Dim MailNumber = 0
+        Dim rowNumber = 0
 
         Command = New SQLiteCommand()
 
@@ -237,7 +237,7 @@ Partial Public Class MainFrm
 
             While rd.Read
 
-                MailNumber = MailNumber + 1
+                rowNumber = rowNumber + 1
 
                 ' This lets pending window messages run so the form stays responsive during a long
                 ' read, and bCancel is checked right after.
@@ -248,13 +248,13 @@ Partial Public Class MainFrm
                 ' timers restarted.
                 If bCancel = True Then GoTo 10
 
-                ' Rows are reused by position. MailNumber is the 1-based record count, so a new
+                ' Rows are reused by position. rowNumber is the 1-based record count, so a new
                 ' row is added only when the grid has fewer rows than records read so far.
-                If ReddiyatList.Rows.Count < MailNumber Then
+                If ReddiyatList.Rows.Count < rowNumber Then
                     ReddiyatList.Rows.Add(1)
                     row = ReddiyatList.Rows(ReddiyatList.Rows.Count - 1)
                 Else
-                    row = ReddiyatList.Rows(MailNumber - 1)
+                    row = ReddiyatList.Rows(rowNumber - 1)
                 End If
 
                 For Each column As DataGridViewColumn In ReddiyatList.Columns
@@ -274,7 +274,7 @@ Partial Public Class MainFrm
 
                         ' The No column shows the record's position, from 1 upward, in the query's
                         ' order of ggEvrakId read as integers, highest first.
-                        row.Cells(column.Name).Value = MailNumber
+                        row.Cells(column.Name).Value = rowNumber
 
                     End If
 
@@ -303,16 +303,16 @@ Partial Public Class MainFrm
 
         Command.Dispose()
 
-        ' The totals row goes at index MailNumber, right after the data rows. For example, if 5
+        ' The totals row goes at index rowNumber, right after the data rows. For example, if 5
         ' old data rows remain and 3 records are read, row 3 is cleared and reused for totals, and
         ' the loop below removes row 4, leaving 4 rows.
-        If ReddiyatList.Rows.Count <= MailNumber Then
+        If ReddiyatList.Rows.Count <= rowNumber Then
             ReddiyatList.Rows.Add(1)
             row = ReddiyatList.Rows(ReddiyatList.Rows.Count - 1)
         Else
             ' This row held data from the previous fill, so its cells are blanked before the
             ' totals are written.
-            row = ReddiyatList.Rows(MailNumber)
+            row = ReddiyatList.Rows(rowNumber)
             For Each cell As DataGridViewCell In row.Cells
                 cell.Value = Nothing
             Next
@@ -333,7 +333,7 @@ Partial Public Class MainFrm
         '*******TOPLAM vs. INIT...*******
 
 
-        For i = ReddiyatList.Rows.Count - 1 To MailNumber + 1 Step -1
+        For i = ReddiyatList.Rows.Count - 1 To rowNumber + 1 Step -1
 
             ' Rows past the totals row are left over from a longer earlier result. Removing them
             ' from the end keeps the lower indices stable.

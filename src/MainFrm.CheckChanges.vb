@@ -15,10 +15,10 @@ Partial Public Class MainFrm
         CheckChanges = False
 
         ' Row 0 or below, a missing or closed connection, or no changes all discard the edits by
-        ' restoring the baselines at IftFill.
-        If lRow <= 0 Then GoTo IftFill
-        If Connection Is Nothing Then GoTo IftFill
-        If Connection.State = ConnectionState.Closed Then GoTo IftFill
+        ' restoring the baselines at RestoreFields.
+        If lRow <= 0 Then GoTo RestoreFields
+        If Connection Is Nothing Then GoTo RestoreFields
+        If Connection.State = ConnectionState.Closed Then GoTo RestoreFields
 
         Dim strData = ""
         Dim prms As New List(Of SQLite.SQLiteParameter)
@@ -92,7 +92,7 @@ Partial Public Class MainFrm
         End If
 
         If strData = "" Then
-            GoTo IftFill
+            GoTo RestoreFields
         End If
 
         ' Clears any error raised while the SET list was built, so the check after the update
@@ -232,7 +232,7 @@ Partial Public Class MainFrm
             Exit Function
         End If
 
-IftFill:
+RestoreFields:
         txtSoruşturmaNo.Text = txtSoruşturmaNo.AccessibleDescription
         txtSoruşturmaBirim.Text = txtSoruşturmaBirim.AccessibleDescription
         txtMahkeme.Text = txtMahkeme.AccessibleDescription

@@ -58,7 +58,7 @@ Partial Public Class MainFrm
             GoTo QuitSub
         End If
 
-        Dim HrMs As Object = ""
+        Dim dataTypes As Object = ""
         Dim sField As Object
         Dim sRows As Object
         Dim sIndexes As Object
@@ -236,12 +236,12 @@ Partial Public Class MainFrm
                                                   IIf(row("DOMAIN_NAME") Is Nothing Or String.IsNullOrEmpty(row("DOMAIN_NAME").ToString()), "", row("DOMAIN_NAME").ToString.Trim) & ";" &
                                                   IIf(row("DESCRIPTION") Is Nothing Or String.IsNullOrEmpty(row("DESCRIPTION").ToString()), "", row("DESCRIPTION").ToString.Trim)
 
-                    Dim sFieldName As Object = IIf(row("DATA_TYPE") Is Nothing Or String.IsNullOrEmpty(row("DATA_TYPE").ToString()), "", row("DATA_TYPE").ToString.Trim)
+                    Dim dataType As Object = IIf(row("DATA_TYPE") Is Nothing Or String.IsNullOrEmpty(row("DATA_TYPE").ToString()), "", row("DATA_TYPE").ToString.Trim)
 
                     ' Newlines are placed around both strings so that only whole entries match,
                     ' e.g. "int" is not found inside "bigint".
-                    If InStr(1, vbNewLine & HrMs & vbNewLine, vbNewLine & sFieldName & vbNewLine, CompareMethod.Text) <= 0 Then
-                        HrMs += IIf(HrMs <> "", vbNewLine, "") & sFieldName
+                    If InStr(1, vbNewLine & dataTypes & vbNewLine, vbNewLine & dataType & vbNewLine, CompareMethod.Text) <= 0 Then
+                        dataTypes += IIf(dataTypes <> "", vbNewLine, "") & dataType
                     End If
 
                 Next

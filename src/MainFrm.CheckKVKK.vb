@@ -39,7 +39,7 @@ Partial Public Class MainFrm
 
             If bCancel Then Return False
 
-            Dim ResultX As Object
+            Dim waitStart As Object
             Dim ConnectionStr As String = ""
             Dim ar As IAsyncResult = Nothing
             Dim result As Boolean = False
@@ -83,13 +83,13 @@ Partial Public Class MainFrm
                     Using Cli As New TcpClient()
                         ar = Cli.BeginConnect("10.201.111.10", 1433, Nothing, Nothing)
 
-                        ResultX = Now
+                        waitStart = Now
                         ' Pumps messages while waiting so the form stays responsive, and checks
                         ' bCancel each pass so a cancel raised meanwhile ends the wait. The wait
                         ' is capped at 15 seconds; Abs keeps a backwards clock change from
                         ' stretching it.
                         Do : Application.DoEvents()
-                        Loop Until bCancel Or ar.IsCompleted Or Abs(DateDiff(DateInterval.Second, CDate(ResultX), Now)) >= 15
+                        Loop Until bCancel Or ar.IsCompleted Or Abs(DateDiff(DateInterval.Second, CDate(waitStart), Now)) >= 15
 
                         If bCancel Then GoTo ServerOffline
 
@@ -145,9 +145,9 @@ Partial Public Class MainFrm
                     Using Cli As New TcpClient()
                         ar = Cli.BeginConnect("203.0.113.10", 1433, Nothing, Nothing)
 
-                        ResultX = Now
+                        waitStart = Now
                         Do : Application.DoEvents()
-                        Loop Until bCancel Or ar.IsCompleted Or Abs(DateDiff(DateInterval.Second, CDate(ResultX), Now)) >= 15
+                        Loop Until bCancel Or ar.IsCompleted Or Abs(DateDiff(DateInterval.Second, CDate(waitStart), Now)) >= 15
 
                         If bCancel Then GoTo ServerOffline
 

@@ -330,8 +330,8 @@ Devam1:
         ' A reply counts only if it contains gorevlendirmeTarihi or birimId; anything else resets
         ' the button.
         If sourceCode = "" Or (InStr(1, sourceCode, "gorevlendirmeTarihi", CompareMethod.Text) <= 0 And InStr(1, sourceCode, "birimId", CompareMethod.Text) <= 0) Then GoTo Devam12
-        Dim returnCode() As String = JSonToCSV(sourceCode, "~").Split(vbCrLf)
-        Dim Pars() As String = returnCode(0).Split("~")
+        Dim csvRows() As String = JSonToCSV(sourceCode, "~").Split(vbCrLf)
+        Dim columnNames() As String = csvRows(0).Split("~")
         Dim tarih As Object
         Dim birimId As Object
         Dim birimadi As Object
@@ -341,17 +341,17 @@ Devam1:
         Dim gun, ay, yil, saat, dakika, saniye As Object
         Dim k As Integer
         retS = ""
-        For i = 1 To returnCode.GetUpperBound(0)
+        For i = 1 To csvRows.GetUpperBound(0)
             tarih = ""
             birimId = ""
             birimadi = ""
             dosyaId = ""
             dosyaNo = ""
-            For j As Integer = Pars.GetLowerBound(0) To Pars.GetUpperBound(0)
-                Select Case Pars(j).Trim
+            For j As Integer = columnNames.GetLowerBound(0) To columnNames.GetUpperBound(0)
+                Select Case columnNames(j).Trim
                     Case "gorevlendirmeTarihi"
                         tarihTemp = ""
-                        tarihTemp = returnCode(i).Split("~")(j).Trim
+                        tarihTemp = csvRows(i).Split("~")(j).Trim
                         ' Ten passes collapse runs of spaces so CDate can parse the date.
                         For k = 1 To 10
                             tarihTemp = ReplaceStr(tarihTemp, "  ", " ", 1, -1, CompareMethod.Text).Trim
@@ -367,13 +367,13 @@ Devam1:
                         tarihTemp = gun & "." & ay & "." & yil & " " & saat & ":" & dakika & ":" & saniye
                         tarih = tarihTemp
                     Case "birimId"
-                        birimId = returnCode(i).Split("~")(j).Trim
+                        birimId = csvRows(i).Split("~")(j).Trim
                     Case "birimAdi"
-                        birimadi = returnCode(i).Split("~")(j).Trim
+                        birimadi = csvRows(i).Split("~")(j).Trim
                     Case "dosyaId"
-                        dosyaId = returnCode(i).Split("~")(j).Trim
+                        dosyaId = csvRows(i).Split("~")(j).Trim
                     Case "dosyaNo"
-                        dosyaNo = returnCode(i).Split("~")(j).Trim
+                        dosyaNo = csvRows(i).Split("~")(j).Trim
                 End Select
             Next j
             ' Each line reads index=birimId=dosyaNo=dosyaId=birimadi=tarih, with a zero-based

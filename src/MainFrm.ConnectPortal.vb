@@ -15,7 +15,7 @@ Partial Public Class MainFrm
 
     Private Sub ConnectPortal()
         On Error Resume Next
-        Dim sonuc, bakkod, kontrol, azyaz, ResponseTxt1, eyer, msgx
+        Dim sonuc, bakkod, kontrol, tcError, ResponseTxt1, eyer, msgx
         Dim conweb As Boolean
         Dim RES3 As New RESULTAREO
 
@@ -88,9 +88,9 @@ Partial Public Class MainFrm
                 Exit Sub
             End If
 
-            azyaz = CheckTC(txtTC.Text)
+            tcError = CheckTC(txtTC.Text)
 
-            If Not azyaz = "" Or Not Len(txtTC.Text.Trim) = 11 Or (txtPass.Text.Trim = "" And Not chkManual.CheckState = CheckState.Checked) Then
+            If Not tcError = "" Or Not Len(txtTC.Text.Trim) = 11 Or (txtPass.Text.Trim = "" And Not chkManual.CheckState = CheckState.Checked) Then
                 StartTimers(enabll)
                 Exit Sub
             End If
@@ -150,9 +150,9 @@ hzli:
                 Exit Sub
             End If
 
-            azyaz = CheckTC(txtTC.Text)
+            tcError = CheckTC(txtTC.Text)
 
-            If Not azyaz = "" Or Not Len(txtTC.Text.Trim) = 11 Or (txtPass.Text.Trim = "" And Not chkManual.CheckState = CheckState.Checked) Then
+            If Not tcError = "" Or Not Len(txtTC.Text.Trim) = 11 Or (txtPass.Text.Trim = "" And Not chkManual.CheckState = CheckState.Checked) Then
                 StartTimers(enabll)
                 Exit Sub
             End If

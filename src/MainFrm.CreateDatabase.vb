@@ -35,35 +35,35 @@ Partial Public Class MainFrm
 
     End Sub
 
-    Private Sub CreateTempAccessDatabase(accdbFile As String)
+    Private Sub CreateTempSQLiteCopy(dbFile As String)
         On Error Resume Next
 
         ChDir(AppPath)
         My.Computer.FileSystem.CurrentDirectory = AppPath
-        If My.Computer.FileSystem.FileExists(accdbFile) Then System.IO.File.SetAttributes(accdbFile, System.IO.FileAttributes.Normal)
+        If My.Computer.FileSystem.FileExists(dbFile) Then System.IO.File.SetAttributes(dbFile, System.IO.FileAttributes.Normal)
         If ConnectionYedek IsNot Nothing Then
             If ConnectionYedek.State = ConnectionState.Open Then ConnectionYedek.Close()
             ConnectionYedek.Dispose()
             ConnectionYedek = Nothing
         End If
         SQLiteConnection.ClearAllPools()
-        My.Computer.FileSystem.DeleteFile(accdbFile)
+        My.Computer.FileSystem.DeleteFile(dbFile)
         If Connection IsNot Nothing Then
             If Connection.State = ConnectionState.Open Then Connection.Close()
             SQLiteConnection.ClearAllPools()
             If Connection IsNot Nothing Then Connection.Dispose()
         End If
-        My.Computer.FileSystem.CopyFile(AppPath & "\Elreto.db", accdbFile)
+        My.Computer.FileSystem.CopyFile(AppPath & "\Elreto.db", dbFile)
 
         Dim sCaller As Object
 
-        If My.Computer.FileSystem.FileExists(accdbFile) Then
+        If My.Computer.FileSystem.FileExists(dbFile) Then
             If ConnectionYedek IsNot Nothing Then
                 If ConnectionYedek.State = ConnectionState.Open Then ConnectionYedek.Close()
                 If ConnectionYedek IsNot Nothing Then ConnectionYedek.Dispose()
             End If
             ConnectionYedek = Nothing
-            ConnectionYedek = New SQLiteConnection("Data Source=" & accdbFile & ";Version=3;Pooling=True;Max Pool Size=200;")
+            ConnectionYedek = New SQLiteConnection("Data Source=" & dbFile & ";Version=3;Pooling=True;Max Pool Size=200;")
             Err.Clear()
             ConnectionYedek.Open()
             If ConnectionYedek.State <> ConnectionState.Open Then

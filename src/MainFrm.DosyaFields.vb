@@ -137,11 +137,11 @@ Partial Public Class MainFrm
 
         Dim r As Object
         Dim KayıtlıSicil As Object
-        Dim bLogined As Object
+        Dim portalResponse As Object
         Dim f As Object
         Dim x As Object
         Dim İsmi As Object
-        Dim Soyismi As Object
+        Dim portalAdSoyad As Object
         Dim i As Object
 
         i = NoLoad
@@ -165,49 +165,49 @@ Partial Public Class MainFrm
 
         KayıtlıSicil = Command.ExecuteScalar.ToString.Trim
         İsmi = ""
-        Soyismi = ""
+        portalAdSoyad = ""
 
-        bLogined = ""
-        bLogined = Chrome_Response("https://uzlastirmaci.uyap.gov.tr/getUzlastirmaciDurumveKomisyonBilgileri.ajx")
-        If bLogined.ToString = "CANCEL" Then
+        portalResponse = ""
+        portalResponse = Chrome_Response("https://uzlastirmaci.uyap.gov.tr/getUzlastirmaciDurumveKomisyonBilgileri.ajx")
+        If portalResponse.ToString = "CANCEL" Then
             Exit Sub
         End If
 
         f = 0
-        f = InStr(1, bLogined, """uzlastirmaciId"":", vbTextCompare)
+        f = InStr(1, portalResponse, """uzlastirmaciId"":", vbTextCompare)
         If f > 0 Then
             x = 0
-            x = InStr(f + """uzlastirmaciId"":".Length, bLogined, ",", vbTextCompare)
+            x = InStr(f + """uzlastirmaciId"":".Length, portalResponse, ",", vbTextCompare)
             If x > 0 Then
-                İsmi = Mid(bLogined, f + """uzlastirmaciId"":".Length, (x - f) - """uzlastirmaciId"":".Length)
+                İsmi = Mid(portalResponse, f + """uzlastirmaciId"":".Length, (x - f) - """uzlastirmaciId"":".Length)
             End If
         End If
 
         f = 0
-        f = InStr(1, bLogined, """adi"":", vbTextCompare)
+        f = InStr(1, portalResponse, """adi"":", vbTextCompare)
         If f > 0 Then
             x = 0
-            x = InStr(f + """adi"":".Length, bLogined, ",", vbTextCompare)
+            x = InStr(f + """adi"":".Length, portalResponse, ",", vbTextCompare)
             If x > 0 Then
-                Soyismi = Mid(bLogined, f + """adi"":".Length, (x - f) - """adi"":".Length)
+                portalAdSoyad = Mid(portalResponse, f + """adi"":".Length, (x - f) - """adi"":".Length)
 
                 f = 0
-                f = InStr(1, bLogined, """soyadi"":", vbTextCompare)
+                f = InStr(1, portalResponse, """soyadi"":", vbTextCompare)
                 If f > 0 Then
                     x = 0
-                    x = InStr(f + """soyadi"":".Length, bLogined, ",", vbTextCompare)
+                    x = InStr(f + """soyadi"":".Length, portalResponse, ",", vbTextCompare)
                     If x > 0 Then
-                        Soyismi = Soyismi & " " & Mid(bLogined, f + """soyadi"":".Length, (x - f) - """soyadi"":".Length)
+                        portalAdSoyad = portalAdSoyad & " " & Mid(portalResponse, f + """soyadi"":".Length, (x - f) - """soyadi"":".Length)
                     End If
                 End If
             End If
         End If
 
         İsmi = Replace(İsmi, """", "")
-        Soyismi = Replace(Soyismi, """", "")
+        portalAdSoyad = Replace(portalAdSoyad, """", "")
 
         If İsmi <> "" And KayıtlıSicil <> İsmi Then
-            If MsgBox("Portal " & Soyismi & "(" & İsmi & ")" & " kullanıcısı için zaten açılmış durumda. Kullanıcı değiştirmek istediğinizden emin misiniz?", MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
+            If MsgBox("Portal " & portalAdSoyad & "(" & İsmi & ")" & " kullanıcısı için zaten açılmış durumda. Kullanıcı değiştirmek istediğinizden emin misiniz?", MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
                 i = NoLoad
                 NoLoad = True
                 txtTC.Text = txtTC.AccessibleDescription

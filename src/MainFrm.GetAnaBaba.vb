@@ -73,7 +73,7 @@ Partial Public Class MainFrm
         Dim gEvrakText = ""
         Dim gEvrakText2 = ""
         Dim gIddianame = ""
-        Dim isRowFound = -1
+        Dim rowIndex = -1
         Dim aWasRunning = StopTimers()
 
         ' SelectedRow is 1-based, hence the "- 1" on every row lookup.
@@ -92,7 +92,7 @@ Partial Public Class MainFrm
                 End If
                 ' When CancelSelectedIndex is set, the first row is taken.
                 If (Convert.ToString(DosyaList.ListObject.Rows(x).Cells("tcme").Value) = gTC And Convert.ToString(DosyaList.ListObject.Rows(x).Cells("dosyaId").Value) = gDosyaId) Or CancelSelectedIndex = True Then
-                    isRowFound = x
+                    rowIndex = x
                     Exit For
                 End If
             Next x
@@ -112,13 +112,13 @@ Partial Public Class MainFrm
 
             gIddianame = ""
 
-            gIddianame = DosyaList.ListObject.Rows(isRowFound).Cells("iddianame").Value.ToString.Trim
+            gIddianame = DosyaList.ListObject.Rows(rowIndex).Cells("iddianame").Value.ToString.Trim
             StatusLabel2.Image = PicLoading.Image
             ' Holds the start time of the "loading" status.
             StatusLabel2.AccessibleDescription = Now
             TimerCounter.Enabled = True
             StatusLabel2.Text = "Taraf bilgileri alınıyor..."
-            ' Cached text skips the download and falls through to Solr, so it must hold the
+            ' Cached text skips the download and falls through to ParseContent, so it must hold the
             ' same <content> markup as content.xml.
             If (gIddianame <> "") Then
                 gEvrakText = gIddianame
@@ -179,14 +179,14 @@ Partial Public Class MainFrm
                     Next dFile
 
                     ' Stored as "esasNo|evrakQueryId". The part after "|" is sent as dosyaId.
-                    EvrakTree.AccessibleDescription = DosyaList.ListObject.Rows(isRowFound).Cells("esasNo").Value.ToString.Trim & "|" & DosyaList.ListObject.Rows(isRowFound).Cells("evrakQueryId").Value.ToString.Trim
+                    EvrakTree.AccessibleDescription = DosyaList.ListObject.Rows(rowIndex).Cells("esasNo").Value.ToString.Trim & "|" & DosyaList.ListObject.Rows(rowIndex).Cells("evrakQueryId").Value.ToString.Trim
 
                     Dim evrakName = ""
                     evrakName = Chrome_Download_GetEvrakID("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(gEvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)))
                     gEvrakText = ""
                     ' "/" in the case number becomes "-" to form a folder name, e.g. "12/345"
                     ' becomes "12-345".
-                    gEvrakText = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(gEvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), evrakName, MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(isRowFound).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text) & "\" & DPath, False)
+                    gEvrakText = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(gEvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), evrakName, MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(rowIndex).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text) & "\" & DPath, False)
 
                     ' "CANCEL" stops before anything is saved. "EXIT" stops only after
                     ' SaveDownloadedFiles has recorded what arrived.
@@ -202,7 +202,7 @@ Partial Public Class MainFrm
                         GoTo ExitGetAnaBaba
                     End If
 
-                    For Each ret In Directory.GetFiles(MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(isRowFound).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text), DPath & ".*", SearchOption.TopDirectoryOnly)
+                    For Each ret In Directory.GetFiles(MyDocumentsPath & "\" & ReplaceStr(DosyaList.ListObject.Rows(rowIndex).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, CompareMethod.Text), DPath & ".*", SearchOption.TopDirectoryOnly)
                         Application.DoEvents()
                         If (CancelSelectedIndex = True) Then
                             GoTo ExitGetAnaBaba
@@ -230,7 +230,7 @@ Partial Public Class MainFrm
                                 gEvrakText = IO.File.ReadAllText(IO.Path.GetTempPath & "\content.xml\content.xml")
                                 gEvrakText2 = gEvrakText
                                 ' The first .udf that holds content.xml is used.
-                                GoTo Solr
+                                GoTo ParseContent
                             End If
                         End If
                     Next ret
@@ -241,7 +241,7 @@ Partial Public Class MainFrm
             End If
 
 
-Solr:
+ParseContent:
             ' Only the text between <content> and </content> is searched, one line per
             ' element.
             Dim tbetween = Mid(gEvrakText, InStr(1, gEvrakText, "<content>") + Len("<content>"), InStr(1, gEvrakText, "</content>") - (InStr(1, gEvrakText, "<content>") + Len("<content>")))
@@ -304,7 +304,7 @@ NextK:
                 If (dok_arr.Count > 0) Then
                     ' The grid keeps the text for this session while the database column is
                     ' set empty.
-                    DosyaList.ListObject.Rows(isRowFound).Cells("iddianame").Value = gIddianame
+                    DosyaList.ListObject.Rows(rowIndex).Cells("iddianame").Value = gIddianame
                     Using gSQLCmd = New SQLiteCommand
                         gSQLCmd.Connection = Connection
                         gSQLCmd.CommandType = CommandType.Text
@@ -314,7 +314,7 @@ NextK:
                         gSQLCmd.ExecuteNonQuery()
                     End Using
                 Else
-                    DosyaList.ListObject.Rows(isRowFound).Cells("iddianame").Value = gIddianame
+                    DosyaList.ListObject.Rows(rowIndex).Cells("iddianame").Value = gIddianame
                     Using gSQLCmd = New SQLiteCommand
                         gSQLCmd.Connection = Connection
                         gSQLCmd.CommandType = CommandType.Text

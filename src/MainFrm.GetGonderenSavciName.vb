@@ -16,7 +16,7 @@ Partial Public Class MainFrm
         On Error Resume Next
         Dim AnaEvrakID As Object = ""
         Dim EvrakID As Object = ""
-        Dim gnd_savcı As Object = ""
+        Dim cachedDocText As Object = ""
         Dim gönderensavcı1 As Object = ""
         Dim doc_text As Object = ""
         Dim gelensayfa As Object = ""
@@ -68,7 +68,7 @@ Partial Public Class MainFrm
             StatusLabel2.Text = "Savcı ve Taraf bilgileri alınıyor..."
             If gelensayfa <> "" Then
                 doc_text = gelensayfa
-                gnd_savcı = doc_text
+                cachedDocText = doc_text
             Else
                 ' Downloading needs IsI and isConnected to be true.
                 If IsI = False Or isConnected = False Or CancelSelectedIndex Then GoTo cik
@@ -161,7 +161,7 @@ Partial Public Class MainFrm
                         ZipFile.ExtractToDirectory(filen, Path.GetTempPath & "\content.xml")
                         If My.Computer.FileSystem.FileExists(Path.GetTempPath & "\content.xml\content.xml") Then
                             doc_text = System.IO.File.ReadAllText(Path.GetTempPath & "\content.xml\content.xml")
-                            gnd_savcı = doc_text
+                            cachedDocText = doc_text
                             GoTo dev
                         End If
                     End If
@@ -463,7 +463,7 @@ devam:
             Loop
             ' After this, gelensayfa holds the freshly downloaded text, or is empty when the text
             ' came from the cache. This keeps cached text from being written back again.
-            gelensayfa = IIf(gelensayfa = "", gnd_savcı, "")
+            gelensayfa = IIf(gelensayfa = "", cachedDocText, "")
             If suç <> "" Then
                 Me.DosyaList.ListObject.Rows(dIndex).Cells("suç").Value = suç
                 Dim Sqlt As New SQLite.SQLiteCommand

@@ -11,11 +11,11 @@ Partial Public Class MainFrm
     ''' </summary>
     Private Sub GetSavcıName(gTC As String, gDosyaId As String, ByVal dNode As TreeNode)
         On Error Resume Next
+        Dim AnaEvrakId As Object = ""
         Dim EvrakId As Object = ""
-        Dim Evrak As Object = ""
-        Dim ToKisi As Object = ""
-        Dim FromKisi As Object = ""
-        Dim tType As Object = ""
+        Dim savciAdi As Object = ""
+        Dim suclar As Object = ""
+        Dim cachedTutanak As Object = ""
         Dim DocContent As Object = ""
         Dim catchstr As Object = ""
         Dim idx As Object = -1
@@ -55,62 +55,62 @@ Partial Public Class MainFrm
                 Application.DoEvents()
                 If bCancel Or CancelSelectedIndex Then GoTo Bitir
                 If Strings.Left(mstr.Trim, Len("Ana Evrak ID:")) = "Ana Evrak ID:" Then
-                    EvrakId = Split(mstr.Trim, ":")(1).Trim
+                    AnaEvrakId = Split(mstr.Trim, ":")(1).Trim
                 End If
                 If Strings.Left(mstr.Trim, Len("Evrak ID:")) = "Evrak ID:" Then
-                    Evrak = Split(mstr.Trim, ":")(1).Trim
+                    EvrakId = Split(mstr.Trim, ":")(1).Trim
                 End If
             Next
-            If Evrak = "" And EvrakId = "" Then
+            If EvrakId = "" And AnaEvrakId = "" Then
                 onEvrakDownload = False
                 GoTo Bitir
             End If
             Dim yolw As Object = dNode
-            ' Builds the path below root. For parent "A", node "B", EvrakId "1" and Evrak "2" the
+            ' Builds the path below root. For parent "A", node "B", AnaEvrakId "1" and EvrakId "2" the
             ' result is "A\B 1 2", with each part passed through FixPath.
-            Dim zolw As Object = FixPath(yolw.Text) & IIf(EvrakId <> "", " " & FixPath(EvrakId), "") & " " & FixPath(Evrak)
+            Dim zolw As Object = FixPath(yolw.Text) & IIf(AnaEvrakId <> "", " " & FixPath(AnaEvrakId), "") & " " & FixPath(EvrakId)
             Do
                 yolw = yolw.Parent
                 If yolw Is EvrakTree.Nodes("root") Or yolw Is Nothing Or CancelSelectedIndex Then Exit Do
                 zolw = FixPath(yolw.Text) & "\" & zolw
             Loop
-            tType = ""
+            cachedTutanak = ""
             ' A document text already stored in görevlendirmetutanağı is used instead of
             ' downloading again.
-            tType = Me.DosyaList.ListObject.Rows(idx).Cells("görevlendirmetutanağı").Value.ToString.Trim
+            cachedTutanak = Me.DosyaList.ListObject.Rows(idx).Cells("görevlendirmetutanağı").Value.ToString.Trim
             StatusLabel2.Image = PicLoading.Image
             StatusLabel2.AccessibleDescription = Now
             TimerCounter.Enabled = True
             StatusLabel2.Text = "Dosya bilgileri alınıyor..."
-            If tType <> "" Then
-                DocContent = tType
+            If cachedTutanak <> "" Then
+                DocContent = cachedTutanak
                 catchstr = DocContent
             Else
-                If IsI = False Or isConnected = False Or CancelSelectedIndex Or Evrak = "" Then GoTo Bitir
+                If IsI = False Or isConnected = False Or CancelSelectedIndex Or EvrakId = "" Then GoTo Bitir
                 ' Old downloads of this document are removed. The loop below waits up to 10
                 ' seconds for them to disappear, so an old file is not taken for the new one.
-                Kill(DownloadPath & "\" & "*" & Evrak & "*")
+                Kill(DownloadPath & "\" & "*" & EvrakId & "*")
 
                 Dim mt4 As Object = Now
                 Do
                     Application.DoEvents()
-                Loop Until bCancel Or Dir(DownloadPath & "\" & "*" & Evrak & "*", vbNormal) = "" Or CancelSelectedIndex Or Math.Abs(DateDiff(DateInterval.Second, mt4, Now)) >= 10
+                Loop Until bCancel Or Dir(DownloadPath & "\" & "*" & EvrakId & "*", vbNormal) = "" Or CancelSelectedIndex Or Math.Abs(DateDiff(DateInterval.Second, mt4, Now)) >= 10
                 If bCancel Or CancelSelectedIndex Then GoTo Bitir
 
                 onEvrakDownload = True
                 isDownloadBegin = False
-                For Each chrmDocFile As String In Directory.GetFiles(DownloadPath, "evrak_" & Evrak & ".*", SearchOption.TopDirectoryOnly)
+                For Each chrmDocFile As String In Directory.GetFiles(DownloadPath, "evrak_" & EvrakId & ".*", SearchOption.TopDirectoryOnly)
                     My.Computer.FileSystem.DeleteFile(chrmDocFile)
                 Next
 
                 ' Holds "esasNo|evrakQueryId". The part after "|" is sent as dosyaId.
                 EvrakTree.AccessibleDescription = Me.DosyaList.ListObject.Rows(idx).Cells("esasNo").Value.ToString.Trim + "|" + Me.DosyaList.ListObject.Rows(idx).Cells("evrakQueryId").Value.ToString.Trim
                 Dim mstr4 As Object = ""
-                mstr4 = Chrome_Download_GetEvrakID("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(Evrak) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)))
+                mstr4 = Chrome_Download_GetEvrakID("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(EvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)))
                 DocContent = ""
                 ' The file is saved as MyDocumentsPath\esasNo\zolw, with "/" in esasNo turned into
                 ' "-". "CANCEL" stops before the downloaded files are saved.
-                DocContent = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(Evrak) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), mstr4, MyDocumentsPath & "\" & ReplaceStr(Me.DosyaList.ListObject.Rows(idx).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, vbTextCompare) & "\" & zolw, False)
+                DocContent = Chrome_Download("https://uzlastirmaci.uyap.gov.tr/download_document_brd.uyap?evrakId=" & ToUrl(EvrakId) & "&dosyaId=" & ToUrl(Split(EvrakTree.AccessibleDescription, "|")(1)), mstr4, MyDocumentsPath & "\" & ReplaceStr(Me.DosyaList.ListObject.Rows(idx).Cells("esasNo").Value.ToString.Trim, "/", "-", 1, -1, vbTextCompare) & "\" & zolw, False)
                 If DocContent.ToString = "CANCEL" Then GoTo Bitir
 
                 Dim mstr5 = ""
@@ -160,7 +160,7 @@ IcerikAlindi:
                         ' For "<imza>AB</imza>" at position 1, qxq2 is 9 and the length is 9 - 1 -
                         ' 6 = 2, giving "AB".
                         DocContent = Mid(catchstr, qxq1 + 6, (qxq2 - qxq1 - 6))
-                        ' If "Savcı" is missing, qxq1 is 0, the loop does not run, and ToKisi
+                        ' If "Savcı" is missing, qxq1 is 0, the loop does not run, and savciAdi
                         ' stays empty.
                         qxq1 = InStr(1, DocContent, "Savcı", vbTextCompare)
                         For qxq As Object = qxq1 To 1 Step -1
@@ -174,10 +174,10 @@ IcerikAlindi:
                                     Application.DoEvents()
                                     If CancelSelectedIndex Then GoTo Bitir
                                     If InStr(1, Harfler, Mid(DocContent, qxq2, 1)) <= 0 And InStr(1, Rakamlar, Mid(DocContent, qxq2, 1)) <= 0 Then
-                                        ToKisi = UpperText(Mid(DocContent, qxq2 + 1, qxq3 - qxq2).Trim, False)
+                                        savciAdi = UpperText(Mid(DocContent, qxq2 + 1, qxq3 - qxq2).Trim, False)
                                         GoTo SavciAlindi
-                                    ElseIf ToKisi = "" And Mid(DocContent, qxq2, 3) = "&gt" Then
-                                        ToKisi = UpperText(Mid(DocContent, qxq2 + 3, qxq3 - (qxq2 + 2)).Trim, False)
+                                    ElseIf savciAdi = "" And Mid(DocContent, qxq2, 3) = "&gt" Then
+                                        savciAdi = UpperText(Mid(DocContent, qxq2 + 3, qxq3 - (qxq2 + 2)).Trim, False)
                                         GoTo SavciAlindi
                                     End If
                                 Next
@@ -187,7 +187,7 @@ IcerikAlindi:
                 End If
             End If
 SavciAlindi:
-            FromKisi = ""
+            suclar = ""
             Dim myArr2() As String = Nothing
             ' The piece before the first <SucAdi> has no closing tag. Mid then fails, the error is
             ' skipped, and bbb stays empty.
@@ -213,37 +213,37 @@ SavciAlindi:
                         bbb = Strings.Left(bbb, (qxq1 - 1)).Trim
                     End If
                     ' Both sides are wrapped in ", " and "," so only whole names match. For
-                    ' FromKisi "Hırsızlık, Tehdit", ", Tehdit," is found and Tehdit is not added
+                    ' suclar "Hırsızlık, Tehdit", ", Tehdit," is found and Tehdit is not added
                     ' again.
-                    If InStr(1, ", " & FromKisi & ",", ", " & bbb & ",", vbTextCompare) <= 0 Then FromKisi &= IIf(FromKisi <> "", ", ", "") & bbb
+                    If InStr(1, ", " & suclar & ",", ", " & bbb & ",", vbTextCompare) <= 0 Then suclar &= IIf(suclar <> "", ", ", "") & bbb
                 End If
             Next
 
-            While InStr(1, ToKisi, "  ") > 0
+            While InStr(1, savciAdi, "  ") > 0
                 Application.DoEvents()
                 If CancelSelectedIndex Then GoTo Bitir
-                ToKisi = ReplaceStr(ToKisi, "  ", " ", 1, -1, vbTextCompare)
+                savciAdi = ReplaceStr(savciAdi, "  ", " ", 1, -1, vbTextCompare)
             End While
 
             ' Nonempty only when the text was downloaded here, so a stored text is not written
             ' again.
-            tType = IIf(tType = "", catchstr, "")
+            cachedTutanak = IIf(cachedTutanak = "", catchstr, "")
             ' With a name, the stored text is cleared because it is no longer needed. Without one,
             ' the text is kept so a later call can skip the download. A name longer than 30
             ' characters is saved as empty.
-            If ToKisi <> "" Or FromKisi <> "" Or tType <> "" Then
-                If ToKisi <> "" Then
-                    Me.DosyaList.ListObject.Rows(idx).Cells("savcı").Value = IIf(Len(ToKisi) <= 30, ToKisi, "")
-                    If FromKisi <> "" Then
-                        Me.DosyaList.ListObject.Rows(idx).Cells("suç").Value = FromKisi
+            If savciAdi <> "" Or suclar <> "" Or cachedTutanak <> "" Then
+                If savciAdi <> "" Then
+                    Me.DosyaList.ListObject.Rows(idx).Cells("savcı").Value = IIf(Len(savciAdi) <= 30, savciAdi, "")
+                    If suclar <> "" Then
+                        Me.DosyaList.ListObject.Rows(idx).Cells("suç").Value = suclar
                     End If
                     Dim Command As SQLiteCommand = New SQLiteCommand()
                     Command.Connection = Connection
                     Command.CommandType = CommandType.Text
                     ' "suç=suç" keeps the existing value when no offence was found.
-                    Command.CommandText = "update Dosya set suç=" & IIf(FromKisi <> "", "@suc", "suç") & ", savcı=@savci, görevlendirmetutanağı='' where tcme=@tcme and dosyaId=@dosyaId"
-                    If FromKisi <> "" Then Command.Parameters.AddWithValue("@suc", FromKisi)
-                    Command.Parameters.AddWithValue("@savci", IIf(Len(ToKisi) <= 30, ToKisi, ""))
+                    Command.CommandText = "update Dosya set suç=" & IIf(suclar <> "", "@suc", "suç") & ", savcı=@savci, görevlendirmetutanağı='' where tcme=@tcme and dosyaId=@dosyaId"
+                    If suclar <> "" Then Command.Parameters.AddWithValue("@suc", suclar)
+                    Command.Parameters.AddWithValue("@savci", IIf(Len(savciAdi) <= 30, savciAdi, ""))
                     Command.Parameters.AddWithValue("@tcme", gTC)
                     Command.Parameters.AddWithValue("@dosyaId", gDosyaId)
                     Command.ExecuteNonQuery()
@@ -254,7 +254,7 @@ SavciAlindi:
                     Command.CommandType = CommandType.Text
                     Command.CommandText = "insert into Savcılar (tcme,savcı) values (@tcme,@savci)"
                     Command.Parameters.AddWithValue("@tcme", gTC)
-                    Command.Parameters.AddWithValue("@savci", IIf(Len(ToKisi) <= 30, ToKisi, ""))
+                    Command.Parameters.AddWithValue("@savci", IIf(Len(savciAdi) <= 30, savciAdi, ""))
                     Command.ExecuteNonQuery()
                     Command.Dispose()
 
@@ -287,40 +287,40 @@ SavciAlindi:
                     ' filled only if the same case is still selected.
                     If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And
                         Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
-                        If ToKisi <> "" Then
-                            Me.txtSavcı.Text = IIf(Len(ToKisi) <= 30, ToKisi, "")
+                        If savciAdi <> "" Then
+                            Me.txtSavcı.Text = IIf(Len(savciAdi) <= 30, savciAdi, "")
                             Me.txtSavcı.AccessibleDescription = Me.txtSavcı.Text
                         End If
-                        If FromKisi <> "" Then
-                            Me.txtSuç.Text = FromKisi
+                        If suclar <> "" Then
+                            Me.txtSuç.Text = suclar
                             Me.txtSuç.AccessibleDescription = Me.txtSuç.Text
                         End If
                     End If
                 Else
-                    If ToKisi <> "" Then
-                        Me.DosyaList.ListObject.Rows(idx).Cells("savcı").Value = IIf(Len(ToKisi) <= 30, ToKisi, "")
+                    If savciAdi <> "" Then
+                        Me.DosyaList.ListObject.Rows(idx).Cells("savcı").Value = IIf(Len(savciAdi) <= 30, savciAdi, "")
                     End If
-                    If FromKisi <> "" Then
-                        Me.DosyaList.ListObject.Rows(idx).Cells("suç").Value = FromKisi
+                    If suclar <> "" Then
+                        Me.DosyaList.ListObject.Rows(idx).Cells("suç").Value = suclar
                     End If
                     Dim Command As SQLiteCommand = New SQLiteCommand()
                     Command.Connection = Connection
                     Command.CommandType = CommandType.Text
-                    Command.CommandText = "update Dosya set suç=" & IIf(FromKisi <> "", "@suc", "suç") & ", görevlendirmetutanağı=" & IIf(tType <> "", "@tutanak", "görevlendirmetutanağı") & " where tcme=@tcme and dosyaId=@dosyaId"
-                    If FromKisi <> "" Then Command.Parameters.AddWithValue("@suc", FromKisi)
-                    If tType <> "" Then Command.Parameters.AddWithValue("@tutanak", tType)
+                    Command.CommandText = "update Dosya set suç=" & IIf(suclar <> "", "@suc", "suç") & ", görevlendirmetutanağı=" & IIf(cachedTutanak <> "", "@tutanak", "görevlendirmetutanağı") & " where tcme=@tcme and dosyaId=@dosyaId"
+                    If suclar <> "" Then Command.Parameters.AddWithValue("@suc", suclar)
+                    If cachedTutanak <> "" Then Command.Parameters.AddWithValue("@tutanak", cachedTutanak)
                     Command.Parameters.AddWithValue("@tcme", gTC)
                     Command.Parameters.AddWithValue("@dosyaId", gDosyaId)
                     Command.ExecuteNonQuery()
                     Command.Dispose()
                     If Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("tcme").Value) = gTC And
                         Convert.ToString(Me.DosyaList.ListObject.Rows(Me.DosyaList.SelectedRow - 1).Cells("dosyaId").Value) = gDosyaId Then
-                        If ToKisi <> "" Then
-                            Me.txtSavcı.Text = IIf(Len(ToKisi) <= 30, ToKisi, "")
+                        If savciAdi <> "" Then
+                            Me.txtSavcı.Text = IIf(Len(savciAdi) <= 30, savciAdi, "")
                             Me.txtSavcı.AccessibleDescription = Me.txtSavcı.Text
                         End If
-                        If FromKisi <> "" Then
-                            Me.txtSuç.Text = FromKisi
+                        If suclar <> "" Then
+                            Me.txtSuç.Text = suclar
                             Me.txtSuç.AccessibleDescription = Me.txtSuç.Text
                         End If
                     End If

@@ -12,7 +12,7 @@ Partial Public Class MainFrm
     Private Sub GüncelleDurum(gTC As String, Optional gListing As Boolean = True)
         On Error Resume Next
 
-        Dim i, j, k, l, o, s, x, z, az, bz, durum, puanguncelleme, sonuc, gDurum, gTarih, gPuan, uzlastirmaciSayisi, puanTarihi, gLog As Object
+        Dim i, j, k, l, o, s, x, gunText, ayText, yilText, saatText, dakikaText, saniyeText, gDurum, gTarih, gPuan, uzlastirmaciSayisi, puanTarihi, gLog As Object
 
         Dim Islem As Boolean = False
 
@@ -85,13 +85,13 @@ Partial Public Class MainFrm
             Next
             ' The date is rebuilt as dd.MM.yyyy HH:mm:ss with zero padding, for example day 5
             ' becomes "05".
-            z = IIf(DateAndTime.Day(CDate(x)) < 10, "0", "") & DateAndTime.Day(CDate(x)).ToString
-            az = IIf(Month(CDate(x)) < 10, "0", "") & Month(CDate(x)).ToString
-            bz = Year(CDate(x)).ToString
-            durum = IIf(Hour(CDate(x)) < 10, "0", "") & Hour(CDate(x)).ToString
-            puanguncelleme = IIf(Minute(CDate(x)) < 10, "0", "") & Minute(CDate(x)).ToString
-            sonuc = IIf(Second(CDate(x)) < 10, "0", "") & Second(CDate(x)).ToString
-            x = z & "." & az & "." & bz & " " & durum & ":" & puanguncelleme & ":" & sonuc
+            gunText = IIf(DateAndTime.Day(CDate(x)) < 10, "0", "") & DateAndTime.Day(CDate(x)).ToString
+            ayText = IIf(Month(CDate(x)) < 10, "0", "") & Month(CDate(x)).ToString
+            yilText = Year(CDate(x)).ToString
+            saatText = IIf(Hour(CDate(x)) < 10, "0", "") & Hour(CDate(x)).ToString
+            dakikaText = IIf(Minute(CDate(x)) < 10, "0", "") & Minute(CDate(x)).ToString
+            saniyeText = IIf(Second(CDate(x)) < 10, "0", "") & Second(CDate(x)).ToString
+            x = gunText & "." & ayText & "." & yilText & " " & saatText & ":" & dakikaText & ":" & saniyeText
         End If
 
         gPuan = ""
@@ -188,14 +188,14 @@ Partial Public Class MainFrm
             For n As Integer = 1 To 10
                 puanTarihi = ReplaceStr(puanTarihi, "  ", " ", 1, -1, CompareMethod.Text).Trim
             Next
-            z = IIf(DateAndTime.Day(CDate(puanTarihi)) < 10, "0", "") & DateAndTime.Day(CDate(puanTarihi)).ToString
-            az = IIf(Month(CDate(puanTarihi)) < 10, "0", "") & Month(CDate(puanTarihi)).ToString
-            bz = Year(CDate(puanTarihi)).ToString
-            durum = IIf(Hour(CDate(puanTarihi)) < 10, "0", "") & Hour(CDate(puanTarihi)).ToString
-            puanguncelleme = IIf(Minute(CDate(puanTarihi)) < 10, "0", "") & Minute(CDate(puanTarihi)).ToString
-            sonuc = IIf(Second(CDate(puanTarihi)) < 10, "0", "") & Second(CDate(puanTarihi)).ToString
+            gunText = IIf(DateAndTime.Day(CDate(puanTarihi)) < 10, "0", "") & DateAndTime.Day(CDate(puanTarihi)).ToString
+            ayText = IIf(Month(CDate(puanTarihi)) < 10, "0", "") & Month(CDate(puanTarihi)).ToString
+            yilText = Year(CDate(puanTarihi)).ToString
+            saatText = IIf(Hour(CDate(puanTarihi)) < 10, "0", "") & Hour(CDate(puanTarihi)).ToString
+            dakikaText = IIf(Minute(CDate(puanTarihi)) < 10, "0", "") & Minute(CDate(puanTarihi)).ToString
+            saniyeText = IIf(Second(CDate(puanTarihi)) < 10, "0", "") & Second(CDate(puanTarihi)).ToString
             ' Only the date part is kept for the score date.
-            puanTarihi = z & "." & az & "." & bz
+            puanTarihi = gunText & "." & ayText & "." & yilText
             gPuan = gPuan & IIf(gPuan <> "", "=", "") & puanTarihi
         End If
 
@@ -213,13 +213,13 @@ Partial Public Class MainFrm
         For n As Integer = 1 To 10
             gTarih = ReplaceStr(gTarih, "  ", " ", 1, -1, CompareMethod.Text).Trim
         Next
-        z = IIf(DateAndTime.Day(CDate(gTarih)) < 10, "0", "") & DateAndTime.Day(CDate(gTarih)).ToString
-        az = IIf(Month(CDate(gTarih)) < 10, "0", "") & Month(CDate(gTarih)).ToString
-        bz = Year(CDate(gTarih)).ToString
-        durum = IIf(Hour(CDate(gTarih)) < 10, "0", "") & Hour(CDate(gTarih)).ToString
-        puanguncelleme = IIf(Minute(CDate(gTarih)) < 10, "0", "") & Minute(CDate(gTarih)).ToString
-        sonuc = IIf(Second(CDate(gTarih)) < 10, "0", "") & Second(CDate(gTarih)).ToString
-        gTarih = z & "." & az & "." & bz & " " & durum & ":" & puanguncelleme & ":" & sonuc
+        gunText = IIf(DateAndTime.Day(CDate(gTarih)) < 10, "0", "") & DateAndTime.Day(CDate(gTarih)).ToString
+        ayText = IIf(Month(CDate(gTarih)) < 10, "0", "") & Month(CDate(gTarih)).ToString
+        yilText = Year(CDate(gTarih)).ToString
+        saatText = IIf(Hour(CDate(gTarih)) < 10, "0", "") & Hour(CDate(gTarih)).ToString
+        dakikaText = IIf(Minute(CDate(gTarih)) < 10, "0", "") & Minute(CDate(gTarih)).ToString
+        saniyeText = IIf(Second(CDate(gTarih)) < 10, "0", "") & Second(CDate(gTarih)).ToString
+        gTarih = gunText & "." & ayText & "." & yilText & " " & saatText & ":" & dakikaText & ":" & saniyeText
 
         If cmbDurum.SelectedIndex = 1 AndAlso Not x.ToString.Trim = "" Then
             ' 4320 hours is 180 days, the six-month passive limit named in the tooltip. For

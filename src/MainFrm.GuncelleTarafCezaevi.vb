@@ -16,7 +16,7 @@ Partial Public Class MainFrm
         OnProcess = True
         ' Timers stay stopped while the record is refreshed and are restarted at the end with the
         ' state returned here.
-        Dim StayChecked = StopTimers()
+        Dim timerState = StopTimers()
         bCancelLoad = False
         btnGüncelle.Text = "İptal"
         Dim RowIndex = -1
@@ -63,7 +63,7 @@ Partial Public Class MainFrm
         ResponseTxt = ReplaceStr(ResponseTxt, Chr(34), "", 1, -1, CompareMethod.Text)
 
         Dim cezaevi = "" 'cezaevi:
-        Dim DIGeneralResult = DeğerBulCezaevi(ResponseTxt, "cezaevi:", "")
+        cezaevi = DeğerBulCezaevi(ResponseTxt, "cezaevi:", "")
 
         Dim girisTarihiStr = "" 'girisTarihiStr:
         girisTarihiStr = DeğerBulCezaevi(ResponseTxt, "girisTarihiStr:", "")
@@ -75,21 +75,21 @@ Partial Public Class MainFrm
             girisTarihiStr = ReplaceStr(girisTarihiStr, "  ", " ", 1, -1, CompareMethod.Text).Trim
 
         Next
-        Dim tarYil As String = CDate(girisTarihiStr).Day.ToString.PadLeft(2, "0")
+        Dim tarGun As String = CDate(girisTarihiStr).Day.ToString.PadLeft(2, "0")
         Dim tarAy As String = CDate(girisTarihiStr).Month.ToString.PadLeft(2, "0")
-        Dim tarGun As String = CDate(girisTarihiStr).Year.ToString
+        Dim tarYil As String = CDate(girisTarihiStr).Year.ToString
         Dim tarSaat As String = CDate(girisTarihiStr).Hour.ToString.PadLeft(2, "0")
         Dim tarDakika As String = CDate(girisTarihiStr).Minute.ToString.PadLeft(2, "0")
         Dim tarSaniye As String = CDate(girisTarihiStr).Second.ToString.PadLeft(2, "0")
         Dim girisTarihi As String = ""
         ' Day 5 and month 3 give "05.03." followed by the four-digit year.
-        girisTarihi = tarYil & "." & tarAy & "." & tarGun
+        girisTarihi = tarGun & "." & tarAy & "." & tarYil
         Dim TumVeri = ""
 
         Dim kisiDurum = DeğerBulCezaevi(ResponseTxt, "kisiDurum:", "")
 
         ' If kisiDurum is empty, TumVeri stays empty and the update below clears the prison field.
-        If Not kisiDurum = "" Then TumVeri = DIGeneralResult & "<#>" & girisTarihi & "<#>" & kisiDurum
+        If Not kisiDurum = "" Then TumVeri = cezaevi & "<#>" & girisTarihi & "<#>" & kisiDurum
 
 
 
@@ -125,7 +125,7 @@ Bitis:
         End If
 
         OnProcess = False
-        StartTimers(StayChecked)
+        StartTimers(timerState)
     End Sub
 
 End Class

@@ -177,7 +177,7 @@ Hangi uygulamayı kullanmak istersiniz?", "Elreto Uzlaştırmacı Uygulaması", 
         ElseIf lMethod = 1 Then
             ' Taken before the template is written, so a failed rewrite deletes the file only if
             ' this call created it.
-            Dim BaştanBor As Boolean = Not File.Exists(belgeAdiDocx)
+            Dim isNew As Boolean = Not File.Exists(belgeAdiDocx)
             'Gösterilecek
             Dim returnData As Byte() = ResourceSet.GetObject("sure")
             If returnData Is Nothing Then GoTo EndSub
@@ -247,7 +247,7 @@ Hangi uygulamayı kullanmak istersiniz?", "Elreto Uzlaştırmacı Uygulaması", 
             Else
                 ' Runs only if the zip rewrite raised an error, which On Error Resume Next left in
                 ' Err.
-                If BaştanBor = True Then My.Computer.FileSystem.DeleteFile(belgeAdiDocx)
+                If isNew = True Then My.Computer.FileSystem.DeleteFile(belgeAdiDocx)
                 MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
                 GoTo EndSub
             End If

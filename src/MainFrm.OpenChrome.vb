@@ -17,7 +17,7 @@ Partial Public Class MainFrm
     Public Function OpenChrome(Optional ByVal OnlyCheck As Boolean = False) As Boolean
         On Error Resume Next
         Dim DriverChecked As Boolean = False
-        Dim ET As String = ""
+        Dim browserVersionText As String = ""
         Dim DriverVersion As String = ""
         Dim BrowserVersion As String = ""
         Dim ErrPlace As Object
@@ -111,9 +111,8 @@ Partial Public Class MainFrm
 
                 ' The random number makes the window title unique. For example, 42 is padded to
                 ' "00042", giving the title "...GUID 00042".
-                Dim runRandom As Integer = GetRandom(1, 32000)
                 Dim theRan As String
-                theRan = runRandom.ToString.PadLeft(5, "0").Trim
+                theRan = GetRandom(1, 32000).ToString.PadLeft(5, "0").Trim
                 If theRan = "" Then theRan = "32000"
                 Guids(0) = "Elreto Uzlaştırmacı Uygulaması GUID " & theRan
 
@@ -186,11 +185,11 @@ Partial Public Class MainFrm
                 ' The window starts off-screen and becomes visible only after it is reparented or
                 ' moved.
                 cOptions(0).AddArgument("--window-position=32000,0")
-                cOptions(0).AddArgument("--app=" & encode(AppPath & "\Elreto1.html"))
+                cOptions(0).AddArgument("--app=" & To83IfTurkish(AppPath & "\Elreto1.html"))
                 ChromeIsApp = True
 
                 BrowserVersion = Diagnostics.FileVersionInfo.GetVersionInfo(ChromePath & "\chrome.exe").FileVersion.Trim
-                ET = BrowserVersion.Trim
+                browserVersionText = BrowserVersion.Trim
                 ' The version key pads major and minor to four digits each. For example,
                 ' "120.0.6099.109" becomes "01200000", which is compared with ChromeDriverVersion
                 ' using Val.
@@ -302,7 +301,7 @@ Partial Public Class MainFrm
                     My.Computer.FileSystem.DeleteFile(AppPath & "\Elreto1.html")
 
                     If OnlyCheck = False Then
-                        ShowWindow(MeHWND(0), 1)
+                        ShowWindow(MeHWND(0), SW_SHOWNORMAL)
 
                         ' Embeds the browser window in PanelChrome, and the call below sizes it to
                         ' the panel.
@@ -310,7 +309,7 @@ Partial Public Class MainFrm
 
                         PanelChrome_ClientSizeChanged(Nothing, Nothing)
                     Else
-                        ShowWindow(MeHWND(0), 1)
+                        ShowWindow(MeHWND(0), SW_SHOWNORMAL)
 
                         ' Centres a 700x700 window, matching the --window-size argument.
                         MoveWindow(MeHWND(0), Screen.PrimaryScreen.WorkingArea.Width / 2 - 350, Screen.PrimaryScreen.WorkingArea.Height / 2 - 350, 700, 700, 1)
@@ -357,8 +356,7 @@ Partial Public Class MainFrm
 
 L1:
             ' Err is copied before the cleanup calls that follow can change it.
-            Dim A1 As String = Err.Description
-            Dim A2 As Integer = Err.Number
+            Dim errDescription As String = Err.Description
 
             Dim tmpFName1 As String = Path.GetFileNameWithoutExtension(ChromeDriverExe)
             For Each p1 In Diagnostics.Process.GetProcessesByName(tmpFName1)
@@ -379,7 +377,7 @@ L1:
             ' True result from DownloadChromeDriverTest also restarts the loop. Otherwise the user
             ' is told to update only when the browser key is lower than the driver key, for
             ' example 01190000 < 01200000, and the loop ends.
-            If InStr(1, A1, "This version of ChromeDriver only supports Chrome version", CompareMethod.Text) > 0 Then
+            If InStr(1, errDescription, "This version of ChromeDriver only supports Chrome version", CompareMethod.Text) > 0 Then
                 If i < 2 And DriverChecked = False Then
                     i = i + 1
                     CheckDriver()
@@ -387,7 +385,7 @@ L1:
                     If DownloadChromeDriverTest() Then
                     Else
                         If Val(BrowserVersion) < Val(ChromeDriverVersion) Then
-                            MsgBox("Chrome Web Tarayıcınızın sürümü (" & ET & ")" & vbCrLf &
+                            MsgBox("Chrome Web Tarayıcınızın sürümü (" & browserVersionText & ")" & vbCrLf &
                                    "Ancak Chrome eklentisinin sürümü (" & DriverVersion & ") daha yeni." & vbCrLf & vbCrLf &
                                    "Chrome eklentisinin çalışabilmesi için Chrome Web Tarayıcınızın güncellenmesi gerekiyor.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
                         End If

@@ -22,7 +22,7 @@ Partial Public Class MainFrm
         Dim g As Graphics = e.Graphics
         ' Mono's printer graphics (libgdiplus) have an empty VisibleClipBounds: the page stands for it.
         Dim clip As RectangleF = g.VisibleClipBounds : If clip.IsEmpty Then clip = e.PageBounds
-        Dim cTarih As String = ""
+        Dim lineText As String = ""
         ' The state returned here is handed back to StartTimers at the end of the method, so
         ' timers are only resumed as they were before printing.
         Dim tmr_state = StopTimers()
@@ -65,15 +65,15 @@ Partial Public Class MainFrm
 
         ' Separators are stripped only to compare against the empty-date sentinel, e.g.
         ' "31/12/3000 23:59:59" becomes "31123000235959".
-        cTarih = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("gorevlendirmeTarihi").Value.ToString, "/", ".", 1, -1, CompareMethod.Text), ".", "", 1, -1, CompareMethod.Text), ":", "", 1, -1, CompareMethod.Text), " ", "", 1, -1, CompareMethod.Text).Trim
+        lineText = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("gorevlendirmeTarihi").Value.ToString, "/", ".", 1, -1, CompareMethod.Text), ".", "", 1, -1, CompareMethod.Text), ":", "", 1, -1, CompareMethod.Text), " ", "", 1, -1, CompareMethod.Text).Trim
         ' A sentinel date prints as empty. Otherwise the original text is kept with "/" turned
         ' into ".".
-        cTarih = IIf(cTarih = "" Or cTarih = "31123000" Or cTarih = "31123000235959", "", ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("gorevlendirmeTarihi").Value.ToString, "/", ".", 1, -1, CompareMethod.Text))
+        lineText = IIf(lineText = "" Or lineText = "31123000" Or lineText = "31123000235959", "", ReplaceStr(DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("gorevlendirmeTarihi").Value.ToString, "/", ".", 1, -1, CompareMethod.Text))
 
         y += LNheight
         g.DrawString("GÖREVLENDİRME", fnt, brsh, x, y)
         ' The check uses the raw cell, so a sentinel date still prints ": " with nothing after it.
-        If DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("gorevlendirmeTarihi").Value.ToString.Trim <> "" Then g.DrawString(": " & cTarih, fnt_bold, brsh, x + TextRenderer.MeasureText("UZLAŞTIRMA SAVCISI", fnt).Width + 10, y)
+        If DosyaList.ListObject.Rows(DosyaList.SelectedRow - 1).Cells("gorevlendirmeTarihi").Value.ToString.Trim <> "" Then g.DrawString(": " & lineText, fnt_bold, brsh, x + TextRenderer.MeasureText("UZLAŞTIRMA SAVCISI", fnt).Width + 10, y)
         y += LNheight
 
         g.DrawString("SUÇ", fnt, brsh, x, y)
@@ -104,16 +104,16 @@ Partial Public Class MainFrm
                 y += LNheight
                 g.DrawString("VASİ : ", fnt_bold, brsh, x, y)
 
-                cTarih = TarafList.ListObject.Rows(a).Cells("vasi").Value.ToString.Trim
+                lineText = TarafList.ListObject.Rows(a).Cells("vasi").Value.ToString.Trim
                 ' The guardian field must split on "<#>" into at least 9 parts, or indexing
                 ' throws. Parts 0 and 1 are not shown.
-                cTarih = Split(cTarih, "<#>")(4) & " (" & Split(cTarih, "<#>")(5) & "), MAHKEME: " & Split(cTarih, "<#>")(2) & " " & Split(cTarih, "<#>")(3) & " Esas, KARAR NO/TARİH: " & Split(cTarih, "<#>")(6) & " / " & Split(cTarih, "<#>")(7) & ", VESAYET TARİHİ: " & Split(cTarih, "<#>")(8)
+                lineText = Split(lineText, "<#>")(4) & " (" & Split(lineText, "<#>")(5) & "), MAHKEME: " & Split(lineText, "<#>")(2) & " " & Split(lineText, "<#>")(3) & " Esas, KARAR NO/TARİH: " & Split(lineText, "<#>")(6) & " / " & Split(lineText, "<#>")(7) & ", VESAYET TARİHİ: " & Split(lineText, "<#>")(8)
 
-                g.DrawString(cTarih, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("VASİ : ", fnt).Width, y, clip.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100, LNheight * 10))
+                g.DrawString(lineText, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("VASİ : ", fnt).Width, y, clip.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100, LNheight * 10))
 
                 ' Estimated wrapped line count is floor(text width / box width) + 1; 1500 px of
                 ' text in a 600 px box gives 3 lines.
-                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(cTarih, fnt).Width / Int(clip.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100)) + 1
+                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(lineText, fnt).Width / Int(clip.Width - TextRenderer.MeasureText("VASİ : ", fnt).Width - 100)) + 1
                 y += LNheight * cnt_adresSatir + 5
             End If
 
@@ -121,13 +121,13 @@ Partial Public Class MainFrm
                 y += LNheight
                 g.DrawString("CEZAEVİ : ", fnt_bold, brsh, x, y)
 
-                cTarih = TarafList.ListObject.Rows(a).Cells("cezaevi").Value.ToString.Trim
+                lineText = TarafList.ListObject.Rows(a).Cells("cezaevi").Value.ToString.Trim
                 ' The prison field needs at least 3 "<#>" parts: name, entry and status.
-                cTarih = Split(cTarih, "<#>")(0) & ", GİRİŞ : " & Split(cTarih, "<#>")(1) & ", DURUMU : " & Split(cTarih, "<#>")(2)
+                lineText = Split(lineText, "<#>")(0) & ", GİRİŞ : " & Split(lineText, "<#>")(1) & ", DURUMU : " & Split(lineText, "<#>")(2)
 
-                g.DrawString(cTarih, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width, y, clip.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100, LNheight * 10))
+                g.DrawString(lineText, fnt, brsh, New RectangleF(x + TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width, y, clip.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100, LNheight * 10))
 
-                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(cTarih, fnt).Width / Int(clip.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100)) + 1
+                Dim cnt_adresSatir As Single = Int(TextRenderer.MeasureText(lineText, fnt).Width / Int(clip.Width - TextRenderer.MeasureText("CEZAEVİ : ", fnt).Width - 100)) + 1
                 y += LNheight * cnt_adresSatir + 5
             End If
 
@@ -136,7 +136,7 @@ Partial Public Class MainFrm
 
             ' Right edge of the widest phone line. The header is not counted, so with no phones
             ' the address column starts at 10.
-            Dim _myeski As Integer = 0
+            Dim phoneColumnRight As Integer = 0
 
             Dim mysize1 As Integer = mySize
 
@@ -151,7 +151,7 @@ Partial Public Class MainFrm
             ' below.
             ph = Split(IIf(telefonYeni <> "", telefonYeni & "<~>", "") & eskitelefonYeni.ToString, "<~>")
 
-            Dim opa As String = ""
+            Dim phoneNote As String = ""
             Dim phone As String = ""
             For b As Object = ph.getlowerbound(0) To ph.getupperbound(0)
 
@@ -160,37 +160,37 @@ Partial Public Class MainFrm
                     ' the label.
                     ph(b) = ReplaceStr(ReplaceStr(ph(b).ToString, " [Dosyada]", " (D)", 1, -1, CompareMethod.Text), " [Eklenen]", " (E)", 1, -1, CompareMethod.Text)
                     If InStr(1, ph(b), "[") > 0 Then
-                        opa = ReplaceStr(ReplaceStr(Split(ph(b), "[")(1), "]", "", 1, -1, CompareMethod.Text), "[", "", 1, -1, CompareMethod.Text).Trim
+                        phoneNote = ReplaceStr(ReplaceStr(Split(ph(b), "[")(1), "]", "", 1, -1, CompareMethod.Text), "[", "", 1, -1, CompareMethod.Text).Trim
                         phone = Split(ph(b), "[")(0).ToString.Trim
                     Else
-                        opa = ""
+                        phoneNote = ""
                         phone = ph(b).ToString.Trim
                     End If
 
-                    cTarih = ""
+                    lineText = ""
                     ' Only the digits 0–9 are kept.
                     For c As Integer = 1 To Len(phone.ToString)
                         If Mid(phone, c, 1) = "0" Or Mid(phone, c, 1) = "1" Or Mid(phone, c, 1) = "2" Or Mid(phone, c, 1) = "3" Or Mid(phone, c, 1) = "4" Or Mid(phone, c, 1) = "5" Or Mid(phone, c, 1) = "6" Or Mid(phone, c, 1) = "7" Or Mid(phone, c, 1) = "8" Or Mid(phone, c, 1) = "9" Then
-                            cTarih = cTarih & Mid(phone, c, 1)
+                            lineText = lineText & Mid(phone, c, 1)
                         End If
                     Next
 
                     ' 7 digits give "555 1234", and 8–10 digits give 3-3-4 groups. More than 10
                     ' digits keeps the last 10, so "905321234567" gives "532 123 4567". Fewer than
                     ' 7 digits are left ungrouped.
-                    If Len(cTarih) = 7 Then
-                        cTarih = Mid(cTarih, 1, 3) & " " & Mid(cTarih, 4, 4)
-                    ElseIf Len(cTarih) > 7 And Len(cTarih) <= 10 Then
-                        cTarih = Mid(cTarih, 1, 3) & " " & Mid(cTarih, 4, 3) & " " & Mid(cTarih, 7, 4)
-                    ElseIf Len(cTarih) > 10 Then
-                        cTarih = Mid(cTarih, Len(cTarih) - 9, 3) & " " & Mid(cTarih, Len(cTarih) - 9 + 3, 3) & " " & Mid(cTarih, Len(cTarih) - 9 + 6, 4)
+                    If Len(lineText) = 7 Then
+                        lineText = Mid(lineText, 1, 3) & " " & Mid(lineText, 4, 4)
+                    ElseIf Len(lineText) > 7 And Len(lineText) <= 10 Then
+                        lineText = Mid(lineText, 1, 3) & " " & Mid(lineText, 4, 3) & " " & Mid(lineText, 7, 4)
+                    ElseIf Len(lineText) > 10 Then
+                        lineText = Mid(lineText, Len(lineText) - 9, 3) & " " & Mid(lineText, Len(lineText) - 9 + 3, 3) & " " & Mid(lineText, Len(lineText) - 9 + 6, 4)
                     End If
 
-                    cTarih = cTarih & IIf(opa <> "", " [" & opa & "]", "")
-                    g.DrawString(cTarih, fnt, brsh, x, mysize1)
+                    lineText = lineText & IIf(phoneNote <> "", " [" & phoneNote & "]", "")
+                    g.DrawString(lineText, fnt, brsh, x, mysize1)
                     mysize1 += LNheight
-                    If x + TextRenderer.MeasureText(cTarih, fnt).Width > _myeski Then
-                        _myeski = x + TextRenderer.MeasureText(cTarih, fnt).Width
+                    If x + TextRenderer.MeasureText(lineText, fnt).Width > phoneColumnRight Then
+                        phoneColumnRight = x + TextRenderer.MeasureText(lineText, fnt).Width
                     End If
                 End If
 
@@ -198,7 +198,7 @@ Partial Public Class MainFrm
 
             Dim mysize2 As Integer = mySize
 
-            g.DrawString("ADRESLER", fnt_underline, brsh, _myeski + 10, mysize2)
+            g.DrawString("ADRESLER", fnt_underline, brsh, phoneColumnRight + 10, mysize2)
             mysize2 += LNheight
             Dim ADRES As Object
             Dim ADRESyeni As String = ""
@@ -211,7 +211,7 @@ Partial Public Class MainFrm
             For d As Object = ADRES.getlowerbound(0) To ADRES.getupperbound(0)
                 If ADRES(d).ToString <> "" Then
                     ' The "<#>" parts of an address are joined with " = ".
-                    g.DrawString(ReplaceStr(ADRES(d).ToString, "<#>", " = ", 1, -1, CompareMethod.Text), fnt, brsh, _myeski + 10, mysize2)
+                    g.DrawString(ReplaceStr(ADRES(d).ToString, "<#>", " = ", 1, -1, CompareMethod.Text), fnt, brsh, phoneColumnRight + 10, mysize2)
                     mysize2 += LNheight
                 End If
             Next
