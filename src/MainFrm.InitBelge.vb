@@ -12,7 +12,7 @@ Partial Public Class MainFrm
         Dim cursorTemp = Me.Cursor
         Me.Cursor = Cursors.WaitCursor
 
-        Dim sTemplateFile As String, zipFile As ZipArchiveEntry
+        Dim sTemplateFile As String, zipEntry As ZipArchiveEntry
         ' lRowDosya is 1-based; row 1 is grid row 0.
         With Me.DosyaList.ListObject.Rows(lRowDosya - 1).Cells
             ' esasNo becomes a folder name, so "/" is replaced, e.g. "12/345" becomes "12-345".
@@ -229,7 +229,7 @@ Partial Public Class MainFrm
             ElseIf lMethod = 1 Then
                 ' Taken before WriteAllBytes, so it records whether this run is creating the file.
                 ' On error, only a file created by this run is deleted.
-                Dim lngFile = Not File.Exists(sTemplateFileWord)
+                Dim isNewFile = Not File.Exists(sTemplateFileWord)
                 ' If the resource is missing, nothing is written and no message is shown.
                 Dim arrBelge = CType(ResourceSet.GetObject("belge"), Byte())
                 If arrBelge Is Nothing Then
@@ -258,11 +258,11 @@ Partial Public Class MainFrm
                         ' The entry is matched by file name, case-insensitively, wherever it sits
                         ' inside the archive.
                         Using zip As ZipArchive = System.IO.Compression.ZipFile.Open(sTemplateFileWord, ZipArchiveMode.Update)
-                            For Each zipFile In zip.Entries
-                                If UpperText(zipFile.Name, False) = "DOCUMENT.XML" Then
-                                    If zipFile IsNot Nothing Then
+                            For Each zipEntry In zip.Entries
+                                If UpperText(zipEntry.Name, False) = "DOCUMENT.XML" Then
+                                    If zipEntry IsNot Nothing Then
                                         ' Dosya içeriğini temizle ve eski yerini kapat ------------------
-                                        Using sw As StreamWriter = New StreamWriter(zipFile.Open())
+                                        Using sw As StreamWriter = New StreamWriter(zipEntry.Open())
                                             ' Truncate the entry first, because writing shorter
                                             ' content over the old document.xml would leave the
                                             ' tail of the old XML in place. This writer is closed
@@ -272,7 +272,7 @@ Partial Public Class MainFrm
                                             sw.Flush()
                                         End Using
                                         ' Dosya içeriğini güncelle --------------------------------------
-                                        Using sw As StreamWriter = New StreamWriter(zipFile.Open())
+                                        Using sw As StreamWriter = New StreamWriter(zipEntry.Open())
                                             sw.BaseStream.Seek(0, SeekOrigin.Begin)
                                             sw.Write(strContentWord)
                                             sw.Flush()
@@ -305,7 +305,7 @@ Partial Public Class MainFrm
 
                         End If
                     Else
-                        If lngFile = True Then
+                        If isNewFile = True Then
                             My.Computer.FileSystem.DeleteFile(sTemplateFileWord)
                         End If
                         MsgBox($"Belge hazırlanırken bir hata oluştu.", vbInformation, "Elreto Uzlaştırmacı Uygulaması")

@@ -219,7 +219,7 @@ Partial Public Class MainFrm
             ElseIf lMethod = 1 Then
                 ' This is True when no file existed before writing, so the error branch deletes
                 ' only a file this call created and never an earlier letter.
-                Dim docFileExists = Not File.Exists(docFileName)
+                Dim docFileIsNew = Not File.Exists(docFileName)
 
                 ' If the template resource is missing, the method leaves before any docx is
                 ' written.
@@ -299,7 +299,7 @@ Partial Public Class MainFrm
                         System.Diagnostics.Process.Start(psi)
                     End If
                 Else
-                    If docFileExists = True Then
+                    If docFileIsNew = True Then
                         My.Computer.FileSystem.DeleteFile(docFileName)
                     End If
 

@@ -92,8 +92,8 @@ Partial Public Class MainFrm
             l_mask = ".udf"
             ' Only the first earlier letter found is asked about; answering yes leaves the loop,
             ' so the user gets at most one question.
-            For Each subdir In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
-                Dim f = Path.GetFileName(subdir)
+            For Each filePath In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
+                Dim f = Path.GetFileName(filePath)
                 ' Removing the prefix and the extension leaves the earlier letter's date stamp,
                 ' which the prompt shows; an empty remainder gets the undated prompt.
                 Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf_ad, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
@@ -167,8 +167,8 @@ Partial Public Class MainFrm
             ' The check for an earlier letter comes after the application choice, so cancelling
             ' the choice never triggers this prompt.
             l_mask = ".docx"
-            For Each subdir In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
-                Dim f = Path.GetFileName(subdir)
+            For Each filePath In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
+                Dim f = Path.GetFileName(filePath)
                 Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf_ad, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
                 If d <> "" AndAlso Not IsDate(d) Then Continue For
                 If d <> "" Then
@@ -187,8 +187,8 @@ Partial Public Class MainFrm
             Next
         ElseIf lMethod = 2 Then
             l_mask = ".tif"
-            For Each subdir In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
-                Dim f = Path.GetFileName(subdir)
+            For Each filePath In Directory.GetFiles(MyDocumentsPath & "\" & varef_esasno, s_mask & l_mask, SearchOption.TopDirectoryOnly)
+                Dim f = Path.GetFileName(filePath)
                 Dim d = ReplaceStr(ReplaceStr(f, "davet " & vtaraf_ad, "", 1, -1, CompareMethod.Text), l_mask, "", 1, -1, CompareMethod.Text).Trim
                 If d <> "" AndAlso Not IsDate(d) Then Continue For
                 If d <> "" Then
@@ -219,7 +219,7 @@ Partial Public Class MainFrm
             GoTo Bitis
         End If
         ' Records whether the file is new, so a failure deletes only a file created by this call.
-        Dim xEx = Not File.Exists(fnamew)
+        Dim docxIsNew = Not File.Exists(fnamew)
         Dim resourceData As Byte() = ResourceSet.GetObject("davet")
         If resourceData Is Nothing Then
             GoTo Bitis
@@ -287,7 +287,7 @@ Partial Public Class MainFrm
         Else
             ' A file that already existed before this call is kept, even though it was
             ' overwritten.
-            If xEx = True Then
+            If docxIsNew = True Then
                 My.Computer.FileSystem.DeleteFile(fnamew)
             End If
             MsgBox("Belge hazırlanırken bir hata oluştu.", vbInformation, "Elreto Uzlaştırmacı Uygulaması")

@@ -24,8 +24,8 @@ Partial Public Class MainFrm
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & sDosyaAdi)
         ' The three paths share one stem ("istinabe", party name, date) and differ only in
         ' extension. The duplicate check below relies on this stem.
-        Dim sPathDocx As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".udf"
-        Dim sPathPdf As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".docx"
+        Dim sPathUdf As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".udf"
+        Dim sPathDocx As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".docx"
         Dim sPathTif As String = MyDocumentsPath & "\" & sDosyaAdi & "\istinabe " & sTarafAdi & " " & Tarihle(Now.ToString, False) & ".tif"
         Dim sSoruşturmaNo, sSoruşturmaMahkeme
 
@@ -201,18 +201,18 @@ Partial Public Class MainFrm
             GoTo exits
         End If
         ' Reached only when lMethod is 0.
-        CreateUDF(sPathDocx, content, sDosyaAdi)
+        CreateUDF(sPathUdf, content, sDosyaAdi)
         GoTo exits
 torba:
         ' Taken before the template is written, so that on failure only a file this call created
         ' is deleted, never a letter that was already there.
-        Dim pdfnotexists As Object = Not (IO.File.Exists(sPathPdf))
+        Dim docxNotExists As Object = Not (IO.File.Exists(sPathDocx))
         Dim my_resources = ResourceSet
         ' The docx template is an embedded resource, and File.WriteAllBytes replaces any file
         ' already at the path. Without the resource nothing is written.
         Dim this_data = DirectCast(my_resources.GetObject("istinabe"), Byte())
         If Not (this_data Is Nothing) Then
-            System.IO.File.WriteAllBytes(sPathPdf, this_data)
+            System.IO.File.WriteAllBytes(sPathDocx, this_data)
         Else
             GoTo exits
         End If
@@ -237,7 +237,7 @@ torba:
         ' below reflects only the zip rewrite.
         Err.Clear()
         If _content <> "" Then
-            Using z As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(sPathPdf, IO.Compression.ZipArchiveMode.Update)
+            Using z As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(sPathDocx, IO.Compression.ZipArchiveMode.Update)
                 For Each entry As IO.Compression.ZipArchiveEntry In z.Entries
                     ' ZipArchiveEntry.Name is only the last path segment, so this matches a
                     ' document.xml in any folder of the archive, compared through UpperText.
@@ -271,19 +271,19 @@ torba:
                 processInfo.UseShellExecute = True
                 processInfo.FileName = To83(WordExe)
                 ' The path is quoted because the file stem contains spaces.
-                processInfo.Arguments = " /n """ & sPathPdf & """"
+                processInfo.Arguments = " /n """ & sPathDocx & """"
                 System.Diagnostics.Process.Start(processInfo)
             ElseIf IsLibreInstalled() And (sWord = "" Or sWord = "LIBRE") Then
                 Dim processInfo As New ProcessStartInfo()
                 processInfo.WorkingDirectory = AppPath
                 processInfo.UseShellExecute = True
                 processInfo.FileName = To83(LibreExe)
-                processInfo.Arguments = " -o """ & sPathPdf & """"
+                processInfo.Arguments = " -o """ & sPathDocx & """"
                 System.Diagnostics.Process.Start(processInfo)
             End If
             GoTo exits
         Else
-            If pdfnotexists = True Then My.Computer.FileSystem.DeleteFile(sPathPdf)
+            If docxNotExists = True Then My.Computer.FileSystem.DeleteFile(sPathDocx)
             MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
             GoTo exits
         End If

@@ -209,10 +209,10 @@ olustur:
             CreateUDF(fName1, c1, fName)
             GoTo sonu
 skipb:
-            Dim folderExists As Object
+            Dim docxIsNew As Object
             ' Holds True when the target file does not exist yet, so the error branch deletes only
             ' a file this run created.
-            folderExists = Not (File.Exists(fName2))
+            docxIsNew = Not (File.Exists(fName2))
 
             'HEDEF DOSYA
             Dim b() As Byte
@@ -282,7 +282,7 @@ skipb:
                     System.Diagnostics.Process.Start(startInfo)
                 End If
             Else
-                If folderExists = True Then My.Computer.FileSystem.DeleteFile(fName2)
+                If docxIsNew = True Then My.Computer.FileSystem.DeleteFile(fName2)
                 MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
             End If
 

@@ -72,14 +72,14 @@ Partial Public Class MainFrm
             Dim lArs = If(.Item("mahkemeNo").Value = "" And .Item("mahkeme").Value = "", .Item("sorusturmaNo").Value.ToString, .Item("mahkeme").Value.ToString & " " & .Item("mahkemeNo").Value.ToString)
 
             ' This is a file wildcard for Directory.GetFiles, not a regular expression.
-            Dim mRegex = "rapor_" & lSonuc & "*"
+            Dim mPattern = "rapor_" & lSonuc & "*"
 
             If lMethod = Areofiletypes.udf Then
                 Dim lExt As String = ".udf"
                 ' Only the first earlier copy found is asked about. The text left after removing
                 ' the stem and extension is its date stamp. If that text is empty, the generic
                 ' warning is shown.
-                For Each lPath1 As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, mRegex & lExt, SearchOption.TopDirectoryOnly)
+                For Each lPath1 As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, mPattern & lExt, SearchOption.TopDirectoryOnly)
                     lPath1 = Path.GetFileName(lPath1)
                     Dim lPath2 = ReplaceStr(ReplaceStr(lPath1, "rapor_" & lSonuc, "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
                     If lPath2 <> "" Then
@@ -144,7 +144,7 @@ Partial Public Class MainFrm
                     GoTo ExitSub
                 End If
                 Dim lExt As String = ".docx"
-                For Each lPath1 As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, mRegex & lExt, SearchOption.TopDirectoryOnly)
+                For Each lPath1 As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, mPattern & lExt, SearchOption.TopDirectoryOnly)
                     lPath1 = Path.GetFileName(lPath1)
                     Dim lPath2 = ReplaceStr(ReplaceStr(lPath1, "rapor_" & lSonuc, "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
                     If lPath2 <> "" Then
@@ -157,7 +157,7 @@ Partial Public Class MainFrm
 
                 ' This is True when the file did not exist before. A failed write then deletes
                 ' only a file it created, and an earlier copy with the same name is kept.
-                Dim tFileExists = Not File.Exists(lPathD)
+                Dim isNewFile = Not File.Exists(lPathD)
                 Dim lRes = WriteRapor(lPathD, DosyaList.ListObject.Rows(lRowDosya - 1).Cells, readerT1, lTip, lMasraf)
                 ' WriteRapor returns "" on success and error text otherwise.
                 If lRes = "" Then
@@ -170,12 +170,12 @@ Partial Public Class MainFrm
                         System.Diagnostics.Process.Start(lStartInfo)
                     End If
                 Else
-                    If tFileExists = True Then My.Computer.FileSystem.DeleteFile(lPathD)
+                    If isNewFile = True Then My.Computer.FileSystem.DeleteFile(lPathD)
                     MsgBox("Belge hazırlanırken bir hata oluştu." & vbNewLine & vbNewLine & lRes.ToString, MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
                 End If
             ElseIf lMethod = Areofiletypes.tif Then
                 Dim lExt As String = ".tif"
-                For Each lPath1 As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, mRegex & lExt, SearchOption.TopDirectoryOnly)
+                For Each lPath1 As String In System.IO.Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, mPattern & lExt, SearchOption.TopDirectoryOnly)
                     lPath1 = Path.GetFileName(lPath1)
                     Dim lPath2 = ReplaceStr(ReplaceStr(lPath1, "rapor_" & lSonuc, "", 1, -1, CompareMethod.Text), lExt, "", 1, -1, CompareMethod.Text).Trim
                     If lPath2 <> "" Then

@@ -17,7 +17,7 @@ Partial Public Class MainFrm
         Dim Esas As Object
         Dim Dokuman As Object, C As Object, Y As Object, x As Object, sil As Object, sp As Object
 
-        Dim d As String, dTif As String, Tif As String
+        Dim PathUdf As String, PathDocx As String, PathTif As String
 
         Dim adresSec As String = "", telefonsec As String = ""
         Dim cursorS As Cursor
@@ -36,10 +36,10 @@ Partial Public Class MainFrm
 
         ' All three file names share the prefix "talimat <party> <date>", which the duplicate
         ' search below relies on.
-        d = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+        PathUdf = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
 
-        dTif = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
-        Tif = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
+        PathDocx = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        PathTif = MyDocumentsPath & "\" & Esas & "\talimat " & FixPath(cTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
 
         If cTaraf("belgeadres").Value.ToString.Trim <> "" Then
             adresSec = cTaraf("belgeadres").Value.ToString.Trim
@@ -211,15 +211,15 @@ Partial Public Class MainFrm
         End If
 
         If lMethod = 0 Then
-            CreateUDF(d, C, Esas)
+            CreateUDF(PathUdf, C, Esas)
         ElseIf lMethod = 1 Then
             ' Records whether the .docx existed before this call, so a failed build deletes only a
             ' file this call created.
-            sil = Not System.IO.File.Exists(dTif)
+            sil = Not System.IO.File.Exists(PathDocx)
             Dim talimatBytes As Byte() = CType(ResourceSet.GetObject("talimat"), Byte())
             ' Without the embedded template there is nothing to fill, so the method exits.
             If talimatBytes Is Nothing Then GoTo Son
-            System.IO.File.WriteAllBytes(dTif, talimatBytes)
+            System.IO.File.WriteAllBytes(PathDocx, talimatBytes)
             Dim u As String = talimat_content
             ' These placeholders are wrapped in Ø and matched case-insensitively, unlike the
             ' bracketed ones above.
@@ -242,7 +242,7 @@ Partial Public Class MainFrm
             ' the template and zip steps.
             Err.Clear()
             If u <> "" Then
-                Using archive = ZipFile.Open(dTif, ZipArchiveMode.Update)
+                Using archive = ZipFile.Open(PathDocx, ZipArchiveMode.Update)
                     For Each entry As ZipArchiveEntry In archive.Entries
                         ' Entry.Name holds no folder path, so any entry called document.xml in any
                         ' folder matches, whatever its case.
@@ -273,7 +273,7 @@ Partial Public Class MainFrm
                         .WorkingDirectory = AppPath,
                         .UseShellExecute = True,
                         .FileName = To83(WordExe),
-                        .Arguments = " /n """ & dTif & """"
+                        .Arguments = " /n """ & PathDocx & """"
                     }
                     System.Diagnostics.Process.Start(startInfo)
                 ElseIf IsLibreInstalled() And (sp = "" Or sp = "LIBRE") Then
@@ -281,18 +281,18 @@ Partial Public Class MainFrm
                         .WorkingDirectory = AppPath,
                         .UseShellExecute = True,
                         .FileName = To83(LibreExe),
-                        .Arguments = " -o """ & dTif & """"
+                        .Arguments = " -o """ & PathDocx & """"
                     }
                     System.Diagnostics.Process.Start(startInfo)
                 End If
             Else
                 If sil = True Then
-                    My.Computer.FileSystem.DeleteFile(dTif)
+                    My.Computer.FileSystem.DeleteFile(PathDocx)
                 End If
                 MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
             End If
         Else
-            CreateTIF(Tif, C, Esas)
+            CreateTIF(PathTif, C, Esas)
         End If
 
 ' Every early exit jumps here so the wait cursor is never left showing.

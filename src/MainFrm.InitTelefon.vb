@@ -33,9 +33,9 @@ Partial Public Class MainFrm
 
         ' All three names follow "telefon <party> <date>.<ext>". The duplicate search below
         ' depends on that prefix.
-        Dim strFileC As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
-        Dim strFiled As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
-        Dim strFileW As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
+        Dim strFileUdf As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+        Dim strFileDocx As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        Dim strFileTif As String = MyDocumentsPath & "\" & esasno & "\telefon " & FixPath(CellTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
 
         Dim sorusturmano As String
         Dim mahkemeykParam As String
@@ -249,7 +249,7 @@ SearchOption.TopDirectoryOnly)
 
         If lMethod = 0 Then
 
-            CreateUDF(strFileC, Content, esasno)
+            CreateUDF(strFileUdf, Content, esasno)
 
             Me.Cursor = cc
             Exit Sub
@@ -258,9 +258,9 @@ SearchOption.TopDirectoryOnly)
 
         If lMethod = 1 Then
 
-            ' exist is True when no file was at this path yet. The cleanup below uses it so that
+            ' isNewFile is True when no file was at this path yet. The cleanup below uses it so that
             ' only a file created by this call is deleted.
-            Dim exist As Boolean = Not File.Exists(strFiled)
+            Dim isNewFile As Boolean = Not File.Exists(strFileDocx)
 
             ' If the Word template resource is missing, the method returns without writing a file
             ' or showing a message.
@@ -272,7 +272,7 @@ SearchOption.TopDirectoryOnly)
 
             ' This overwrites any file of the same name, meaning the same party and the same date
             ' stamp.
-            File.WriteAllBytes(strFiled, docBytes)
+            File.WriteAllBytes(strFileDocx, docBytes)
             Dim docContent As String = telefon_content
             docContent = ReplaceStr(docContent, "ØsavcılıkØ", UpperText(Cell("birimAdi").Value.ToString, True), 1, -1, vbTextCompare)
             docContent = ReplaceStr(docContent, "ØuzlaştırmanoØ", Cell("esasNo").Value.ToString, 1, -1, vbTextCompare)
@@ -294,7 +294,7 @@ SearchOption.TopDirectoryOnly)
             ' If docContent is empty, the copied template is left unfilled.
             If docContent <> "" Then
 
-                Using archive As ZipArchive = ZipFile.Open(strFiled, ZipArchiveMode.Update)
+                Using archive As ZipArchive = ZipFile.Open(strFileDocx, ZipArchiveMode.Update)
                     For Each e As ZipArchiveEntry In archive.Entries
                         ' The name is compared in upper case, so any entry called document.xml
                         ' matches whatever its case.
@@ -331,7 +331,7 @@ SearchOption.TopDirectoryOnly)
                         .WorkingDirectory = AppPath,
                         .UseShellExecute = True,
                         .FileName = To83(WordExe),
-                        .Arguments = " /n " & Chr(34) & strFiled & Chr(34)
+                        .Arguments = " /n " & Chr(34) & strFileDocx & Chr(34)
                     }
 
                     System.Diagnostics.Process.Start(startInfo)
@@ -342,7 +342,7 @@ SearchOption.TopDirectoryOnly)
                         .WorkingDirectory = AppPath,
                         .UseShellExecute = True,
                         .FileName = To83(LibreExe),
-                        .Arguments = " -o " & Chr(34) & strFiled & Chr(34)
+                        .Arguments = " -o " & Chr(34) & strFileDocx & Chr(34)
                     }
 
                     System.Diagnostics.Process.Start(startInfo)
@@ -351,8 +351,8 @@ SearchOption.TopDirectoryOnly)
 
             Else
 
-                If exist = True Then
-                    My.Computer.FileSystem.DeleteFile(strFiled)
+                If isNewFile = True Then
+                    My.Computer.FileSystem.DeleteFile(strFileDocx)
                 End If
 
                 MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
@@ -364,7 +364,7 @@ SearchOption.TopDirectoryOnly)
 
         ElseIf lMethod = 2 Then
             ' The TIF receives the same filled text as the UDF.
-            CreateTIF(strFileW, Content, esasno)
+            CreateTIF(strFileTif, Content, esasno)
         End If
 
         Me.Cursor = cc

@@ -55,12 +55,12 @@ Partial Public Class MainFrm
             My.Computer.FileSystem.CreateDirectory(MyDocumentsPath)
             My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & esasNo)
 
-            Dim lSaveName, lSaveNameImzali, lTiffSaveName As String
+            Dim lSaveName, lSaveNameDocx, lTiffSaveName As String
 
             ' All three names share one stem and the same timestamp, in the form "prefix, space,
             ' date". The wildcard and the Trim in the duplicate check depend on that layout.
             lSaveName = MyDocumentsPath & "\" & esasNo & "\" & "tutanakteslimmüzekkere " & " " & Tarihle(Now.ToString, False) & ".udf"
-            lSaveNameImzali = MyDocumentsPath & "\" & esasNo & "\" & "tutanakteslimmüzekkere " & " " & Tarihle(Now.ToString, False) & ".docx"
+            lSaveNameDocx = MyDocumentsPath & "\" & esasNo & "\" & "tutanakteslimmüzekkere " & " " & Tarihle(Now.ToString, False) & ".docx"
             lTiffSaveName = MyDocumentsPath & "\" & esasNo & "\" & "tutanakteslimmüzekkere " & " " & Tarihle(Now.ToString, False) & ".tif"
 
             ' A raporSonuc outside 1 to 6, including empty, leaves the placeholder text "SONUÇ" in
@@ -290,14 +290,14 @@ Partial Public Class MainFrm
 
             ' Records whether the DOCX existed before this call, so that on failure the file is
             ' deleted only if this call created it.
-            Dim SilDosyaYok As Object = System.IO.File.Exists(lSaveNameImzali) = False
+            Dim SilDosyaYok As Object = System.IO.File.Exists(lSaveNameDocx) = False
             Dim bTutanakBytes As Byte()
             ' If the "tutanak" resource is missing, no DOCX is written or opened and no message is
             ' shown.
             bTutanakBytes = CType(ResourceSet.GetObject("tutanak"), Byte())
 
             If Not bTutanakBytes Is Nothing Then
-                System.IO.File.WriteAllBytes(lSaveNameImzali, bTutanakBytes)
+                System.IO.File.WriteAllBytes(lSaveNameDocx, bTutanakBytes)
 
                 Dim bIcerik As String = ""
 
@@ -328,7 +328,7 @@ Partial Public Class MainFrm
                 Err.Clear()
                 ' When the content is empty, the template is left unchanged but is still opened.
                 If arText <> "" Then
-                    Using lArchive As ZipArchive = System.IO.Compression.ZipFile.Open(lSaveNameImzali, ZipArchiveMode.Update)
+                    Using lArchive As ZipArchive = System.IO.Compression.ZipFile.Open(lSaveNameDocx, ZipArchiveMode.Update)
                         For Each entry As ZipArchiveEntry In lArchive.Entries
                             ' Entry.Name is the last path segment, so every entry named
                             ' DOCUMENT.XML is replaced, whatever folder it is in. The comparison
@@ -366,7 +366,7 @@ Partial Public Class MainFrm
                         pinfo.FileName = To83(WordExe)
                         ' The path is quoted so that folders containing spaces reach the editor as
                         ' a single argument.
-                        pinfo.Arguments = " /n """ & lSaveNameImzali & """"
+                        pinfo.Arguments = " /n """ & lSaveNameDocx & """"
                         System.Diagnostics.Process.Start(pinfo)
 
                     ElseIf IsLibreInstalled() And (Selected = "" Or Selected = "LIBRE") Then
@@ -374,13 +374,13 @@ Partial Public Class MainFrm
                         pinfo.WorkingDirectory = AppPath
                         pinfo.UseShellExecute = True
                         pinfo.FileName = To83(LibreExe)
-                        pinfo.Arguments = " -o """ & lSaveNameImzali & """"
+                        pinfo.Arguments = " -o """ & lSaveNameDocx & """"
                         System.Diagnostics.Process.Start(pinfo)
 
                     End If
 
                 Else
-                    If SilDosyaYok = True Then My.Computer.FileSystem.DeleteFile(lSaveNameImzali)
+                    If SilDosyaYok = True Then My.Computer.FileSystem.DeleteFile(lSaveNameDocx)
                     MsgBox("Belge hazırlanırken bir hata oluştu.", vbInformation, "Elreto Uzlaştırmacı Uygulaması")
                 End If
             End If

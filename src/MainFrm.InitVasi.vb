@@ -17,16 +17,16 @@ Partial Public Class MainFrm
         ' Err first, so failures before that point go unnoticed.
         On Error Resume Next
         Dim lText As Object
-        Dim lDocPath As String
+        Dim lUdfPath As String
         Dim lTifPath As String
         Dim lCreated As Object
         Dim lEsasNo As Object
 
         Dim lCellsDosya As DataGridViewCellCollection
         Dim lCellsTaraf As DataGridViewCellCollection
-        Dim lFileName As String
+        Dim lDocxPath As String
 
-        Dim lTamam As Object
+        Dim lEditor As Object
         Dim lResult As Object
         Dim lTameKisi As Object
         Dim lTameEk As Object
@@ -49,8 +49,8 @@ Partial Public Class MainFrm
         My.Computer.FileSystem.CreateDirectory(MyDocumentsPath & "\" & lEsasNo)
         ' All three output paths share the stem "vasi_sorgu <party name> <date>" and differ only
         ' in extension. The duplicate search below depends on this stem.
-        lDocPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
-        lFileName = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
+        lUdfPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".udf"
+        lDocxPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".docx"
         lTifPath = MyDocumentsPath & "\" & lEsasNo & "\" & "vasi_sorgu" & " " & FixPath(lCellsTaraf("kisiKurumAdi").Value & "") & " " & Tarihle(Now.ToString, False) & ".tif"
         ' Placeholders are replaced case-sensitively (CompareMethod.Binary), so their spelling
         ' here must match the replacement calls exactly. [taraf] occurs twice in this text.
@@ -112,9 +112,9 @@ Partial Public Class MainFrm
         If lMethod = 0 Then
             lTameEk = ".udf"
 
-            For Each asd As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
-                asd = Path.GetFileName(asd)
-                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+            For Each foundFile As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
+                foundFile = Path.GetFileName(foundFile)
+                lTarihliFile = ReplaceStr(ReplaceStr(foundFile, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
                 ' A party whose name only begins with this one leaves extra words before the date.
                 If lTarihliFile <> "" AndAlso Split(lTarihliFile, " ").Length <> Split(Tarihle(Now.ToString, False), " ").Length Then Continue For
                 If lTarihliFile <> "" Then
@@ -137,12 +137,12 @@ Partial Public Class MainFrm
             Next
         ElseIf lMethod = 1 Then
 
-            lTamam = ""
+            lEditor = ""
 
             ' A saved Word/LibreOffice preference is looked up only when both programs are
             ' present. With a single program there is nothing to choose.
             If IsWordInstalled() And IsLibreInstalled() Then
-                lTamam = ""
+                lEditor = ""
 
                 Dim sqlCmd As SQLiteCommand
                 sqlCmd = New SQLiteCommand
@@ -158,10 +158,10 @@ Partial Public Class MainFrm
 
                 Using sqlCmd
 
-                    lTamam = sqlCmd.ExecuteScalar()
+                    lEditor = sqlCmd.ExecuteScalar()
                 End Using
 
-                If lTamam = "" Then
+                If lEditor = "" Then
                     lResult = MsgBoxResult.Cancel
 
                     ' Yes is taken as Word and No as LibreOffice. Any other answer cancels the
@@ -169,9 +169,9 @@ Partial Public Class MainFrm
                     lResult = MessageBoxEx("WORD|LIBRE|Vazgeç", "Sisteminizde hem Microsoft Office Word hem de LibreOffice Writer uygulamaları mevcut. Bu belgeyi her ikisi ile de açabilirsiniz." & vbNewLine & vbNewLine & "Hangi uygulamayı kullanmak istersiniz?", "Elreto Uzlaştırmacı Uygulaması", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
                     If lResult = MsgBoxResult.Yes Then
-                        lTamam = "WORD"
+                        lEditor = "WORD"
                     ElseIf lResult = MsgBoxResult.No Then
-                        lTamam = "LIBRE"
+                        lEditor = "LIBRE"
                     Else
                         Me.Cursor = lOldCursor
                         Exit Sub
@@ -180,7 +180,7 @@ Partial Public Class MainFrm
                     lResult = MsgBoxResult.Cancel
                     ' Saying yes stores the choice under the current txtTC.Text, so later letters
                     ' for that user skip both prompts.
-                    lResult = MsgBox("Bundan sonra, bu tip belgeleri açmak için " & lTamam & " uygulamasını varsayılan olarak kullanmak ister misiniz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması")
+                    lResult = MsgBox("Bundan sonra, bu tip belgeleri açmak için " & lEditor & " uygulamasını varsayılan olarak kullanmak ister misiniz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması")
 
                     If lResult = MsgBoxResult.Yes Then
                         Dim sqlCmd2 As SQLiteCommand
@@ -189,7 +189,7 @@ Partial Public Class MainFrm
                             .Connection = Connection
                             .CommandType = CommandType.Text
                             .CommandText = "update tc set defaultdoc=@defaultdoc where tcme=@tcme"
-                            .Parameters.AddWithValue("@defaultdoc", lTamam)
+                            .Parameters.AddWithValue("@defaultdoc", lEditor)
                             .Parameters.AddWithValue("@tcme", txtTC.Text)
                         End With
 
@@ -201,9 +201,9 @@ Partial Public Class MainFrm
                     End If
                 End If
             ElseIf IsWordInstalled() Then
-                lTamam = "WORD"
+                lEditor = "WORD"
             ElseIf IsLibreInstalled() Then
-                lTamam = "LIBRE"
+                lEditor = "LIBRE"
             Else
                 MsgBox("Sisteminizde bu belge tipini açmak için kullanılabilecek (Microsoft Office Word, LibreOffice Writer, OpenOffice vb.) uygulamalar bulunamadı.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
                 Me.Cursor = lOldCursor
@@ -214,9 +214,9 @@ Partial Public Class MainFrm
             ' found. A user with no suitable program is never asked about duplicates.
             lTameEk = ".docx"
 
-            For Each asd As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
-                asd = Path.GetFileName(asd)
-                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+            For Each foundFile As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
+                foundFile = Path.GetFileName(foundFile)
+                lTarihliFile = ReplaceStr(ReplaceStr(foundFile, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
                 If lTarihliFile <> "" AndAlso Split(lTarihliFile, " ").Length <> Split(Tarihle(Now.ToString, False), " ").Length Then Continue For
                 If lTarihliFile <> "" Then
                     If MsgBox("Bu belge " & lTarihliFile & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
@@ -237,9 +237,9 @@ Partial Public Class MainFrm
         ElseIf lMethod = 2 Then
             lTameEk = ".tif"
 
-            For Each asd As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
-                asd = Path.GetFileName(asd)
-                lTarihliFile = ReplaceStr(ReplaceStr(asd, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
+            For Each foundFile As String In Directory.GetFiles(MyDocumentsPath & "\" & lEsasNo, lTameKisi & lTameEk, System.IO.SearchOption.TopDirectoryOnly)
+                foundFile = Path.GetFileName(foundFile)
+                lTarihliFile = ReplaceStr(ReplaceStr(foundFile, "vasi_sorgu " & FixPath(lCellsTaraf("kisiKurumAdi").Value & ""), "", 1, -1, CompareMethod.Text), lTameEk, "", 1, -1, CompareMethod.Text).Trim
                 If lTarihliFile <> "" AndAlso Split(lTarihliFile, " ").Length <> Split(Tarihle(Now.ToString, False), " ").Length Then Continue For
                 If lTarihliFile <> "" Then
                     If MsgBox("Bu belge " & lTarihliFile & " tarihinde düzenlenmiş. Yine de belgeyi oluşturmak istiyor musunuz?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Elreto Uzlaştırmacı Uygulaması") <> MsgBoxResult.Yes Then
@@ -266,11 +266,11 @@ Partial Public Class MainFrm
         ' UDF and TIF output take the placeholder-filled lText. The .docx branch fills a separate
         ' template instead.
         If lMethod = 0 Then
-            CreateUDF(lDocPath, lText, lEsasNo)
+            CreateUDF(lUdfPath, lText, lEsasNo)
         ElseIf lMethod = 1 Then
 
             ' Remembered so that a failure deletes the file only if this call created it.
-            lCreated = Not File.Exists(lFileName)
+            lCreated = Not File.Exists(lDocxPath)
             ' The .docx template comes from the "vasi" resource. If it is missing, the routine
             ' returns without a message.
             Dim lByteArray = CType(ResourceSet.GetObject("vasi"), Byte())
@@ -280,8 +280,8 @@ Partial Public Class MainFrm
                 Exit Sub
             End If
 
-            Dim lOldBytes As Byte() = If(File.Exists(lFileName), File.ReadAllBytes(lFileName), Nothing)
-            File.WriteAllBytes(lFileName, lByteArray)
+            Dim lOldBytes As Byte() = If(File.Exists(lDocxPath), File.ReadAllBytes(lDocxPath), Nothing)
+            File.WriteAllBytes(lDocxPath, lByteArray)
 
             ' The document XML uses Ø-delimited placeholders, replaced case-insensitively
             ' (CompareMethod.Text), unlike the bracket placeholders above.
@@ -308,7 +308,7 @@ Partial Public Class MainFrm
 
             ' If the content is empty, the template bytes stay in the file unchanged.
             If lFileContent <> "" Then
-                Using lArchive = IO.Compression.ZipFile.Open(lFileName, IO.Compression.ZipArchiveMode.Update)
+                Using lArchive = IO.Compression.ZipFile.Open(lDocxPath, IO.Compression.ZipArchiveMode.Update)
                     For Each lEntry As IO.Compression.ZipArchiveEntry In lArchive.Entries
                         ' Name holds the entry's file name without its folder, upper-cased, so any
                         ' entry called document.xml matches regardless of case.
@@ -335,29 +335,29 @@ Partial Public Class MainFrm
             If Err.Number = 0 Then
                 ' Word wins when it is installed and was chosen or no choice is recorded.
                 ' LibreOffice is used only otherwise.
-                If IsWordInstalled() And (lTamam = "" Or lTamam = "WORD") Then
+                If IsWordInstalled() And (lEditor = "" Or lEditor = "WORD") Then
                     Dim info As ProcessStartInfo = New ProcessStartInfo()
                     info.WorkingDirectory = AppPath
                     info.UseShellExecute = True
                     info.FileName = To83(WordExe)
                     ' The path is quoted because the party name puts spaces in the file name.
-                    info.Arguments = " /n " & Chr(34) & lFileName & Chr(34)
+                    info.Arguments = " /n " & Chr(34) & lDocxPath & Chr(34)
                     System.Diagnostics.Process.Start(info)
-                ElseIf IsLibreInstalled() And (lTamam = "" Or lTamam = "LIBRE") Then
+                ElseIf IsLibreInstalled() And (lEditor = "" Or lEditor = "LIBRE") Then
                     Dim info As ProcessStartInfo = New ProcessStartInfo()
                     info.WorkingDirectory = AppPath
                     info.UseShellExecute = True
                     info.FileName = To83(LibreExe)
-                    info.Arguments = " -o " & Chr(34) & lFileName & Chr(34)
+                    info.Arguments = " -o " & Chr(34) & lDocxPath & Chr(34)
                     System.Diagnostics.Process.Start(info)
                 End If
             Else
 
                 ' A .docx that existed before this call is kept even when the update failed.
                 If lCreated = True Then
-                    My.Computer.FileSystem.DeleteFile(lFileName)
+                    My.Computer.FileSystem.DeleteFile(lDocxPath)
                 Else
-                    File.WriteAllBytes(lFileName, lOldBytes)
+                    File.WriteAllBytes(lDocxPath, lOldBytes)
                 End If
                 MsgBox("Belge hazırlanırken bir hata oluştu.", MsgBoxStyle.Information, "Elreto Uzlaştırmacı Uygulaması")
             End If
