@@ -118,10 +118,10 @@ Partial Public Class MainFrm
         Dim TimerState As Object = StopTimers()
         Dim mName As Object = System.Reflection.MethodBase.GetCurrentMethod().Name
 
-        Dim sEvrakId As Object = ""
+        Dim sDosyaId As Object = ""
         ' cURL must contain "&dosyaId="; the text after it becomes the first field of the queue
         ' entry.
-        sEvrakId = Split(cURL, "&dosyaId=", -1, CompareMethod.Binary)(1).Trim
+        sDosyaId = Split(cURL, "&dosyaId=", -1, CompareMethod.Binary)(1).Trim
         bCancelLoad = False
 
         Chrome_Download = ""
@@ -202,7 +202,7 @@ Partial Public Class MainFrm
         End If
         ' Queue entry format: dosyaId|evrak_<id>|target path without extension|show flag.
         ' SaveDownloadedFiles reads the fields by these positions.
-        DList.Items.Add(sEvrakId & "|evrak_" & cEvrakId & "|" & cPath & "|" & cShow)
+        DList.Items.Add(sDosyaId & "|evrak_" & cEvrakId & "|" & cPath & "|" & cShow)
 
         ' Cancel-all stays enabled while any process or download is pending.
         btnTümİptal.Enabled = (ProcessList.Items.Count > 0) Or (DList.Items.Count > 0)

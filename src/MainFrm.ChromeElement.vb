@@ -20,17 +20,17 @@ Partial Public Class MainFrm
 	''' an action is done, "CANCEL" when a wait is abandoned, "JSESSIONID" when the cookie appears, or
 	''' Nothing.
 	''' </summary>
-	Private Function Chrome_Element(ByVal cURL As String, Optional ByVal cCheckCookies As Boolean = False) As Object
+	Private Function Chrome_Element(ByVal cCommand As String, Optional ByVal cCheckCookies As Boolean = False) As Object
 
 		Dim r As Object = Nothing
 		Dim t As Threading.Thread = Nothing
 
-		Dim cClass As String = Split(cURL, "~")(0).Trim
-		Dim cKey As String = Split(cURL, "~")(1).Trim
-		Dim cProperty As String = Split(cURL, "~")(2).Trim
-		Dim [cType] As String = Split(cURL, "~")(3).Trim
-		Dim cMethod As String = Split(cURL, "~")(4).Trim
-		Dim cValue As String = Split(cURL, "~")(5).Trim
+		Dim cClass As String = Split(cCommand, "~")(0).Trim
+		Dim cKey As String = Split(cCommand, "~")(1).Trim
+		Dim cProperty As String = Split(cCommand, "~")(2).Trim
+		Dim [cType] As String = Split(cCommand, "~")(3).Trim
+		Dim cMethod As String = Split(cCommand, "~")(4).Trim
+		Dim cValue As String = Split(cCommand, "~")(5).Trim
 
 		' Timers stay stopped while the browser is driven. The cancel, cookie and unknown-type
 		' exits restart them with this saved state.
@@ -42,7 +42,7 @@ Partial Public Class MainFrm
 
 		' A failure in SenkronCookie is swallowed so it cannot block the element command.
 		Try
-			SenkronCookie(cURL)
+			SenkronCookie(cCommand)
 		Catch ex As Exception
 
 		End Try

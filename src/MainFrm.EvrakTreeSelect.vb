@@ -94,7 +94,7 @@ Partial Public Class MainFrm
         Next
         Dim LastNot As Object = ""
         Dim Not01 As Object = ""
-        Dim Gonderen As Object = False
+        Dim hasRows As Object = False
         Dim Gsay As Object = -1
         Dim maxLen As Object = 0
         Dim maxLen2 As Object = 0
@@ -141,7 +141,7 @@ Partial Public Class MainFrm
                 ' filled row, starting at 0.
                 If Not01 <> "" Then
                     Gsay += 1
-                    Gonderen = True
+                    hasRows = True
 
                     With lblDetay(Gsay)
                         .TextAlign = ContentAlignment.MiddleRight
@@ -176,11 +176,11 @@ Partial Public Class MainFrm
         ' Width is the widest label plus the widest value + 9, with the value part capped at 150.
         ' Example: label 80, value 200 gives 80 + 150 = 230.
         PanelEvrakDetay.Width = CInt(maxLen + IIf(maxLen2 + 9 > 150, 150, maxLen2 + 9))
-        Dim AltEmts As Object = PanelEvrakDetay.Margin.Top
+        Dim rowTop As Object = PanelEvrakDetay.Margin.Top
         For i As Object = 0 To Gsay
             With txtDetay(i)
                 .Left = CInt(maxLen + PanelEvrakDetay.Margin.Left + 1)
-                .Top = AltEmts
+                .Top = rowTop
                 .Width = PanelEvrakDetay.Width - PanelEvrakDetay.Margin.Right - .Left - 2
                 ' Text wider than the box switches to multiline with a scrollbar. The box height
                 ' stays one line.
@@ -203,13 +203,13 @@ Partial Public Class MainFrm
             With lblDetay(i)
                 ' Labels are right-aligned to one shared edge, just left of the value column.
                 .Left = maxLen + PanelEvrakDetay.Margin.Left - .Width - 1
-                .Top = AltEmts + txtDetay(i).Height / 2 - (.Height / 2)
+                .Top = rowTop + txtDetay(i).Height / 2 - (.Height / 2)
                 .Visible = True
             End With
             ' Rows are stacked with a 1 px gap.
-            AltEmts = AltEmts + txtDetay(i).Height + 1
+            rowTop = rowTop + txtDetay(i).Height + 1
         Next
-        If Gonderen = False Then GoTo enddetay
+        If hasRows = False Then GoTo enddetay
         PanelEvrakDetay.Visible = True
         Exit Sub
 enddetay:

@@ -25,10 +25,10 @@ Partial Public Class MainFrm
         ' The response is read as Base64 text with raw and URL-encoded line breaks removed.
         Dim imagebytes() As Byte = Convert.FromBase64String(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(Chrome_Response("https://uzlastirmaci.uyap.gov.tr/kisiFotografSorgula.ajx"), vbNewLine, "", 1, -1, CompareMethod.Text), vbCrLf, "", 1, -1, CompareMethod.Text), vbCr, "", 1, -1, CompareMethod.Text), vbLf, "", 1, -1, CompareMethod.Text), "%0A", "", 1, -1, CompareMethod.Text))
         Using strm As New MemoryStream(imagebytes)
-            Using streamreader As New Bitmap(strm, True)
+            Using bmp As New Bitmap(strm, True)
                 ' Clones let the displayed image outlive the disposed stream that backs the
                 ' bitmap.
-                Using imagen As Image = CType(streamreader.Clone(), Image)
+                Using imagen As Image = CType(bmp.Clone(), Image)
                     ProfilePhoto.Image = CType(imagen.Clone(), Image)
                     ProfilePhoto.Refresh()
                 End Using

@@ -14,7 +14,7 @@ Partial Public Class MainFrm
         Dim RefNode
         Dim NodeNamesPath As String = ""
         Dim EvrakPath As String = ""
-        Dim RealEvrakID As String = ""
+        Dim EvrakID As String = ""
         Dim TakipNo As String = ""
 
         ' Every lookup needs the internet check to pass first; otherwise it ends without a
@@ -31,24 +31,24 @@ Partial Public Class MainFrm
             ' The tooltip holds "Label: value" lines; only the text between the first and second
             ' colon is kept.
             If Strings.Left(Line.Trim, Len("Evrak ID:")) = "Evrak ID:" Then
-                RealEvrakID = Split(Line.Trim, ":")(1).Trim
+                EvrakID = Split(Line.Trim, ":")(1).Trim
             End If
             If Strings.Left(Line.Trim, Len("PTT Gönderi No:")) = "PTT Gönderi No:" Then
                 TakipNo = Split(Line.Trim, ":")(1).Trim
             End If
         Next
         ' Without an ID no file or row can be matched, so the handler stops here.
-        If RealEvrakID = "" Then
+        If EvrakID = "" Then
             onEvrakDownload = False
             Exit Sub
         End If
         ' The database is asked only when the tooltip did not already show a tracking number.
-        If RealEvrakID <> "" And TakipNo.Trim = "" Then
+        If EvrakID <> "" And TakipNo.Trim = "" Then
             Dim cmd3 As New SQLiteCommand
             cmd3.Connection = Connection
             cmd3.CommandType = CommandType.Text
             cmd3.CommandText = "select takipno from ptt where eid=@eid limit 1"
-            cmd3.Parameters.AddWithValue("@eid", RealEvrakID)
+            cmd3.Parameters.AddWithValue("@eid", EvrakID)
             ' When no row exists the conversion fails and is skipped, so TakipNo stays empty and
             ' the file search below runs.
             TakipNo = cmd3.ExecuteScalar.ToString.Trim
@@ -71,7 +71,7 @@ Partial Public Class MainFrm
                 NodeNamesPath = FixPath(RefNode.Text) & "\" & NodeNamesPath
             Loop
             EvrakPath = ""
-            For Each EvrakPath In Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath, "*" & RealEvrakID & "*.*", SearchOption.TopDirectoryOnly)
+            For Each EvrakPath In Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath, "*" & EvrakID & "*.*", SearchOption.TopDirectoryOnly)
                 ' The loop variable keeps the first match only because of Exit For; every other
                 ' pass clears it, so a finished loop leaves it empty.
                 If EvrakPath.Trim <> "" Then Exit For
@@ -81,7 +81,7 @@ Partial Public Class MainFrm
             ' with the same pattern.
             If EvrakPath.Trim = "" Then
                 EvrakPath = ""
-                For Each EvrakPath In Directory.GetFiles(Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath), "*" & RealEvrakID & "*.*", SearchOption.TopDirectoryOnly)
+                For Each EvrakPath In Directory.GetFiles(Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath), "*" & EvrakID & "*.*", SearchOption.TopDirectoryOnly)
                     If EvrakPath.Trim <> "" Then Exit For
                     EvrakPath = ""
                 Next
@@ -142,7 +142,7 @@ Partial Public Class MainFrm
                         ' Stores the number so that the next click finds it with the select above,
                         ' without opening the PDF again.
                         cmd3.CommandText = "insert into ptt (eid,takipno) values (@eid,@takipno)"
-                        cmd3.Parameters.AddWithValue("@eid", RealEvrakID)
+                        cmd3.Parameters.AddWithValue("@eid", EvrakID)
                         cmd3.Parameters.AddWithValue("@takipno", TakipNo.Trim)
                         Dim result As Object = cmd3.ExecuteNonQuery()
                         Dim args As New TreeViewEventArgs(EvrakTree.SelectedNode)
@@ -166,7 +166,7 @@ Partial Public Class MainFrm
                         cmd3.Connection = Connection
                         cmd3.CommandType = CommandType.Text
                         cmd3.CommandText = "insert into ptt (eid,takipno) values (@eid,@takipno)"
-                        cmd3.Parameters.AddWithValue("@eid", RealEvrakID)
+                        cmd3.Parameters.AddWithValue("@eid", EvrakID)
                         cmd3.Parameters.AddWithValue("@takipno", TakipNo.Trim)
                         Dim result As Object = cmd3.ExecuteNonQuery()
                         Dim args As New TreeViewEventArgs(EvrakTree.SelectedNode)
@@ -178,7 +178,7 @@ Partial Public Class MainFrm
                 EvrakPath = ""
             Next
             EvrakPath = ""
-            For Each EvrakPath In Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath, "*" & RealEvrakID & "*.*", SearchOption.TopDirectoryOnly)
+            For Each EvrakPath In Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath, "*" & EvrakID & "*.*", SearchOption.TopDirectoryOnly)
                 If EvrakPath.Trim <> "" Then
                     If TakipNo = "" And StrComp(ReplaceStr(IO.Path.GetExtension(EvrakPath), ".", "", 1, -1, CompareMethod.Text).Trim, "pdf", CompareMethod.Text) = 0 Then
                         TakipNo = GetTakipNo(EvrakPath)
@@ -188,7 +188,7 @@ Partial Public Class MainFrm
                         cmd3.Connection = Connection
                         cmd3.CommandType = CommandType.Text
                         cmd3.CommandText = "insert into ptt (eid,takipno) values (@eid,@takipno)"
-                        cmd3.Parameters.AddWithValue("@eid", RealEvrakID)
+                        cmd3.Parameters.AddWithValue("@eid", EvrakID)
                         cmd3.Parameters.AddWithValue("@takipno", TakipNo.Trim)
                         Dim result As Object = cmd3.ExecuteNonQuery()
                         Dim args As New TreeViewEventArgs(EvrakTree.SelectedNode)
@@ -200,7 +200,7 @@ Partial Public Class MainFrm
                 EvrakPath = ""
             Next
             EvrakPath = ""
-            For Each EvrakPath In Directory.GetFiles(Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath), "*" & RealEvrakID & "*.*", SearchOption.TopDirectoryOnly)
+            For Each EvrakPath In Directory.GetFiles(Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & NodeNamesPath), "*" & EvrakID & "*.*", SearchOption.TopDirectoryOnly)
                 If EvrakPath.Trim <> "" Then
                     If TakipNo = "" And StrComp(ReplaceStr(IO.Path.GetExtension(EvrakPath), ".", "", 1, -1, CompareMethod.Text).Trim, "pdf", CompareMethod.Text) = 0 Then
                         TakipNo = GetTakipNo(EvrakPath)
@@ -210,7 +210,7 @@ Partial Public Class MainFrm
                         cmd3.Connection = Connection
                         cmd3.CommandType = CommandType.Text
                         cmd3.CommandText = "insert into ptt (eid,takipno) values (@eid,@takipno)"
-                        cmd3.Parameters.AddWithValue("@eid", RealEvrakID)
+                        cmd3.Parameters.AddWithValue("@eid", EvrakID)
                         cmd3.Parameters.AddWithValue("@takipno", TakipNo.Trim)
                         Dim result As Object = cmd3.ExecuteNonQuery()
                         Dim args As New TreeViewEventArgs(EvrakTree.SelectedNode)

@@ -40,20 +40,20 @@ Partial Public Class MainFrm
       ' so a leftover offset would shift every row.
       PanelGelen.VerticalScroll.Value = 0
 
-      Dim a As Object
-      a = 3
+      Dim rowTop As Object
+      rowTop = 3
       For i As Integer = gLbl.GetLowerBound(0) To gLbl.GetUpperBound(0)
 
          ' Each entry needs six "="-separated fields. If one is missing, the failed assignment is
          ' skipped and that variable stays empty, since each local is reset to Nothing on every
          ' pass.
-         Dim c As Object = Nothing, n As Object = Nothing, t As Object = Nothing, Mail As Object = Nothing, Tel As Object = Nothing, Dogum As Object = Nothing
-         c = Val(Split(Gelen(i), "=")(0).Trim)
-         n = Split(Gelen(i), "=")(1).Trim
-         t = Split(Gelen(i), "=")(2).Trim
-         Mail = Split(Gelen(i), "=")(3).Trim
-         Tel = Split(Gelen(i), "=")(4).Trim
-         Dogum = Split(Gelen(i), "=")(5).Trim
+         Dim sira As Object = Nothing, birimId As Object = Nothing, dosyaNo As Object = Nothing, dosyaId As Object = Nothing, birimAdi As Object = Nothing, tarih As Object = Nothing
+         sira = Val(Split(Gelen(i), "=")(0).Trim)
+         birimId = Split(Gelen(i), "=")(1).Trim
+         dosyaNo = Split(Gelen(i), "=")(2).Trim
+         dosyaId = Split(Gelen(i), "=")(3).Trim
+         birimAdi = Split(Gelen(i), "=")(4).Trim
+         tarih = Split(Gelen(i), "=")(5).Trim
 
          If gLbl(i) Is Nothing Then
             gLbl(i) = New Label With {.AccessibleDescription = "", .Tag = ""} : PanelGelen.Controls.Add(gLbl(i))
@@ -82,18 +82,18 @@ Partial Public Class MainFrm
          ' ChrW(8199) is a figure space, one digit wide. It keeps indexes up to 99 aligned, and
          ' the two on the next lines indent the following lines under the index. For example, i =
          ' 0 gives a figure space, then "1 : ".
-         gLbl(i).Text = (i + 1).ToString.PadLeft(2, ChrW(8199)) & " : " & Tel & vbCrLf & StrDup(2, ChrW(8199)) & "   " & t & vbCrLf & StrDup(2, ChrW(8199)) & "   " & Dogum
+         gLbl(i).Text = (i + 1).ToString.PadLeft(2, ChrW(8199)) & " : " & birimAdi & vbCrLf & StrDup(2, ChrW(8199)) & "   " & dosyaNo & vbCrLf & StrDup(2, ChrW(8199)) & "   " & tarih
 
          ' Fields are joined with "^" on the label for the hover and click handlers.
-         gLbl(i).AccessibleDescription = Mail & "^" & n & "^" & t
+         gLbl(i).AccessibleDescription = dosyaId & "^" & birimId & "^" & dosyaNo
 
-         gLbl(i).Left = 3 : gLbl(i).Top = a
+         gLbl(i).Left = 3 : gLbl(i).Top = rowTop
 
          gRed(i).BackColor = Color.OrangeRed : gRed(i).Text = "Ret"
-         gRed(i).Left = gLbl(i).Right + 3 : gRed(i).Top = a : gRed(i).Width = 45 : gRed(i).Height = gLbl(i).Height
+         gRed(i).Left = gLbl(i).Right + 3 : gRed(i).Top = rowTop : gRed(i).Width = 45 : gRed(i).Height = gLbl(i).Height
 
          gKab(i).BackColor = Color.YellowGreen : gKab(i).Text = "Kabul"
-         gKab(i).Left = gRed(i).Right + 3 : gKab(i).Top = a : gKab(i).Width = 45 : gKab(i).Height = gLbl(i).Height
+         gKab(i).Left = gRed(i).Right + 3 : gKab(i).Top = rowTop : gKab(i).Width = 45 : gKab(i).Height = gLbl(i).Height
 
          gLbl(i).Visible = True : gRed(i).Visible = True : gKab(i).Visible = True
 
@@ -109,7 +109,7 @@ Partial Public Class MainFrm
          End If
 
          ' Next row starts 3 px below this one.
-         a = a + gLbl(i).Height + 3
+         rowTop = rowTop + gLbl(i).Height + 3
       Next
 
    End Sub
