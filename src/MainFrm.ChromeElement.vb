@@ -227,7 +227,7 @@ Partial Public Class MainFrm
 					' Cancel wins over completion. If a flag is set or Chrome is gone when the
 					' loop ends, any result the task produced is dropped and "CANCEL" is returned.
 					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t IsNot Nothing AndAlso t.ThreadState = 0 Then
+						If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
 							t.Abort()
 						End If
 						Chrome_Cancel()
@@ -363,7 +363,7 @@ Partial Public Class MainFrm
 						End If
 					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
 					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t IsNot Nothing AndAlso t.ThreadState = 0 Then
+						If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
 							t.Abort()
 						End If
 						Chrome_Cancel()
@@ -389,7 +389,7 @@ Partial Public Class MainFrm
 						Application.DoEvents()
 					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
 					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t IsNot Nothing AndAlso t.ThreadState = 0 Then
+						If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
 							t.Abort()
 						End If
 						Chrome_Cancel()
@@ -443,7 +443,7 @@ Partial Public Class MainFrm
 			driver.SwitchTo.DefaultContent()
 			driver.FindElement(SELENIUM.By.TagName("body")).SendKeys(SELENIUM.Keys.Escape)
 			Threading.Thread.Sleep(10)
-			PostMessage(MeHWND(0), SHGFI_ICON, 27, 0)
+			PostMessage(MeHWND(0), WM_KEYDOWN, System.Windows.Forms.Keys.Escape, 0)
 			' The control that was active before the cancel gets focus back, through both the
 			' form's Focus and the native SetFocus on its handle.
 			If fFocus IsNot Nothing Then

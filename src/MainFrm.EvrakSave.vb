@@ -80,13 +80,13 @@ Show_File:
         If UNUL = "" Then Exit Sub
         Dim FList3() As String = System.IO.Directory.GetFiles(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & FoldeRPath, "*" & UNUL & "*.*", System.IO.SearchOption.TopDirectoryOnly)
         For Each FoundedPath In FList3
-            If FoundedPath.Trim <> "" Then ShellExecute(Me.Handle, "OPEN", FoundedPath, Nothing, Nothing, 1) : Exit Sub
+            If FoundedPath.Trim <> "" Then ShellExecute(Me.Handle, "OPEN", FoundedPath, Nothing, Nothing, SW_SHOWNORMAL) : Exit Sub
             FoundedPath = ""
         Next
         FoundedPath = ""
         Dim FList4() As String = System.IO.Directory.GetFiles(System.IO.Path.GetDirectoryName(MyDocumentsPath & "\" & FixPath(Split(EvrakTree.AccessibleDescription, "|")(0)) & "\" & FoldeRPath), "*" & UNUL & "*.*", System.IO.SearchOption.TopDirectoryOnly)
         For Each FoundedPath In FList4
-            If FoundedPath.Trim <> "" Then ShellExecute(Me.Handle, "OPEN", FoundedPath, Nothing, Nothing, 1) : Exit Sub
+            If FoundedPath.Trim <> "" Then ShellExecute(Me.Handle, "OPEN", FoundedPath, Nothing, Nothing, SW_SHOWNORMAL) : Exit Sub
             FoundedPath = ""
         Next
     End Sub

@@ -241,9 +241,9 @@ enddetay:
             ' Caption height (51) and border sizes (5, 6). The window is pushed to negative
             ' offsets and enlarged so its frame falls outside the tab. Example, border 1, caption
             ' 17, tab 800x600: x = -9, y = -26, size 818x635.
-            Dim tbHeight As Object = apiGetSystemMetrics(51)
-            Dim FrBorderW As Object = apiGetSystemMetrics(5)
-            Dim FrBorderH As Object = apiGetSystemMetrics(6)
+            Dim tbHeight As Object = apiGetSystemMetrics(SM_CYSMCAPTION)
+            Dim FrBorderW As Object = apiGetSystemMetrics(SM_CXBORDER)
+            Dim FrBorderH As Object = apiGetSystemMetrics(SM_CYBORDER)
             If ChromeIsApp = True Then
                 MoveWindow(MeHWND(0), (0 - (FrBorderW + 8)), (0 - (FrBorderH + 8 + tbHeight + 0)), PanelChrome.Width + ((FrBorderW + 8) * 2), PanelChrome.Height + (((FrBorderH + 8) * 2) + tbHeight + 0), 1)
             Else

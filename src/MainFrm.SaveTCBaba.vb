@@ -43,8 +43,7 @@ Partial Public Class MainFrm
                 IO.File.WriteAllText(AppPath & "\" & IIf(filetype = "", "generic", filetype) & IIf(filetype = "", "", "." & filetype), "1")
 
                 Dim JRConv = (AppPath & "\" & IIf(filetype = "", "generic", filetype) & IIf(filetype = "", "", "." & filetype))
-                ' 128 is FILE_ATTRIBUTE_NORMAL.
-                SHGetFileInfo(JRConv, 128, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON)
+                SHGetFileInfo(JRConv, FILE_ATTRIBUTE_NORMAL, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON)
 
                 My.Computer.FileSystem.DeleteFile(AppPath & "\" & IIf(filetype = "", "generic", filetype) & IIf(filetype = "", "", "." & filetype))
 
@@ -60,7 +59,7 @@ Partial Public Class MainFrm
                 shinfo = New SHFILEINFO
                 ' The folder icon is taken once from the Windows directory and cached under the
                 ' key "folder".
-                SHGetFileInfo(filetypetmp, 128, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON)
+                SHGetFileInfo(filetypetmp, FILE_ATTRIBUTE_NORMAL, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON)
                 ImageList1.Images.Add("folder", Icon.FromHandle(shinfo.hIcon))
                 DestroyIcon(shinfo.hIcon)
                 shinfo = New SHFILEINFO
