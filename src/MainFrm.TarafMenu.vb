@@ -32,11 +32,11 @@ Partial Public Class MainFrm
         ' < 0.
         BelgeTip = -1 'default
         ' A method is taken without asking only when exactly one button is enabled: Button1 maps
-        ' to Otomatik, Button2 to Mernis and Button3 to Manuel. Every handler in this region
+        ' to udf, Button2 to docx and Button3 to tif. Every handler in this region
         ' relies on the same mapping.
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             ' Only a non-negative method may reach InitCezaevi. If the dialog closes without
@@ -63,9 +63,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -87,9 +87,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -112,9 +112,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -136,9 +136,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -161,9 +161,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -186,9 +186,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -209,9 +209,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -232,9 +232,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -255,9 +255,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
@@ -279,9 +279,9 @@ Partial Public Class MainFrm
         BelgeMethodFrm.Button2.Enabled = True
         BelgeMethodFrm.Button3.Enabled = True
         BelgeTip = -1 'default
-        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Otomatik
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = eTebligatMethod.Mernis
-        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = eTebligatMethod.Manuel
+        If BelgeMethodFrm.Button1.Enabled = True And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.udf
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = True And BelgeMethodFrm.Button3.Enabled = False Then BelgeTip = Areofiletypes.docx
+        If BelgeMethodFrm.Button1.Enabled = False And BelgeMethodFrm.Button2.Enabled = False And BelgeMethodFrm.Button3.Enabled = True Then BelgeTip = Areofiletypes.tif
         If BelgeTip < 0 Then
             BelgeMethodFrm.ShowDialog(Me)
             If BelgeTip < 0 Then Exit Sub
