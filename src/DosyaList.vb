@@ -321,9 +321,10 @@ Public Class DosyaList
         ListObject.DataSource.Position = 0
         ListObject.Rows(0).Selected = True
 
-        ' The array is emptied before Rows is set, so every card is created again from the new
-        ' data.
+        ' The array is emptied and the count reset before Rows is set, so every card is created
+        ' again from the new data.
         Erase ListRow
+        m_Rows = 0
 
         Rows = ListObject.Rows.Count
 

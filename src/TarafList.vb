@@ -153,8 +153,10 @@ Partial Public Class TarafList
         Next
         ' set selection on first row
         ListObject.Rows(m_SelectedRow).Selected = True
-        ' The array is dropped only after every panel in it has been released.
+        ' The array is dropped only after every panel in it has been released, and the count with
+        ' it, so that Rows creates every panel again.
         ListRow = Nothing
+        m_Rows = 0
         Rows = ListObject.Rows.Count
         m_Suspend = False
     End Sub
