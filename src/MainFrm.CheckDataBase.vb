@@ -263,7 +263,9 @@ Partial Public Class MainFrm
             k = k + 1
         Loop While k <= 1
 
-        If DataStructureLocal = "" Or DataStructureMain = "" Then GoTo QuitSub
+        ' A schema read that failed leaves a snapshot without some tables or columns, which would
+        ' start a rebuild that leaves them empty: the update is then not tried.
+        If DataStructureLocal = "" Or DataStructureMain = "" Or Err.Number <> 0 Then GoTo QuitSub
 
         Dim lsDataStructureMain As String = ""
         Dim lsDataStructureLocal As String = ""
@@ -741,7 +743,8 @@ TryDBUpdate:
             Application.DoEvents()
         Loop Until My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") = False Or Math.Abs(DateDiff(DateInterval.Second, StartTime, Now)) >= 10
 
-        ' If Elreto.db is still there, the update is abandoned and QuitSub discards the new copy.
+        ' If Elreto.db is still there, the update is abandoned: QuitSub opens it again and discards
+        ' the new copy.
         If My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") Then GoTo QuitSub
 
         ' The filled template copy becomes the new Elreto.db.
@@ -788,6 +791,10 @@ QuitErr:
         HrMs2 = ""
         WriteLog(Err, HrMs2 & IIf(HrMs2 <> "", "(", "") & MethodBase.GetCurrentMethod().Name & IIf(HrMs2 <> "", ")", ""), "")
         MsgBox("Veri tabanı güncelleştirmesi sırasında hata oluştu." & vbNewLine & vbNewLine & Err.Description, MsgBoxStyle.OkOnly, "Elreto Uzlaştırmacı Uygulaması")
+        ' A move that failed after the connections were closed leaves no Connection, and perhaps
+        ' the database under its backup name: it is put back and opened again.
+        If Connection Is Nothing Then If Not My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") Then My.Computer.FileSystem.MoveFile(AppPath & "\Elreto_Eski_Sürüm.db", AppPath & "\Elreto.db")
+        If Connection Is Nothing Then Connection = New SQLiteConnection("Data Source=" & AppPath & "\Elreto.db" & ";Version=3;") : Connection.Open()
 
         ToolStripProgressBar1.Visible = False
         StatusLabel4.Width = 65
@@ -799,6 +806,11 @@ QuitErr:
 ' This is the common exit. It runs both when no update is needed and after an update, and any
 ' ElretoEmpty.db still present is deleted.
 QuitSub:
+
+        ' A move that failed after the connections were closed leaves no Connection, and perhaps
+        ' the database under its backup name: it is put back and opened again.
+        If Connection Is Nothing Then If Not My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") Then My.Computer.FileSystem.MoveFile(AppPath & "\Elreto_Eski_Sürüm.db", AppPath & "\Elreto.db")
+        If Connection Is Nothing Then Connection = New SQLiteConnection("Data Source=" & AppPath & "\Elreto.db" & ";Version=3;") : Connection.Open()
 
         ' The template connection is closed first, since an open file cannot be deleted.
         If ConnectionYedek IsNot Nothing Then If ConnectionYedek.State <> ConnectionState.Closed Then ConnectionYedek.Close()

@@ -5,6 +5,14 @@ Public Class StartUpTests
 
     Private Shared ReadOnly Today As String = Now.ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
 
+    ''' <summary>A try database of an older schema: TC without the column defaultdoc.</summary>
+    Private Shared Function Older() As Byte()
+        Return AppRun.SeedWith(
+            "insert into kod (kod,ilkzaman,zaman) values ('384951','" & Today & "','" & Today & "')",
+            "insert into TC (tcme,isim,sicil,son,showalert) values ('12345678950','AYŞE YILMAZ','U-1234',1,0)",
+            "alter table TC drop column defaultdoc")
+    End Function
+
     <Fact>
     Public Sub FirstRun_WritesTheSeedDatabase()
         Using app As New AppRun(Nothing)
@@ -28,11 +36,7 @@ Public Class StartUpTests
 
     <Fact>
     Public Sub CheckDataBase_MigratesAnOlderDatabaseKeepingItsRows()
-        Dim older As Byte() = AppRun.SeedWith(
-            "insert into kod (kod,ilkzaman,zaman) values ('384951','" & Today & "','" & Today & "')",
-            "insert into TC (tcme,isim,sicil,son,showalert) values ('12345678950','AYŞE YILMAZ','U-1234',1,0)",
-            "alter table TC drop column defaultdoc")
-        Using app As New AppRun(older, "kvkk", "nonew")
+        Using app As New AppRun(Older(), "kvkk", "nonew")
             Dim until As Date = Now.AddMinutes(20)
             Do Until File.Exists(Path.Combine(app.Folder, "Elreto_Eski_Sürüm.db")) Or Now > until Or app.Program.HasExited
                 Threading.Thread.Sleep(2000)
@@ -41,6 +45,18 @@ Public Class StartUpTests
             Assert.Equal("1", app.Query("select count(*) from pragma_table_info('TC') where name='defaultdoc'"))
             Assert.Equal("AYŞE YILMAZ", app.Query("select isim from TC where tcme='12345678950'"))
             Assert.Equal("384951", app.Query("select kod from kod"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckDataBase_WhenTheOlderFileCannotBeMovedAside_GoesOnWithTheDatabase()
+        Using app As New AppRun(Older(), "kvkk", "nonew")
+            ' A folder under the backup's name makes the move of Elreto.db fail.
+            Directory.CreateDirectory(Path.Combine(app.Folder, "Elreto_Eski_Sürüm.db"))
+            Dim message As String = app.WaitForWindow(AppRun.Title, 1200)
+            Assert.NotNull(message)
+            app.PressEnter(message)
+            Assert.NotNull(app.WaitForWindow(AppRun.Title & "... (Sürüm: 1.0.0.0) Deneme kullanımı için 30 gün kaldı.", 120))
         End Using
     End Sub
 
