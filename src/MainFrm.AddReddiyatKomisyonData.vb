@@ -243,10 +243,10 @@ Partial Public Class MainFrm
                 ' read, and bCancel is checked right after.
                 Application.DoEvents()
 
-                ' Cancelling jumps to label 10. That skips the totals row, the removal of trailing
-                ' rows, ResumeLayout and the INIT marker, but the grid is still unfrozen and the
-                ' timers restarted.
-                If bCancel = True Then GoTo 10
+                ' Cancelling resumes the layout and jumps to label 10. That skips the totals row,
+                ' the removal of trailing rows and the INIT marker, but the grid is still unfrozen
+                ' and the timers restarted.
+                If bCancel = True Then ReddiyatList.ResumeLayout(False) : GoTo 10
 
                 ' Rows are reused by position. rowNumber is the 1-based record count, so a new
                 ' row is added only when the grid has fewer rows than records read so far.
@@ -261,7 +261,7 @@ Partial Public Class MainFrm
 
                     Application.DoEvents()
 
-                    If bCancel = True Then GoTo 10
+                    If bCancel = True Then ReddiyatList.ResumeLayout(False) : GoTo 10
 
                     If column.Name <> "Reddiyat_No" Then
 
@@ -386,6 +386,9 @@ Partial Public Class MainFrm
 
         Dim Veri As Object = ""
 
+        ' The boxes are emptied first, so a user without a row, or with fewer parts, is not shown
+        ' the previous user's values.
+        txtPuan.Text = "" : txtOrtalama.Text = "" : txtUzAdet.Text = ""
         ' Only the first matching row is used.
         Veri = DataSet.Tables(0).Rows(0).Item("veri").ToString
 
