@@ -101,10 +101,11 @@ Partial Public Class MainFrm
         Dim bb As Object = 1
         Dim LLL As Object = ""
         ' For each colon, the text since bb is the label. The value runs to the last line feed
-        ' before the next colon, or to the end of the text. Example: "Evrak ID:123" CRLF
-        ' "Konu:Ödeme" gives "Evrak ID" = "123" and "Konu" = "Ödeme".
+        ' before the next colon on a later line, or to the end of the text, so a colon inside a
+        ' value (a time) is part of it. Example: "Evrak ID:123" CRLF "Konu:Ödeme" gives "Evrak ID"
+        ' = "123" and "Konu" = "Ödeme".
         For lint As Integer = 1 To Len(Nod.ToolTipText)
-            If Mid(Nod.ToolTipText, lint, 1) = ":" Then
+            If Mid(Nod.ToolTipText, lint, 1) = ":" And lint >= bb Then
                 ' Labels are shortened and double spaces collapsed so the label column stays
                 ' narrow.
                 LastNot = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(Mid(Nod.ToolTipText, bb, lint - bb), "sisteme", "", 1, -1, CompareMethod.Text), "evrakın", "", 1, -1, CompareMethod.Text), "gönderen", "Gön.", 1, -1, CompareMethod.Text), "gönderildiği", "Gön.", 1, -1, CompareMethod.Text), "onaylandığı", "Onay", 1, -1, CompareMethod.Text).Trim
@@ -113,7 +114,7 @@ Partial Public Class MainFrm
                 Loop
                 bb = lint + 1
                 For lint2 As Object = bb To Len(Nod.ToolTipText)
-                    If Mid(Nod.ToolTipText, lint2, 1) = ":" Or lint2 = Len(Nod.ToolTipText) Then
+                    If (Mid(Nod.ToolTipText, lint2, 1) = ":" And InStr(Mid(Nod.ToolTipText, bb, lint2 - bb), vbLf) > 0) Or lint2 = Len(Nod.ToolTipText) Then
                         If lint2 = Len(Nod.ToolTipText) Then
                             Not01 = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(Mid(Nod.ToolTipText, bb).Trim, vbCrLf & vbTab, " ", 1, -1, CompareMethod.Text), vbCrLf, " ", 1, -1, CompareMethod.Text), vbCrLf, " ", 1, -1, CompareMethod.Text), vbTab, " ", 1, -1, CompareMethod.Text), vbCr, "", 1, -1, CompareMethod.Text), vbLf, "", 1, -1, CompareMethod.Text)
                             Do While InStr(1, Not01, "  ") > 0

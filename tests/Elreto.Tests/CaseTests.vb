@@ -17,7 +17,7 @@ Public Class CaseWindow
     Public Shared Function CaseData() As String()
         Dim now As String = Date.Now.ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
         Dim days = Function(n As Integer) Date.Now.AddDays(-n).ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
-        Dim documents As String = JSonParse("{""tumEvraklar"":{""Gelen Evraklar"":[{""evrakId"":""5001"",""tur"":""Uzlastirma Bürosuna Gönderme Karari"",""evrakTarihi"":""01.12.2026""},{""evrakId"":""5002"",""tur"":""Uzlaştırmacı Görevlendirme-Teslim Tutanağı"",""evrakTarihi"":""05.12.2026""}]},""son20Evrak"":[]}")
+        Dim documents As String = JSonParse("{""tumEvraklar"":{""Gelen Evraklar"":[{""evrakId"":""5001"",""tur"":""Uzlastirma Bürosuna Gönderme Karari"",""evrakTarihi"":""01.12.2026""},{""evrakId"":""5002"",""tur"":""Uzlaştırmacı Görevlendirme-Teslim Tutanağı"",""evrakTarihi"":""05.12.2026"",""sistemeGonderildigiTarih"":""05.12.2026 14:30:00""}]},""son20Evrak"":[]}")
         Dim dosya As String = "insert into Dosya (tcme,dosyaId,esasNo,birimAdi,dosyaDurumu,uzlastirmaciDosyaDurumu,gorevlendirmeTarihi,gorevlendirmeSuresi,sorusturmaNo,suç,savcı,evrakQueryId,evrakResponse) values ('12345678950',"
         Dim taraf As String = "insert into Taraf (tcme,dosyaId,guncelKisiKurumNo,tcNo,adi,soyadi,kisiKurumAdi,tarafSifati,bilgi,adres,telefon) values ('12345678950',"
         Return {
@@ -229,6 +229,8 @@ Public Class CaseTests
         W.Frm.EvrakTree.SelectedNode = docs(1)
         Application.DoEvents()
         Assert.Contains(W.Frm.PanelEvrakDetay.Controls.OfType(Of TextBox).Where(Function(t) t.Visible), Function(t) t.Text = "1234567890123")
+        ' A time's colon stays in its value.
+        Assert.Contains(W.Frm.PanelEvrakDetay.Controls.OfType(Of TextBox).Where(Function(t) t.Visible), Function(t) t.Text = "05.12.2026 14:30:00")
     End Sub
 
     <Fact>
@@ -249,6 +251,15 @@ Public Class CaseTests
         Assert.Equal(1L, W.Parties.SelectedRow)
         CallPrivate(W.Cases, "DosyaList_PreviewKeyDown", W.Cases, New PreviewKeyDownEventArgs(Keys.Home))
         Assert.Equal(1L, W.Cases.SelectedRow)
+    End Sub
+
+    <Fact>
+    Public Sub Komisyon_ShowsTheUsersScore_AndNoneOfItForAUserWithoutOne()
+        W.Db("insert into Komisyon (tcme,veri) values ('12345678950','72=65=40=01.12.2026')")
+        CallPrivate(W.Frm, "AddKomisyonData", "12345678950")
+        Assert.Equal({"72", "65", "40"}, {W.Frm.txtPuan.Text, W.Frm.txtOrtalama.Text, W.Frm.txtUzAdet.Text})
+        CallPrivate(W.Frm, "AddKomisyonData", "10000000146")
+        Assert.Equal({"", "", ""}, {W.Frm.txtPuan.Text, W.Frm.txtOrtalama.Text, W.Frm.txtUzAdet.Text})
     End Sub
 
     <Fact>
