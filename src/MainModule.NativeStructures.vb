@@ -21,9 +21,9 @@ Partial Module MainModule
 #Region "Api declarations, constants and structures"
 
     Structure WINDOWPLACEMENT
-        Public Length As Long
-        Public flags As Long
-        Public showCmd As Long
+        Public Length As Integer
+        Public flags As Integer
+        Public showCmd As Integer
         Public ptMinPosition As POINTAPI
         Public ptMaxPosition As POINTAPI
         Public rcNormalPosition As RECT
