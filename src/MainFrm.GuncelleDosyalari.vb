@@ -61,8 +61,8 @@ Partial Public Class MainFrm
             ResponseTxt = ""
             GetDataFromWeb(GetDataType.TümDosyalar, "", "", "")
             ' ResponseTxt is cleared before the call so a previous response is never parsed again.
-            ' NODATA or CANCEL here jumps to endDosya with an empty list; after NODATA every case is
-            ' then marked KAPALI.
+            ' NODATA or CANCEL here jumps to endDosya with an empty list; after NODATA every case of
+            ' this user is then marked KAPALI.
             If ResponseTxt.ToString.Trim = "NODATA" Or ResponseTxt.ToString.Trim = "CANCEL" Then
                 GoTo endDosya
             End If
@@ -631,10 +631,11 @@ endDosya:
             Dim tmpComm As New SQLiteCommand
             tmpComm.Connection = Connection
             tmpComm.CommandType = CommandType.Text
-            ' Closes every case whose esasNo was not in the open-cases download, whatever its
-            ' tcme. Cases that came only from the first download therefore end up KAPALI, even
-            ' though the first pass stored another status.
-            tmpComm.CommandText = "update Dosya set dosyaDurumu='KAPALI' where esasNo not in (" + dosyalar + ")"
+            ' Closes every case of this user whose esasNo was not in the open-cases download.
+            ' Cases that came only from the first download therefore end up KAPALI, even though
+            ' the first pass stored another status.
+            tmpComm.CommandText = "update Dosya set dosyaDurumu='KAPALI' where tcme=@tcme and esasNo not in (" + dosyalar + ")"
+            tmpComm.Parameters.AddWithValue("@tcme", gTC)
             Using updateCommand As SQLiteCommand = tmpComm
                 Dim sQuerySer As String = ""
                 Err.Clear()
@@ -649,9 +650,10 @@ endDosya:
             Dim tmpComm As New SQLiteCommand
             tmpComm.Connection = Connection
             tmpComm.CommandType = CommandType.Text
-            ' The portal sent no open case (NODATA), so every row in Dosya, for every tcme, is set
-            ' to KAPALI. Without a connection, or after a cancel, the cases are left as they are.
-            tmpComm.CommandText = "update Dosya set dosyaDurumu='KAPALI'"
+            ' The portal sent no open case (NODATA), so every case of this user is set to KAPALI.
+            ' Without a connection, or after a cancel, the cases are left as they are.
+            tmpComm.CommandText = "update Dosya set dosyaDurumu='KAPALI' where tcme=@tcme"
+            tmpComm.Parameters.AddWithValue("@tcme", gTC)
             Using updateCommand As SQLiteCommand = tmpComm
                 Dim sQuerySer As String = ""
                 Err.Clear()
