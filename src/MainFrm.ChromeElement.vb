@@ -32,8 +32,8 @@ Partial Public Class MainFrm
 		Dim cMethod As String = Split(cCommand, "~")(4).Trim
 		Dim cValue As String = Split(cCommand, "~")(5).Trim
 
-		' Timers stay stopped while the browser is driven. The cancel, cookie and unknown-type
-		' exits restart them with this saved state.
+		' Timers stay stopped while the browser is driven. Every exit restarts them with this
+		' saved state.
 		Dim cStartTimers = StopTimers()
 
 
@@ -247,7 +247,8 @@ Partial Public Class MainFrm
 				End If
 
 				' An exception inside the task is not rethrown here. A lookup that fails leaves r
-				' as Nothing.
+				' as Nothing. The timers come back as they were, as on the other exits.
+				StartTimers(cStartTimers)
 				Return r
 
 			' If the locator kind or method is not one of the listed names, a stays Nothing and
