@@ -101,8 +101,11 @@ Partial Public Class MainFrm
                 ' rd is a shared field, so a reader left open by an earlier query is closed before
                 ' it is reused.
                 If rd IsNot Nothing Then If Not rd.IsClosed Then rd.Close()
+                ' A failed query leaves Err set, and its rows are then not read: under Resume Next a
+                ' failing Read would enter the loop body again and again.
+                Err.Clear()
                 rd = Command.ExecuteReader
-                If rd.HasRows Then
+                If Err.Number = 0 AndAlso rd.HasRows Then
                     Do While rd.Read
 
                         ProcessAdd((rd("adi").ToString & " " & rd("soyadi").ToString).Replace("-", " ") & " Telefonları Güncelleniyor-" & Split(ProcessListN.Text, "-")(1) & "-" & Split(ProcessListN.Text, "-")(2) & "-" & rd("guncelKisiKurumNo").ToString)
