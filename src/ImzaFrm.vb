@@ -750,22 +750,24 @@ DevamEt2:
                         ' Panning only moves an edge that lies past the 10-pixel margin. The
                         ' top-left stays at or above 10 and the bottom-right at or beyond the size
                         ' minus 10. An image smaller than the view does not move.
-                        Dim hdY = SizeY + (MouseEvent.Y - FirstPoint.Y)
-                        If MouseEvent.Y > FirstPoint.Y And SizeY < 10 Then
+                        Dim hdY = SizeY + (MouseEvent.Y - OldPoint.Y)
+                        If MouseEvent.Y > OldPoint.Y And SizeY < 10 Then
                             If hdY > 10 Then hdY = 10
                             SizeY = hdY
-                        ElseIf MouseEvent.Y < FirstPoint.Y And SizeY + SizeH > Imzam.Height - 10 Then
+                        ElseIf MouseEvent.Y < OldPoint.Y And SizeY + SizeH > Imzam.Height - 10 Then
                             If (hdY + SizeH) < (Imzam.Height - 10) Then hdY = (Imzam.Height - 10) - SizeH
                             SizeY = hdY
                         End If
-                        Dim hdX = SizeX + (MouseEvent.X - FirstPoint.X)
-                        If MouseEvent.X > FirstPoint.X And SizeX < 10 Then
+                        Dim hdX = SizeX + (MouseEvent.X - OldPoint.X)
+                        If MouseEvent.X > OldPoint.X And SizeX < 10 Then
                             If hdX > 10 Then hdX = 10
                             SizeX = hdX
-                        ElseIf MouseEvent.X < FirstPoint.X And SizeX + SizeW > Imzam.Width - 10 Then
+                        ElseIf MouseEvent.X < OldPoint.X And SizeX + SizeW > Imzam.Width - 10 Then
                             If (hdX + SizeW) < (Imzam.Width - 10) Then hdX = (Imzam.Width - 10) - SizeW
                             SizeX = hdX
                         End If
+                        ' Each move pans by its own step from the last point, not by the whole drag.
+                        OldPoint = MouseEvent.Location
                     Case "SELECTION"
                         If MouseEvent.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
                         ' Normalises the drag so a drag in any direction gives a positive width
@@ -818,8 +820,8 @@ DevamEt2:
                             ' Undo için ekler
                             iClone = NewImage
                         End If
-                        ' Only the pencil path moves OldPoint, so each segment joins the last one.
-                        ' For the selection tool OldPoint stays at the press point.
+                        ' The pencil path moves OldPoint, so each segment joins the last one, as the
+                        ' hand path does. For the selection tool OldPoint stays at the press point.
                         OldPoint = MouseEvent.Location
                     Case "PICKIN"
                     Case "PICKOUT"

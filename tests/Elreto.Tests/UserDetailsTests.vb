@@ -67,6 +67,20 @@ Public Class UserDetailsTests
     End Sub
 
     <Fact>
+    Public Sub Imza_DraggingWithTheHand_PansByTheDistanceMoved()
+        Using frm As New ImzaFrm With {.iClone = New Bitmap(2000, 1000)}
+            frm.Show()
+            frm.BtnToolGeneral.PerformClick()
+            frm.Imzam.Refresh()
+            Dim left As Integer = GetPrivate(frm, "SizeX")
+            CallPrivate(frm, "Imzam_MouseDown", frm.Imzam, New MouseEventArgs(MouseButtons.Left, 1, 500, 300, 0))
+            CallPrivate(frm, "Imzam_MouseMove", frm.Imzam, New MouseEventArgs(MouseButtons.Left, 0, 490, 300, 0))
+            CallPrivate(frm, "Imzam_MouseMove", frm.Imzam, New MouseEventArgs(MouseButtons.Left, 0, 480, 300, 0))
+            Assert.Equal(left - 20, GetPrivate(frm, "SizeX"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Bilgilerim_ShowsAddressAndPhone_AndLeavingEachBoxSavesIt()
         Adresim = "Kızılay Mah. No 9" : Telefonum = "532 123 4567"
         CallPrivate(Main, "BtnBilgilerim_Click", Nothing, EventArgs.Empty)
