@@ -743,8 +743,8 @@ TryDBUpdate:
             Application.DoEvents()
         Loop Until My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") = False Or Math.Abs(DateDiff(DateInterval.Second, StartTime, Now)) >= 10
 
-        ' If Elreto.db is still there, the update is abandoned: QuitSub opens it again and discards
-        ' the new copy.
+        ' If Elreto.db is still there, the update is abandoned: QuitSub discards the new copy, and
+        ' Loading opens Elreto.db again.
         If My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") Then GoTo QuitSub
 
         ' The filled template copy becomes the new Elreto.db.
@@ -791,10 +791,9 @@ QuitErr:
         HrMs2 = ""
         WriteLog(Err, HrMs2 & IIf(HrMs2 <> "", "(", "") & MethodBase.GetCurrentMethod().Name & IIf(HrMs2 <> "", ")", ""), "")
         MsgBox("Veri tabanı güncelleştirmesi sırasında hata oluştu." & vbNewLine & vbNewLine & Err.Description, MsgBoxStyle.OkOnly, "Elreto Uzlaştırmacı Uygulaması")
-        ' A move that failed after the connections were closed leaves no Connection, and perhaps
-        ' the database under its backup name: it is put back and opened again.
+        ' A move that failed after the connections were closed may leave the database under its
+        ' backup name: it is put back, and Loading opens it again.
         If Connection Is Nothing Then If Not My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") Then My.Computer.FileSystem.MoveFile(AppPath & "\Elreto_Eski_Sürüm.db", AppPath & "\Elreto.db")
-        If Connection Is Nothing Then Connection = New SQLiteConnection("Data Source=" & AppPath & "\Elreto.db" & ";Version=3;") : Connection.Open()
 
         ToolStripProgressBar1.Visible = False
         StatusLabel4.Width = 65
@@ -806,11 +805,6 @@ QuitErr:
 ' This is the common exit. It runs both when no update is needed and after an update, and any
 ' ElretoEmpty.db still present is deleted.
 QuitSub:
-
-        ' A move that failed after the connections were closed leaves no Connection, and perhaps
-        ' the database under its backup name: it is put back and opened again.
-        If Connection Is Nothing Then If Not My.Computer.FileSystem.FileExists(AppPath & "\Elreto.db") Then My.Computer.FileSystem.MoveFile(AppPath & "\Elreto_Eski_Sürüm.db", AppPath & "\Elreto.db")
-        If Connection Is Nothing Then Connection = New SQLiteConnection("Data Source=" & AppPath & "\Elreto.db" & ";Version=3;") : Connection.Open()
 
         ' The template connection is closed first, since an open file cannot be deleted.
         If ConnectionYedek IsNot Nothing Then If ConnectionYedek.State <> ConnectionState.Closed Then ConnectionYedek.Close()

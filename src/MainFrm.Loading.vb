@@ -101,15 +101,15 @@ Partial Public Class MainFrm
 
         Application.DoEvents() : If bCancel Then Exit Sub
 
-        If Not (Connection Is Nothing) Then
+        ' CheckDataBase leaves no Connection when an update fails after it closed it; that case is
+        ' opened again here as well.
+        If Connection Is Nothing OrElse Connection.State <> ConnectionState.Open Then
+            If Not (Connection Is Nothing) Then Connection.Dispose()
+
+            Connection = Nothing : Connection = New SQLite.SQLiteConnection("Data Source=" & AppPath & "\Elreto.db" & ";Version=3;") : Err.Clear() : Connection.Open()
+
             If Connection.State <> ConnectionState.Open Then
-                If Not (Connection Is Nothing) Then Connection.Dispose()
-
-                Connection = Nothing : Connection = New SQLite.SQLiteConnection("Data Source=" & AppPath & "\Elreto.db" & ";Version=3;") : Err.Clear() : Connection.Open()
-
-                If Connection.State <> ConnectionState.Open Then
-                    Prc = "" : WriteLog(Err(), Prc & IIf(Prc <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod.Name & IIf(Prc <> "", ")", ""), "") : MsgBox("3. aşamada yerel veri dosyasına erişilemiyor..." & vbCrLf & Err.Description, MsgBoxStyle.OkOnly, "Elreto Uzlaştırmacı Uygulaması") : Me.Close() : Exit Sub
-                End If
+                Prc = "" : WriteLog(Err(), Prc & IIf(Prc <> "", "(", "") & System.Reflection.MethodBase.GetCurrentMethod.Name & IIf(Prc <> "", ")", ""), "") : MsgBox("3. aşamada yerel veri dosyasına erişilemiyor..." & vbCrLf & Err.Description, MsgBoxStyle.OkOnly, "Elreto Uzlaştırmacı Uygulaması") : Me.Close() : Exit Sub
             End If
         End If
 
