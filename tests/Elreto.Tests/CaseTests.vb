@@ -228,9 +228,10 @@ Public Class CaseTests
         Assert.Equal({"Uzlastirma Bürosuna Gönderme Karari", "Uzlaştırmacı Görevlendirme-Teslim Tutanağı"}, docs.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
         W.Frm.EvrakTree.SelectedNode = docs(1)
         Application.DoEvents()
-        Assert.Contains(W.Frm.PanelEvrakDetay.Controls.OfType(Of TextBox).Where(Function(t) t.Visible), Function(t) t.Text = "1234567890123")
+        Dim shown = W.Frm.PanelEvrakDetay.Controls.OfType(Of TextBox).Where(Function(t) t.Visible)
+        Assert.Contains(shown, Function(t) t.Text = "1234567890123")
         ' A time's colon stays in its value.
-        Assert.Contains(W.Frm.PanelEvrakDetay.Controls.OfType(Of TextBox).Where(Function(t) t.Visible), Function(t) t.Text = "05.12.2026 14:30:00")
+        Assert.Contains(shown, Function(t) t.Text = "05.12.2026 14:30:00")
     End Sub
 
     <Fact>
