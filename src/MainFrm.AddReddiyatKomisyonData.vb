@@ -199,12 +199,12 @@ Partial Public Class MainFrm
         ' be reused in place below.
         ReddiyatList.Rows.RemoveAt(ReddiyatList.Rows.Count - 1)
 
-        Dim Masraf As Single = 0
-        Dim Ucret As Single = 0
-        Dim ToplamMiktar As Single = 0
-        Dim YatirilanMiktar As Single = 0
-        Dim GelirVergisi As Single = 0
-        Dim DamgaVergisi As Single = 0
+        Dim Masraf As Decimal = 0
+        Dim Ucret As Decimal = 0
+        Dim ToplamMiktar As Decimal = 0
+        Dim YatirilanMiktar As Decimal = 0
+        Dim GelirVergisi As Decimal = 0
+        Dim DamgaVergisi As Decimal = 0
         Dim row As DataGridViewRow = Nothing
 
         Dim rowNumber = 0
@@ -231,9 +231,12 @@ Partial Public Class MainFrm
 
         End If
 
+        ' A failed query leaves Err set, and its rows are then not read: under Resume Next a
+        ' failing Read would enter the loop body again and again, adding rows.
+        Err.Clear()
         rd = Command.ExecuteReader()
 
-        If rd.HasRows Then
+        If Err.Number = 0 AndAlso rd.HasRows Then
 
             While rd.Read
 
@@ -284,12 +287,12 @@ Partial Public Class MainFrm
                 ' still gets a grid row.
                 If rd("dosyaNo").ToString.Trim <> "" Then
 
-                    Masraf = Masraf + CSng(rd("masraf").ToString.Trim)
-                    Ucret = Ucret + CSng(rd("ucret").ToString.Trim)
-                    ToplamMiktar = ToplamMiktar + CSng(rd("toplamMiktar").ToString.Trim)
-                    YatirilanMiktar = YatirilanMiktar + CSng(rd("yatirilanMiktar").ToString.Trim)
-                    GelirVergisi = GelirVergisi + CSng(rd("gelirVergisi").ToString.Trim)
-                    DamgaVergisi = DamgaVergisi + CSng(rd("damgaVergisi").ToString.Trim)
+                    Masraf = Masraf + CDec(rd("masraf").ToString.Trim)
+                    Ucret = Ucret + CDec(rd("ucret").ToString.Trim)
+                    ToplamMiktar = ToplamMiktar + CDec(rd("toplamMiktar").ToString.Trim)
+                    YatirilanMiktar = YatirilanMiktar + CDec(rd("yatirilanMiktar").ToString.Trim)
+                    GelirVergisi = GelirVergisi + CDec(rd("gelirVergisi").ToString.Trim)
+                    DamgaVergisi = DamgaVergisi + CDec(rd("damgaVergisi").ToString.Trim)
 
 
                 End If

@@ -265,13 +265,27 @@ Public Class CaseTests
 
     <Fact>
     Public Sub Reddiyatlarım_ListsThePaymentsWithTheirTotal()
-        W.Db("insert into Reddiyat (tcme,dosyaNo,birimAdi,masraf,ucret,toplamMiktar,yatirilanMiktar,gelirVergisi,damgaVergisi,ggEvrakId) values ('12345678950','2026/401 UZL','Ankara','100','1500','1600','1400','150','50','8001'), ('12345678950','2026/402 UZL','Ankara','20','300','320','280','30','10','8002')")
+        W.Db("insert into Reddiyat (tcme,dosyaNo,birimAdi,masraf,ucret,toplamMiktar,yatirilanMiktar,gelirVergisi,damgaVergisi,ggEvrakId) values ('12345678950','2026/401 UZL','Ankara','100','1500','999999,99','1400','150','50','8001'), ('12345678950','2026/402 UZL','Ankara','20','300','320','280','30','10','8002')")
         CallPrivate(W.Frm, "AddReddiyatData", "12345678950")
         Dim grid As DataGridView = W.Frm.ReddiyatList
         Assert.Equal(3, grid.Rows.Count)
         Assert.Equal("2026/402 UZL", grid.Rows(0).Cells("Reddiyat_dosyaNo").Value)
         Assert.Equal("TOPLAM :", grid.Rows(2).Cells("Reddiyat_birimAdi").Value)
         Assert.Equal(1800.0F.ToString("N"), grid.Rows(2).Cells("Reddiyat_ucret").Value)
+        Assert.Equal(1000319.99D.ToString("N"), grid.Rows(2).Cells("Reddiyat_toplamMiktar").Value)
+        ' A query that fails leaves only the totals row; a cancel after 3 s ends a fill that loops.
+        W.Db("alter table Reddiyat rename to Redd")
+        Using guard As New Timer With {.Interval = 3000}
+            AddHandler guard.Tick, Sub() bCancel = True
+            guard.Start()
+            Try
+                CallPrivate(W.Frm, "AddReddiyatData", "12345678950")
+            Finally
+                bCancel = False
+                W.Db("alter table Redd rename to Reddiyat")
+            End Try
+        End Using
+        Assert.Equal(1, grid.Rows.Count)
     End Sub
 
     <Fact>
