@@ -636,11 +636,10 @@ TryDBUpdate:
                                             ' name, so "System.String" matches, as does any type
                                             ' name containing "text".
                                             If InStr(1, colType, "string", CompareMethod.Text) > 0 Or InStr(1, colType, "text", CompareMethod.Text) > 0 Then
-                                                ' Single quotes in text values are replaced by
-                                                ' spaces before the insert, so copied text can
-                                                ' differ from the source, e.g. "it's" is stored as
-                                                ' "it s".
-                                                Command1.Parameters.AddWithValue(sCol.ToString.Trim, ReplaceStr(rd(cmCol), "'", " ", 1, -1, CompareMethod.Text))
+                                                ' Text values go in as they are: as parameters
+                                                ' they need no quote replaced, and a NULL stays
+                                                ' NULL.
+                                                Command1.Parameters.AddWithValue(sCol.ToString.Trim, rd(cmCol))
                                             Else
                                                 Command1.Parameters.AddWithValue(sCol.ToString.Trim, rd(cmCol))
                                             End If

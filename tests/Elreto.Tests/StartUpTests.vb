@@ -10,6 +10,7 @@ Public Class StartUpTests
         Return AppRun.SeedWith(
             "insert into kod (kod,ilkzaman,zaman) values ('384951','" & Today & "','" & Today & "')",
             "insert into TC (tcme,isim,sicil,son,showalert) values ('12345678950','AYŞE YILMAZ','U-1234',1,0)",
+            "insert into Savcılar (tcme,savcı) values ('12345678950','AHMET D''ANGELO'), ('12345678950',NULL)",
             "alter table TC drop column defaultdoc")
     End Function
 
@@ -45,6 +46,9 @@ Public Class StartUpTests
             Assert.Equal("1", app.Query("select count(*) from pragma_table_info('TC') where name='defaultdoc'"))
             Assert.Equal("AYŞE YILMAZ", app.Query("select isim from TC where tcme='12345678950'"))
             Assert.Equal("384951", app.Query("select kod from kod"))
+            ' Text goes over as it is: an apostrophe stays, and so does a NULL.
+            Assert.Equal("AHMET D'ANGELO", app.Query("select savcı from Savcılar where savcı like '%''%'"))
+            Assert.Equal("1", app.Query("select count(*) from Savcılar where savcı is null"))
         End Using
     End Sub
 
