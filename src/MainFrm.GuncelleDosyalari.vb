@@ -28,8 +28,8 @@ Partial Public Class MainFrm
 
     ''' <summary>
     ''' Syncs the local Dosya table for gTC in two passes. The first pass covers all assigned cases,
-    ''' matched by dosyaNo. The second covers the open cases, matched by dosyaId, and also stores
-    ''' the parties. Cases missing from the second list are then closed.
+    ''' matched by their dosyaNo, kept in esasNo. The second covers the open cases, matched by
+    ''' dosyaId, and also stores the parties. Cases missing from the second list are then closed.
     ''' </summary>
     Private Sub GüncelleDosyaları(gTC As String, Optional gListing As Boolean = True)
         ' Any failing statement is skipped and execution continues with the next one. Database
@@ -138,7 +138,9 @@ Partial Public Class MainFrm
                             Dim mHour As String = dDate.Hour.ToString.PadLeft(2, "0")
                             Dim mMinute As String = dDate.Minute.ToString.PadLeft(2, "0")
                             Dim mSecond As String = dDate.Second.ToString.PadLeft(2, "0")
-                            tarih = mDay & "." & mMonth & "." & mYear & " " & mHour & ":" & mMinute & ":" & mSecond
+                            ' A case not yet approved has no date here, and that stays empty
+                            ' instead of the year-one date of the failed conversion.
+                            tarih = IIf(IsDate(tarih), mDay & "." & mMonth & "." & mYear & " " & mHour & ":" & mMinute & ":" & mSecond, "")
                             gorevOnayRedTarihi = tarih
                         Case "uzlastirmaciDosyaDurumu"
                             ' A row with fewer fields than the header throws on this index. The
@@ -209,9 +211,11 @@ Partial Public Class MainFrm
                 tmpDosyaID.CommandType = CommandType.Text
                 ' ifnull turns a missing row into an empty string, so ExecuteScalar never returns
                 ' DBNull and the comparison below decides between insert and update. This pass
-                ' looks the case up by dosyaNo; the open-cases pass uses dosyaId.
-                tmpDosyaID.CommandText = "select ifnull((select dosyaNo from Dosya where dosyaNo=@dosyaNo LIMIT 1),'') as dosyaNo"
+                ' looks the user's case up by esasNo, where the insert stores the served dosyaNo
+                ' and which the update matches; the open-cases pass uses dosyaId.
+                tmpDosyaID.CommandText = "select ifnull((select esasNo from Dosya where tcme=@tcme and esasNo=@dosyaNo LIMIT 1),'') as dosyaNo"
                 tmpDosyaID.Parameters.AddWithValue("@dosyaNo", esasNo)
+                tmpDosyaID.Parameters.AddWithValue("@tcme", gTC)
                 bRes = tmpDosyaID.ExecuteScalar <> ""
                 If bRes = False Then
                     ' evrakQueryId starts out equal to dosyaId, since @dosyaId appears twice in
@@ -285,7 +289,7 @@ Partial Public Class MainFrm
                                            & IIf(uzlSavciAdSoyad <> "", " , savcı=@savci", "") _
                                            & ", evrakQueryId=case when evrakQueryId='' then @dosyaId else evrakQueryId end " _
                                            & "where tcme=@tcme and " _
-                                           & "dosyaNo=@esasNo"
+                                           & "esasNo=@esasNo"
                     Dim tmpDAdd As New SQLiteCommand
                     tmpDAdd.Connection = Connection
                     tmpDAdd.CommandType = CommandType.Text
@@ -399,7 +403,9 @@ Partial Public Class MainFrm
                             Dim mHour As String = dDate.Hour.ToString.PadLeft(2, "0")
                             Dim mMinute As String = dDate.Minute.ToString.PadLeft(2, "0")
                             Dim mSecond As String = dDate.Second.ToString.PadLeft(2, "0")
-                            tarih = mDay & "." & mMonth & "." & mYear & " " & mHour & ":" & mMinute & ":" & mSecond
+                            ' A case not yet approved has no date here, and that stays empty
+                            ' instead of the year-one date of the failed conversion.
+                            tarih = IIf(IsDate(tarih), mDay & "." & mMonth & "." & mYear & " " & mHour & ":" & mMinute & ":" & mSecond, "")
                             gorevOnayRedTarihi = tarih
                         Case "uzlastirmaciDosyaDurumu"
                             uzlastirmaciDosyaDurumu = arrData(i).Split("~")(j).Trim

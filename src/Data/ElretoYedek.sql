@@ -31,8 +31,8 @@
 --     existing row instead (TC, Taraf, Talep, Reddiyat, Ozet, Komisyon, Istatistik). That only
 --     works if the insert fails on a duplicate, so those tables carry the key the fallback
 --     update uses. Savcılar and ptt get a key so that their unconditional inserts do not pile
---     up duplicates; Dosya gets one because its first refresh pass looks cases up by the
---     never-filled dosyaNo and would otherwise insert every case again on each refresh.
+--     up duplicates; Dosya gets one so that each user's case, by its portal id, is stored
+--     once.
 --     Every such insert runs under On Error Resume Next, so a refused duplicate is harmless.
 --     No other index is needed by the code.
 
@@ -84,7 +84,7 @@ CREATE TABLE Dosya (
     tcme                        TEXT DEFAULT '',
     dosyaId                     TEXT DEFAULT '',   -- portal case id
     esasNo                      TEXT DEFAULT '',   -- conciliation number (portal "dosyaNo")
-    dosyaNo                     TEXT DEFAULT '',   -- looked up by the first refresh pass (MainFrm.GuncelleDosyalari.vb); no code fills it
+    dosyaNo                     TEXT DEFAULT '',   -- no code fills or reads it; the portal's dosyaNo is kept in esasNo
     kayitNo                     TEXT DEFAULT '',
     birimAdi                    TEXT DEFAULT '',
     dosyaTurKod                 TEXT DEFAULT '',
