@@ -220,21 +220,22 @@ Partial Public Class MainFrm
 				' The lookup runs on a worker task while DoEvents keeps the form responsive. The
 				' wait ends on completion, on a user cancel, on a connect cancel while connecting,
 				' or when the Chrome check fails.
-				Using taskOpen As Threading.Tasks.Task = Threading.Tasks.Task.Run(a)
-					Do
-						Application.DoEvents()
-					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
-					' Cancel wins over completion. If a flag is set or Chrome is gone when the
-					' loop ends, any result the task produced is dropped and "CANCEL" is returned.
-					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
-							t.Abort()
-						End If
-						Chrome_Cancel()
-						StartTimers(cStartTimers)
-						Return "CANCEL"
+				' The task is not disposed: a wait that ends on a cancel, or on the cookie, leaves it
+				' still running, and disposing a running task throws.
+				Dim taskOpen As Threading.Tasks.Task = Threading.Tasks.Task.Run(a)
+				Do
+					Application.DoEvents()
+				Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
+				' Cancel wins over completion. If a flag is set or Chrome is gone when the
+				' loop ends, any result the task produced is dropped and "CANCEL" is returned.
+				If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
+					If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
+						t.Abort()
 					End If
-				End Using
+					Chrome_Cancel()
+					StartTimers(cStartTimers)
+					Return "CANCEL"
+				End If
 
 				' cFuncName is blanked, so the log entry carries only this method's name, without
 				' parentheses.
@@ -346,32 +347,31 @@ Partial Public Class MainFrm
 						End Select
 				End Select
 
-				Using taskOpen As Threading.Tasks.Task = Threading.Tasks.Task.Run(a)
-					Do
-						Application.DoEvents()
-						' When waiting for the cookie, every loop pass polls JSESSIONID. The
-						' function returns as soon as the cookie is non-empty, even if the action
-						' task is still running.
-						If cCheckCookies = True Then
-							' The field is cleared first, so a value from an earlier read never
-							' survives a failed read.
-							JSESSIONID = ""
-							JSESSIONID = driver.Manage().Cookies.GetCookieNamed("JSESSIONID").Value.ToString.Trim
-							If JSESSIONID <> "" Then
-								StartTimers(cStartTimers)
-								Return "JSESSIONID"
-							End If
+				Dim taskOpen As Threading.Tasks.Task = Threading.Tasks.Task.Run(a)
+				Do
+					Application.DoEvents()
+					' When waiting for the cookie, every loop pass polls JSESSIONID. The
+					' function returns as soon as the cookie is non-empty, even if the action
+					' task is still running.
+					If cCheckCookies = True Then
+						' The field is cleared first, so a value from an earlier read never
+						' survives a failed read.
+						JSESSIONID = ""
+						JSESSIONID = If(driver.Manage().Cookies.GetCookieNamed("JSESSIONID")?.Value, "").Trim
+						If JSESSIONID <> "" Then
+							StartTimers(cStartTimers)
+							Return "JSESSIONID"
 						End If
-					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
-					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
-							t.Abort()
-						End If
-						Chrome_Cancel()
-						StartTimers(cStartTimers)
-						Return "CANCEL"
 					End If
-				End Using
+				Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
+				If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
+					If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
+						t.Abort()
+					End If
+					Chrome_Cancel()
+					StartTimers(cStartTimers)
+					Return "CANCEL"
+				End If
 
 				If Err.Number <> 0 Then
 					cFuncName = ""
@@ -385,19 +385,18 @@ Partial Public Class MainFrm
 				' right after the action still yields "CANCEL".
 				a = Sub() Application.DoEvents
 
-				Using taskOpen As Threading.Tasks.Task = Threading.Tasks.Task.Run(a)
-					Do
-						Application.DoEvents()
-					Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
-					If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
-						If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
-							t.Abort()
-						End If
-						Chrome_Cancel()
-						StartTimers(cStartTimers)
-						Return "CANCEL"
+				taskOpen = Threading.Tasks.Task.Run(a)
+				Do
+					Application.DoEvents()
+				Loop Until bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or (taskOpen.IsCompleted = True) Or CheckChrome(False, False) = False
+				If bCancel Or bCancelLoad Or (OnConnect And CancelConnect) Or CheckChrome(False, False) = False Then
+					If t IsNot Nothing AndAlso t.ThreadState = System.Threading.ThreadState.Running Then
+						t.Abort()
 					End If
-				End Using
+					Chrome_Cancel()
+					StartTimers(cStartTimers)
+					Return "CANCEL"
+				End If
 
 				If Err.Number <> 0 Then
 					cFuncName = ""

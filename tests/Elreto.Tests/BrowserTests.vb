@@ -41,8 +41,8 @@ Public Class BrowserTests
         Loop
     End Sub
 
-    <Fact>
-    Public Sub LoadHTML_FetchesAnAddressWithinTheBrowsersSession()
+    ''' <summary>Runs a step on the served page, in a new browser with its own profile.</summary>
+    Private Shared Sub OnThePage(stepOnPage As Action(Of ChromeDriver, String))
         Dim root As String = FreeRoot()
         Dim profile As String = Path.Combine(Path.GetTempPath(), "elreto-chromium-" & Guid.NewGuid.ToString("N"))
         Using listener As New HttpListener
@@ -56,13 +56,33 @@ Public Class BrowserTests
             options.AddArguments("--headless", "--no-sandbox", "--disable-gpu", "--disable-background-networking", "--disable-component-update",
                                  "--disable-sync", "--no-first-run", "--user-data-dir=" & profile)
             Using driver As New ChromeDriver(service, options)
-                driver.Navigate().GoToUrl(root)
-                Assert.Equal("{""adi"":""AYŞE"",""soyadi"":""YILMAZ""}", driver.LoadHTML(root & "data.json"))
-                driver.Quit()
+                Try
+                    driver.Navigate().GoToUrl(root)
+                    stepOnPage(driver, root)
+                Finally
+                    driver.Quit()
+                End Try
             End Using
             listener.Stop()
         End Using
         Directory.Delete(profile, True)
+    End Sub
+
+    <Fact>
+    Public Sub LoadHTML_FetchesAnAddressWithinTheBrowsersSession()
+        OnThePage(Sub(driver, root) Assert.Equal("{""adi"":""AYŞE"",""soyadi"":""YILMAZ""}", driver.LoadHTML(root & "data.json")))
+    End Sub
+
+    ''' <summary>
+    ''' The page has no JSESSIONID. No Chrome window of the program's own is known here, so the
+    ''' wait ends at once through the cancel exit, with the click possibly still running.
+    ''' </summary>
+    <Fact>
+    Public Sub ChromeElement_WaitingForASessionCookieNotYetSet_EndsItsWaitWithoutAnError()
+        OnThePage(Sub(driver, root)
+                      Dim frm As New MainFrm With {.driver = driver}
+                      Assert.Equal("CANCEL", CallPrivate(frm, "Chrome_Element", "TagName~body~~ACTION~Click~", True))
+                  End Sub)
     End Sub
 
 End Class
