@@ -251,7 +251,8 @@ dev:
                             Application.DoEvents()
                             If CancelSelectedIndex Then GoTo cik
                             ' Walks back line by line above the "Cumhuriyet Savcısı" line. It
-                            ' skips lines whose third non-blank character is in Rakamlar. The
+                            ' skips lines whose third non-blank character is in Rakamlar, and the
+                            ' line above a skipped one then ends where the skipped one begins. The
                             ' first line that passes becomes the prosecutor: upper-cased, with
                             ' digits and hyphens removed.
                             If Mid(doc_text, i4, 1) = vbLf And InStr(1, Rakamlar, Mid(Mid(doc_text, i4 + 1, satirbas - i4).Trim, 3, 1)) <= 0 Then
@@ -259,6 +260,7 @@ dev:
                                 gönderensavcı1 = ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(ReplaceStr(gönderensavcı1, "0", ""), "1", ""), "2", ""), "3", ""), "4", ""), "5", ""), "6", ""), "7", ""), "8", ""), "9", "")
                                 GoTo devam
                             End If
+                            If Mid(doc_text, i4, 1) = vbLf Then satirbas = i4
                         Next
                     End If
                 Next

@@ -289,6 +289,15 @@ Public Class CaseTests
     End Sub
 
     <Fact>
+    Public Sub GönderenSavcı_IsTheNameAboveTheTitle_PastALineThatStartsWithDigits()
+        W.Db("update Dosya set göndermekararı='<content>' || char(10) || 'Gereği düşünüldü.' || char(10) || 'AHMET KAYA' || char(10) || '2026/45 Esas' || char(10) || 'Cumhuriyet Savcısı' || char(10) || '</content>' where dosyaId='100002'")
+        W.Frm.Mn_DosyaRefresh.PerformClick()
+        W.SelectCase("100002")
+        CallPrivate(W.Frm, "GetGönderenSavcıName", "12345678950", "100002", New TreeNode("Uzlaştırma Bürosuna Gönderme Kararı"))
+        Assert.Equal("AHMET KAYA", W.Db("select gönderensavcı from Dosya where dosyaId='100002'"))
+    End Sub
+
+    <Fact>
     Public Sub HoverTooltip_ListsTheParties_MaskedInDemoMode()
         W.Db("update Dosya set taraflar='MEHMET,DEMİR,Şüpheli,false' || char(13) || char(10) || 'ZEYNEP,ÇELİK,Mağdur,false' where dosyaId='100001'")
         W.Db("update Dosya set taraflar='ALİ,ŞAHİN,Şüpheli,false' where dosyaId='100002'")
