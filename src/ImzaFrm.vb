@@ -230,12 +230,16 @@ Public Class ImzaFrm
 #Region " Cursor Init "
     Private Sub InitCursor(Optional ByVal cDefault As Boolean = False)
         On Error Resume Next
+        ' The hand and pencil cursors are made from icon handles. The one made last is kept in
+        ' myCursor, and the one before it is freed at the end, once the canvas shows another.
+        Dim OldCursor As Cursor = myCursor
         If cDefault Then
             Imzam.Cursor = Cursors.Default
         Else
             Select Case ToolType
                 Case "GENERAL"
-                    Imzam.Cursor = GetHandCursor(24)
+                    myCursor = GetHandCursor(24)
+                    Imzam.Cursor = myCursor
                     Panel2.Visible = False
                 Case "SELECTION"
                     Imzam.Cursor = Cursors.Cross
@@ -244,7 +248,8 @@ Public Class ImzaFrm
                 ' and colour-pick tools.
                 Case "PENCIL"
                     ' Kalem seçildiğinde...
-                    Imzam.Cursor = GetCircleCursor(LW.Value)
+                    myCursor = GetCircleCursor(LW.Value)
+                    Imzam.Cursor = myCursor
                     PCircle.Visible = True
                     PSquare.Visible = True
                     Panel2.Visible = True
@@ -257,6 +262,7 @@ Public Class ImzaFrm
                     Panel2.Visible = True
             End Select
         End If
+        If OldCursor IsNot Nothing AndAlso OldCursor IsNot myCursor Then MainFrm.DestroyIcon(CLng(OldCursor.Handle))
     End Sub
 #End Region
 
@@ -425,12 +431,15 @@ Public Class ImzaFrm
         Return bol
     End Function
     ''' <summary>
-    ''' A new snapshot always goes after the highest filled slot, whatever the current position.
-    ''' When all MaxUndo slots are full, the oldest is dropped.
+    ''' A new snapshot goes right after the current position: the undone snapshots above it are
+    ''' dropped first. When all MaxUndo slots are full, the oldest is dropped.
     ''' </summary>
     Private Sub AddUndo()
         On Error Resume Next
         Dim bmp
+        For i As Integer = UndoRedo + 1 To MaxUndo
+            If Undo(i) IsNot Nothing Then Undo(i).Dispose() : Undo(i) = Nothing
+        Next
         UndoRedo = 1
         For i As Integer = MaxUndo To 1 Step -1
             If Undo(i) IsNot Nothing Then
@@ -446,7 +455,7 @@ Public Class ImzaFrm
                     If Undo(i) IsNot Nothing Then Undo(i) = Nothing
                 End If
                 bmp = New Bitmap(Undo(i + 1))
-                Undo(i) = Image.FromHbitmap(bmp.GetHbitmap())
+                Undo(i) = bmp.Clone
                 If bmp IsNot Nothing Then
                     bmp.Dispose()
                     If bmp IsNot Nothing Then bmp = Nothing
@@ -454,9 +463,9 @@ Public Class ImzaFrm
             Next i
             UndoRedo = MaxUndo
         End If
-        ' The snapshot is a separate bitmap made through an HBITMAP, not the iClone object.
+        ' The snapshot is a separate copy, not the iClone object, and keeps its transparency.
         bmp = New Bitmap(iClone)
-        Undo(UndoRedo) = Image.FromHbitmap(bmp.GetHbitmap())
+        Undo(UndoRedo) = bmp.Clone
         If bmp IsNot Nothing Then
             bmp.Dispose()
             If bmp IsNot Nothing Then bmp = Nothing
@@ -499,18 +508,19 @@ Public Class ImzaFrm
                 ' Orduğumuz CMD, Choose File
                 '----------------------------------------------------------------------------------
                 CMD = ""
-                ClearUndo()
                 ' Fall back to the documents folder when no earlier folder is known, and create it
                 ' if missing.
                 Dim ImzaDirectory = IIf(ImzaLastDirectory = "", MainFrm.MyDocumentsPath, ImzaLastDirectory)
                 If My.Computer.FileSystem.DirectoryExists(ImzaDirectory) = False Then
                     My.Computer.FileSystem.CreateDirectory(ImzaDirectory)
                 End If
+                Dim dlg As New OpenFileDialog With {.Filter = "Görsel dosyaları|*.bmp;*.jpg;*.jpeg;*.png;*.tif;*.tiff;*.gif", .Multiselect = False, .Title = "İmzanıza ait görsel dosyasını seçiniz.", .InitialDirectory = ImzaDirectory}
+                ' A cancelled dialog keeps the image, its zoom and its history, and only draws again.
+                If dlg.ShowDialog() <> DialogResult.OK Then Call Imzam_Paint(sender, e) : Exit Sub
+                ClearUndo()
                 iClone = Nothing
                 ' Zoom goes back to 100 before a new image is loaded.
                 Percent.Value = 100
-                Dim dlg As New OpenFileDialog With {.Filter = "Görsel dosyaları|*.bmp;*.jpg;*.jpeg;*.png;*.tif;*.tiff;*.gif", .Multiselect = False, .Title = "İmzanıza ait görsel dosyasını seçiniz.", .InitialDirectory = ImzaDirectory}
-                dlg.ShowDialog()
                 ImzaLastDirectory = IO.Path.GetDirectoryName(dlg.FileName)
                 BtnToolGeneral_Click(Nothing, Nothing)
                 ImzamOriginal.Image = Image.FromFile(dlg.FileName)

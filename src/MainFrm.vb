@@ -182,10 +182,10 @@ Partial Public Class MainFrm
     ''' </summary>
     Private Declare Function ImageList_Draw Lib "comctl32" (ByVal himl As Long, ByVal i As Long, ByVal hDCDest As Long, ByVal x As Long, ByVal y As Long, ByVal flags As Long) As Long
     ''' <summary>
-    ''' Frees icon handles produced with SHGFI_ICON. Calling it on an index or an image-list handle
-    ''' is not valid.
+    ''' Frees icon handles produced with SHGFI_ICON or GetHicon. Calling it on an index or an
+    ''' image-list handle is not valid.
     ''' </summary>
-    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As Long) As Long
+    Friend Declare Function DestroyIcon Lib "user32" (ByVal hIcon As Long) As Long
     ''' <summary>
     ''' Declared Auto, so strings go to the Unicode entry point. cbFileInfo must equal
     ''' Marshal.SizeOf of the SHFILEINFO passed in. When SHGFI_ICON is set, the returned icon handle

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Answers the modal boxes that an in-process action shows, and returns their captions: Answer
 ''' answers message boxes with the given result, Accept presses the AcceptButton of dialogs (print
-''' dialog and the like).
+''' dialog and the like), Dismiss their CancelButton.
 ''' </summary>
 Public Module MessageBoxes
 
@@ -14,6 +14,10 @@ Public Module MessageBoxes
 
     Public Function Accept(action As Action) As List(Of String)
         Return Watch(action, Function(f) f.Modal AndAlso f.AcceptButton IsNot Nothing, Sub(f) f.AcceptButton.PerformClick())
+    End Function
+
+    Public Function Dismiss(action As Action) As List(Of String)
+        Return Watch(action, Function(f) f.Modal AndAlso f.CancelButton IsNot Nothing, Sub(f) f.CancelButton.PerformClick())
     End Function
 
     Private Function Watch(action As Action, isBox As Func(Of Form, Boolean), reply As Action(Of Form)) As List(Of String)

@@ -81,6 +81,33 @@ Public Class UserDetailsTests
     End Sub
 
     <Fact>
+    Public Sub Imza_UndoAfterANewEdit_GoesBackToTheStateBeforeIt()
+        Using frm As New ImzaFrm With {.iClone = New Bitmap(400, 150)}
+            frm.Show()
+            frm.BtnSetUp.PerformClick()
+            frm.iClone = New Bitmap(400, 200)
+            frm.BtnSetUp.PerformClick()
+            frm.BtnUndo.PerformClick()
+            frm.iClone = New Bitmap(400, 300)
+            frm.BtnSetUp.PerformClick()
+            frm.BtnUndo.PerformClick()
+            Assert.Equal(75, frm.iClone.Height)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Imza_CancellingTheFileDialog_KeepsTheImageAndItsHistory()
+        Using frm As New ImzaFrm With {.iClone = New Bitmap(400, 150)}
+            frm.Show()
+            frm.BtnSetUp.PerformClick()
+            frm.BtnSetUp.PerformClick()
+            MessageBoxes.Dismiss(Sub() frm.BtnChooseFile.PerformClick())
+            Assert.Equal(200, frm.iClone.Width)
+            Assert.True(frm.BtnUndo.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Bilgilerim_ShowsAddressAndPhone_AndLeavingEachBoxSavesIt()
         Adresim = "Kızılay Mah. No 9" : Telefonum = "532 123 4567"
         CallPrivate(Main, "BtnBilgilerim_Click", Nothing, EventArgs.Empty)
