@@ -127,7 +127,8 @@ Partial Public Class MainFrm
 		Dim tBytes() As Byte = File.ReadAllBytes(eFile)
 		Dim rBytes() As Byte
 		rBytes = ict.TransformFinalBlock(tBytes, 0, tBytes.Length)
-		File.WriteAllBytes(nFile, rBytes)
+		' Without an output name the file itself is replaced.
+		File.WriteAllBytes(IIf(nFile = "", eFile, nFile), rBytes)
 	End Sub
 	Private Shared Sub DecryptFile(ByVal eFile As String, ByVal password As String, Optional ByVal nFile As String = "")
 		Dim RDAOB As New RijndaelManaged
@@ -149,7 +150,7 @@ Partial Public Class MainFrm
 		Dim tBytes() As Byte = File.ReadAllBytes(eFile)
 		Dim rBytes() As Byte
 		rBytes = ict.TransformFinalBlock(tBytes, 0, tBytes.Length)
-		File.WriteAllBytes(nFile, rBytes)
+		File.WriteAllBytes(IIf(nFile = "", eFile, nFile), rBytes)
 	End Sub
 	Dim TimerSize As New System.Windows.Forms.Timer
 	Dim TimerMain As New System.Windows.Forms.Timer With {.Enabled = False, .Interval = 1000}
