@@ -436,7 +436,6 @@ Public Class ImzaFrm
     ''' </summary>
     Private Sub AddUndo()
         On Error Resume Next
-        Dim bmp
         For i As Integer = UndoRedo + 1 To MaxUndo
             If Undo(i) IsNot Nothing Then Undo(i).Dispose() : Undo(i) = Nothing
         Next
@@ -454,22 +453,12 @@ Public Class ImzaFrm
                     Undo(i).Dispose()
                     If Undo(i) IsNot Nothing Then Undo(i) = Nothing
                 End If
-                bmp = New Bitmap(Undo(i + 1))
-                Undo(i) = bmp.Clone
-                If bmp IsNot Nothing Then
-                    bmp.Dispose()
-                    If bmp IsNot Nothing Then bmp = Nothing
-                End If
+                Undo(i) = New Bitmap(Undo(i + 1))
             Next i
             UndoRedo = MaxUndo
         End If
         ' The snapshot is a separate copy, not the iClone object, and keeps its transparency.
-        bmp = New Bitmap(iClone)
-        Undo(UndoRedo) = bmp.Clone
-        If bmp IsNot Nothing Then
-            bmp.Dispose()
-            If bmp IsNot Nothing Then bmp = Nothing
-        End If
+        Undo(UndoRedo) = New Bitmap(iClone)
         UndoRedoEnable()
     End Sub
     Private Sub ClearUndo()
