@@ -628,21 +628,9 @@ TryDBUpdate:
                                             ' in the select.
                                             cmCol = ReplaceStr(sCol.ToString.Trim, "@", "", 1, -1, CompareMethod.Text)
 
-                                            Dim colType As String = ""
-                                            colType = rd.GetFieldType(rd.GetOrdinal(cmCol)).FullName
-                                            If colType Is Nothing Then colType = ""
-
-                                            ' The match is case-insensitive against the full type
-                                            ' name, so "System.String" matches, as does any type
-                                            ' name containing "text".
-                                            If InStr(1, colType, "string", CompareMethod.Text) > 0 Or InStr(1, colType, "text", CompareMethod.Text) > 0 Then
-                                                ' Text values go in as they are: as parameters
-                                                ' they need no quote replaced, and a NULL stays
-                                                ' NULL.
-                                                Command1.Parameters.AddWithValue(sCol.ToString.Trim, rd(cmCol))
-                                            Else
-                                                Command1.Parameters.AddWithValue(sCol.ToString.Trim, rd(cmCol))
-                                            End If
+                                            ' Values go in as they are: as parameters, text needs
+                                            ' no quote replaced, and a NULL stays NULL.
+                                            Command1.Parameters.AddWithValue(sCol.ToString.Trim, rd(cmCol))
 
                                             ToolStripProgressBar1.Value += IIf(ToolStripProgressBar1.Value + 1 <= ToolStripProgressBar1.Maximum, 1, 0)
                                             ToolStripProgressBar1.Invalidate()
